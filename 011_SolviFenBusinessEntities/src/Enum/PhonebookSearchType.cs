@@ -1,0 +1,14 @@
+namespace SolviFen.BusinessEntities.Enum
+{
+    /// <summary>
+    /// Order matches AddressContact's constructor arguments, and reordering changes the numbers
+    /// noted beside them.
+    /// </summary>
+    public enum PhonebookSearchType
+    {
+        NickName,       //0
+        Name,           //1
+        Company,        //2
+        FaxNo           //3
+    }
+}

@@ -1,0 +1,166 @@
+Namespace RecognizedTextProcessing
+    Partial Class RecognizedTextProcessingForm
+
+        Inherits System.Windows.Forms.Form
+
+#Region "Windows Form Designer generated code "
+        'Form overrides dispose to clean up the component list.
+        Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+            If Disposing Then
+                If Not components Is Nothing Then
+                    components.Dispose()
+                End If
+            End If
+            MyBase.Dispose(Disposing)
+        End Sub
+
+        'Required by the Windows Form Designer
+        Private components As System.ComponentModel.IContainer
+
+        'NOTE: The following procedure is required by the Windows Form Designer
+        'It can be modified using the Windows Form Designer.
+        'Do not modify it using the code editor.
+        <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+            Me.components = New System.ComponentModel.Container()
+            Me.ToolTip1 = New System.Windows.Forms.ToolTip(components)
+            Me.Go = New System.Windows.Forms.Button
+            Me.Description = New System.Windows.Forms.Label
+            Me.Status = New System.Windows.Forms.StatusBar
+            Me.CloseButton = New System.Windows.Forms.Button
+            Me.groupBox1 = New System.Windows.Forms.GroupBox
+            Me.labelAllWords = New System.Windows.Forms.Label
+            Me.labelAllSymbols = New System.Windows.Forms.Label
+            Me.labelNotDictionaryWords = New System.Windows.Forms.Label
+            Me.labelSuspiciosSymbols = New System.Windows.Forms.Label
+            Me.labelUnrecognizedSymbols = New System.Windows.Forms.Label
+            Me.groupBox1.SuspendLayout()
+            Me.SuspendLayout()
+            '
+            'Go
+            '
+            Me.Go.BackColor = System.Drawing.SystemColors.Control
+            Me.Go.Cursor = System.Windows.Forms.Cursors.Default
+            Me.Go.ForeColor = System.Drawing.SystemColors.ControlText
+            Me.Go.Location = New System.Drawing.Point(184, 9)
+            Me.Go.Name = "Go"
+            Me.Go.RightToLeft = System.Windows.Forms.RightToLeft.No
+            Me.Go.Size = New System.Drawing.Size(93, 27)
+            Me.Go.TabIndex = 0
+            Me.Go.Text = "Go"
+            '
+            'Description
+            '
+            Me.Description.BackColor = System.Drawing.SystemColors.Control
+            Me.Description.Cursor = System.Windows.Forms.Cursors.Default
+            Me.Description.ForeColor = System.Drawing.SystemColors.ControlText
+            Me.Description.Location = New System.Drawing.Point(8, 9)
+            Me.Description.Name = "Description"
+            Me.Description.RightToLeft = System.Windows.Forms.RightToLeft.No
+            Me.Description.Size = New System.Drawing.Size(160, 55)
+            Me.Description.TabIndex = 2
+            Me.Description.Text = "Click Go to" + ControlChars.Cr + ControlChars.Lf + "1. Open image file Demo.tif" + ControlChars.Cr + ControlChars.Lf + "2. R" + _
+                "ead it" + ControlChars.Cr + ControlChars.Lf + "3. Calculate st" + _
+                "atistics"
+            '
+            'Status
+            '
+            Me.Status.Location = New System.Drawing.Point(0, 223)
+            Me.Status.Name = "Status"
+            Me.Status.Size = New System.Drawing.Size(288, 22)
+            Me.Status.TabIndex = 3
+            '
+            'CloseButton
+            '
+            Me.CloseButton.Location = New System.Drawing.Point(184, 42)
+            Me.CloseButton.Name = "CloseButton"
+            Me.CloseButton.Size = New System.Drawing.Size(93, 27)
+            Me.CloseButton.TabIndex = 4
+            Me.CloseButton.Text = "Exit"
+            '
+            'groupBox1
+            '
+            Me.groupBox1.Controls.Add(Me.labelAllWords)
+            Me.groupBox1.Controls.Add(Me.labelAllSymbols)
+            Me.groupBox1.Controls.Add(Me.labelNotDictionaryWords)
+            Me.groupBox1.Controls.Add(Me.labelSuspiciosSymbols)
+            Me.groupBox1.Controls.Add(Me.labelUnrecognizedSymbols)
+            Me.groupBox1.Location = New System.Drawing.Point(8, 80)
+            Me.groupBox1.Name = "groupBox1"
+            Me.groupBox1.Size = New System.Drawing.Size(272, 136)
+            Me.groupBox1.TabIndex = 17
+            Me.groupBox1.TabStop = False
+            Me.groupBox1.Text = "Results:"
+            '
+            'labelAllWords
+            '
+            Me.labelAllWords.Location = New System.Drawing.Point(8, 87)
+            Me.labelAllWords.Name = "labelAllWords"
+            Me.labelAllWords.Size = New System.Drawing.Size(256, 23)
+            Me.labelAllWords.TabIndex = 0
+            Me.labelAllWords.Text = "All words"
+            '
+            'labelAllSymbols
+            '
+            Me.labelAllSymbols.Location = New System.Drawing.Point(8, 16)
+            Me.labelAllSymbols.Name = "labelAllSymbols"
+            Me.labelAllSymbols.Size = New System.Drawing.Size(256, 23)
+            Me.labelAllSymbols.TabIndex = 1
+            Me.labelAllSymbols.Text = "All symbols"
+            '
+            'labelNotDictionaryWords
+            '
+            Me.labelNotDictionaryWords.Location = New System.Drawing.Point(8, 110)
+            Me.labelNotDictionaryWords.Name = "labelNotDictionaryWords"
+            Me.labelNotDictionaryWords.Size = New System.Drawing.Size(256, 24)
+            Me.labelNotDictionaryWords.TabIndex = 15
+            Me.labelNotDictionaryWords.Text = "Non-dictionary words"
+            '
+            'labelSuspiciosSymbols
+            '
+            Me.labelSuspiciosSymbols.Location = New System.Drawing.Point(8, 39)
+            Me.labelSuspiciosSymbols.Name = "labelSuspiciosSymbols"
+            Me.labelSuspiciosSymbols.Size = New System.Drawing.Size(256, 24)
+            Me.labelSuspiciosSymbols.TabIndex = 11
+            Me.labelSuspiciosSymbols.Text = "Suspicious symbols:"
+            '
+            'labelUnrecognizedSymbols
+            '
+            Me.labelUnrecognizedSymbols.Location = New System.Drawing.Point(8, 63)
+            Me.labelUnrecognizedSymbols.Name = "labelUnrecognizedSymbols"
+            Me.labelUnrecognizedSymbols.Size = New System.Drawing.Size(256, 24)
+            Me.labelUnrecognizedSymbols.TabIndex = 12
+            Me.labelUnrecognizedSymbols.Text = "Unrecognized symbols"
+            '
+            'RecognizedTextProcessingForm
+            '
+            Me.AcceptButton = Me.Go
+            Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+            Me.ClientSize = New System.Drawing.Size(288, 245)
+            Me.Controls.Add(Me.groupBox1)
+            Me.Controls.Add(Me.CloseButton)
+            Me.Controls.Add(Me.Status)
+            Me.Controls.Add(Me.Go)
+            Me.Controls.Add(Me.Description)
+            Me.Location = New System.Drawing.Point(5, 25)
+            Me.Name = "RecognizedTextProcessingForm"
+            Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+            Me.Text = "RecognizedTextProcessing"
+            Me.groupBox1.ResumeLayout(False)
+            Me.ResumeLayout(False)
+
+        End Sub
+        Friend WithEvents groupBox1 As System.Windows.Forms.GroupBox
+        Friend WithEvents Status As System.Windows.Forms.StatusBar
+        Friend WithEvents labelAllWords As System.Windows.Forms.Label
+        Friend WithEvents labelAllSymbols As System.Windows.Forms.Label
+        Public WithEvents Description As System.Windows.Forms.Label
+        Friend WithEvents CloseButton As System.Windows.Forms.Button
+        Friend WithEvents labelUnrecognizedSymbols As System.Windows.Forms.Label
+        Public WithEvents Go As System.Windows.Forms.Button
+        Friend WithEvents labelSuspiciosSymbols As System.Windows.Forms.Label
+        Friend WithEvents labelNotDictionaryWords As System.Windows.Forms.Label
+        Public ToolTip1 As System.Windows.Forms.ToolTip
+#End Region
+
+    End Class
+End Namespace
