@@ -12,14 +12,11 @@ namespace DbPopup
     /// </summary>
     class Program
     {
-        [DllImport("kernel32")]
-        static extern bool WritePrivateProfileString(string strSection, string strKeys, string strToWrite, string filePath);
+        static bool WritePrivateProfileString(string strSection, string strKeys, string strToWrite, string filePath) { return Win32.Kernel32.WritePrivateProfileString(strSection, strKeys, strToWrite, filePath); }
 
-        [DllImport("kernel32")]
-        static extern int GetPrivateProfileString(string strSection, string strKeys, string strDefault, StringBuilder strReturnedValue, int size, string filePath);
+        static int GetPrivateProfileString(string strSection, string strKeys, string strDefault, StringBuilder strReturnedValue, int size, string filePath) { return Win32.Kernel32.GetPrivateProfileString(strSection, strKeys, strDefault, strReturnedValue, size, filePath); }
 
-        [DllImport("kernel32")]
-        static extern int GetPrivateProfileInt(string strSection, string strKeys, int strDefault, string filePath);
+        static int GetPrivateProfileInt(string strSection, string strKeys, int strDefault, string filePath) { return Win32.Kernel32.GetPrivateProfileInt(strSection, strKeys, strDefault, filePath); }
 
 
         /// <summary>
@@ -34,7 +31,7 @@ namespace DbPopup
             {
                 string setting = args[0];
 
-                if (!String.IsNullOrEmpty(setting) && setting.Length == 3 && setting.Substring(0, 2).ToUpper() == "INI")
+                if (!String.IsNullOrEmpty(setting) && setting.Length == 3 && setting.Substring(0, 3).ToUpper() == "INI")
                 {
                     useIni = true;
                 }
@@ -78,13 +75,13 @@ namespace DbPopup
                 do
                 {
                     // Get the first value name (name for the message text in the section )
-                    retLen1 = GetPrivateProfileString(section, "0", "", strValueNameReturned,
+                    retLen1 = GetPrivateProfileString(section, null, "", strValueNameReturned,
                                                         strValueNameReturned.Capacity, "dbclient.ini");
-                    if (retLen1 == 1)
+                    if (retLen1 > 0)
                     {
                         stringItemNo = strValueNameReturned.ToString().Substring(0, 11);
                         retLen = GetPrivateProfileString(section, stringItemNo, "", strReturnValue, strReturnValue.Capacity, "dbclient.ini");
-                        if (retLen == 1)
+                        if (retLen > 0)
                         {
                             strMsg = strReturnValue.ToString().Substring(0, retLen);
                             // The ^m^ marker stands for a line break; each continued line starts
@@ -92,6 +89,7 @@ namespace DbPopup
                             strMsg = strMsg.Replace("^m^", Environment.NewLine + " ");
                             MessageBox.Show(strMsg, "DbPopup", MessageBoxButtons.OK, icon);
                         }
+                        WritePrivateProfileString(section, stringItemNo, null, "dbclient.ini");
                     }
                 }
                 while (retLen1 != 0);
@@ -121,7 +119,7 @@ namespace DbPopup
 
                 string strMsg = String.Empty;
 
-                if (valueNames != null && valueNames.Length > 1)
+                if (valueNames != null && valueNames.Length > 0)
                 {
                     // GetValueNames returns a snapshot, so deleting values inside this loop does
                     // not disturb the iteration.
