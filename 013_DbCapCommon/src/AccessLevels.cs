@@ -121,6 +121,9 @@ namespace DbCapCommon
                     node = rn.SelectSingleNode("ViewAllDBCStates");
                     if (node != null) if (node.InnerText != null) if (bool.TryParse(node.InnerText, out bval)) access.ViewAllDBCStates = bval;
 
+                    node = rn.SelectSingleNode("ReadOnly");
+                    if (node != null) if (node.InnerText != null) if (bool.TryParse(node.InnerText, out bval)) access.ReadOnlyAccess = bval;
+
                     node = rn.SelectSingleNode("TemplateManager");
                     if (node != null) if (node.InnerText != null) if (bool.TryParse(node.InnerText, out bval)) access.TemplateManager = bval;
 

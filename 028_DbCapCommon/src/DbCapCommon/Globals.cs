@@ -19,6 +19,29 @@ namespace DbCapCommon
     public const int LogLevel1 = 1;
     public const int LogLevel2 = 2;
 
+    // Field data types (profile field and tag DataType).
+    public const int DBCS_DT_NUMERIC = 2;
+    public const int DBCS_DT_DATE_DEFAULT = 3;
+    public const int DBCS_DT_AMOUNT_EURO = 4;
+    public const int DBCS_DT_DATE_DDMMYYYY = 100;
+    public const int DBCS_DT_DATE_MMDDYYYY = 101;
+    public const int DBCS_DT_DATE_YYYYMMDD = 102;
+    public const int DBCS_DT_DATE_FR = 103;
+    public const int DBCS_DT_DATE_PT = 104;
+    public const int DBCS_DT_DATE_ES = 105;
+    public const int DBCS_DT_DATE_DE = 106;
+    public const int DBCS_DT_DATE_IT = 107;
+    public const int DBCS_DT_NUMERIC_1000EURO = 200;
+    public const int DBCS_DT_NUMERIC_XXYY = 300;
+
+    // Client versions from which the server sends patterns (105) and leaves dates unconverted (106).
+    public const int CLIENT_VERSION_EXTENDED_API = 105;
+    public const int CLIENT_VERSION_SUPPRESS_DATE_SERVER_CONVERSION = 106;
+
+    // Strings in a tag's data array (Tag.GetData) before its option items; anchor category when none.
+    public const int DOCTAG_DATA_ITEM_NUMBER = 33;
+    public const int DB_CAT_UNSPECIFIED = 0;
+
     // Class Functions
 
     // Public Properties
@@ -605,7 +628,7 @@ namespace DbCapCommon
     // messages with an action level up to the configured log level are written
     // to the console and to the daily log file in the "logs" subfolder
 
-    public static void LogServerEvent(string msg, bool balwaysstdout, int nactionlevel)
+    public static void LogServerEvent(string msg, bool balwaysstdout = false, int nactionlevel = LogLevel1)
     {
       LogServerEvent("", msg, balwaysstdout, nactionlevel);
     }
@@ -613,7 +636,7 @@ namespace DbCapCommon
     /// Console output happens when balwaysstdout is set or nactionlevel is at most the configured
     /// level. The daily file only uses the level test, so balwaysstdout never forces a file entry.
     /// </summary>
-    public static void LogServerEvent(string username, string msg, bool balwaysstdout, int nactionlevel)
+    public static void LogServerEvent(string username, string msg, bool balwaysstdout, int nactionlevel = LogLevel1)
     {
       int _loglevel = 0;
       int _logvalue = 0;
@@ -819,7 +842,7 @@ namespace DbCapCommon
     } // LogMessageToFile
 
     // ---------------------------------------------------------------------------
-    public static bool TryGetFileStampVer(string strin, out double dblvalue)
+    public static bool TryGetFileStampVer(string strin, ref double dblvalue)
     {
       dblvalue = 0;
       string _strn = "";
@@ -863,7 +886,7 @@ namespace DbCapCommon
     } // TryGetFileStampVer
 
     // ---------------------------------------------------------------------------
-    public static bool TryGetFilenameFromPath(string strpath, out string name)
+    public static bool TryGetFilenameFromPath(string strpath, ref string name)
     {
       name = "";
 
