@@ -26,6 +26,73 @@ Partial Public Class VisualComponentsForm
         AddHandler recognizeButton.Click, AddressOf recognizeButton_Click
     End Sub
 
+    Private Sub VisualComponentsForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            LoadFREngine()
+            Engine.LoadPredefinedProfile("Default")
+            Engine.ParentWindow = Me.Handle.ToInt32
+            Engine.ApplicationTitle = Me.Text
+            ' One synchronizer keeps the four views on the same document and page.
+            Synchronizer = New FineReaderVisualComponents.ComponentSynchronizer
+            Synchronizer.DocumentViewer = documentViewer.GetOcx()
+            Synchronizer.ImageViewer = imageViewer.GetOcx()
+            Synchronizer.TextEditor = textEditor.GetOcx()
+            Synchronizer.ZoomViewer = zoomViewer.GetOcx()
+            AddHandler documentViewer.onProgress, AddressOf viewers_onProgress
+            AddHandler imageViewer.onProgress, AddressOf viewers_onProgress
+            AddHandler textEditor.onProgress, AddressOf viewers_onProgress
+            AddHandler zoomViewer.onProgress, AddressOf viewers_onProgress
+            AddHandler Application.ApplicationExit, AddressOf application_onExit
+        Catch ex As System.Exception
+            MsgBox(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub VisualComponentsForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            If validatorForm IsNot Nothing Then validatorForm.Close()
+            If document IsNot Nothing Then
+                Synchronizer.Document = Nothing
+                document.Close()
+                document = Nothing
+            End If
+        Catch ex As System.Exception
+            MsgBox(ex.Message)
+        End Try
+    End Sub
+
+    ' Replaces the current document with a new one holding the pages of the given images.
+    Private Sub openImage(ByVal fileNames() As String)
+        If document IsNot Nothing Then
+            Synchronizer.Document = Nothing
+            document.Close()
+        End If
+        ' Export and validation wait for the recognition of the new document.
+        enableButtonsForTextEditor(False)
+        document = FREngineLoader.Engine.CreateFRDocument()
+        AddHandler document.OnProgress, AddressOf document_OnProgress
+        AddHandler document.OnPageProcessed, AddressOf document_OnPageProcessed
+        For Each fileName As String In fileNames
+            document.AddImageFile(fileName, Nothing, Nothing)
+        Next
+        Synchronizer.Document = document
+    End Sub
+
+    Private Sub recognizeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        doCancel = False
+        enableCommandsAndBasicButtons(False)
+        Try
+            document.Process(Synchronizer.ProcessingParams.PageProcessingParams, Nothing, Nothing)
+        Catch ex As System.Exception
+            MsgBox(ex.Message)
+        End Try
+        enableCommandsAndBasicButtons(True)
+    End Sub
+
+    Private Sub closeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Close()
+    End Sub
+
     Private Sub openButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles openButton.Click
         Try
             Me.openFileDialog.InitialDirectory = GetSamplesFolder() + "\SampleImages"

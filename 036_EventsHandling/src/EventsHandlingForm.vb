@@ -75,6 +75,28 @@ Partial Public Class EventsHandlingForm
     End Sub
 
     '''<summary>
+    '''    Opens Demo.tif, recognizes it and exports the result to Demo.rtf beside it.
+    '''    Each step's progress event is subscribed only while that step runs.
+    '''</summary>
+    Private Sub ProcessImage()
+        Dim imagesFolder As String = IO.Path.Combine(VBSamplesConfig.GetSamplesFolder, "SampleImages")
+        Dim document As FRDocument = Engine.CreateFRDocument()
+        Try
+            DisplayMessage("Loading image...")
+            document.AddImageFile(IO.Path.Combine(imagesFolder, "Demo.tif"), Nothing, Nothing)
+            AddHandler document.OnProgress, AddressOf document_RecognitionOnProgress
+            document.Process(Nothing, Nothing, Nothing)
+            RemoveHandler document.OnProgress, AddressOf document_RecognitionOnProgress
+            AddHandler document.OnProgress, AddressOf document_ExportOnProgress
+            document.Export(IO.Path.Combine(imagesFolder, "Demo.rtf"), FileExportFormatEnum.FEF_RTF, Nothing)
+            RemoveHandler document.OnProgress, AddressOf document_ExportOnProgress
+        Finally
+            ' Releases the document's resources whether or not the steps succeeded.
+            document.Close()
+        End Try
+    End Sub
+
+    '''<summary>
     '''    Helper function. Displays status text in the status bar.
     '''</summary>
     '''<param name="text">

@@ -9,16 +9,19 @@ Module FREngineLoader
 
     ' GetEngineObject function returns a reference to the IEngine interface 
     ' of the Engine object.
-    ' The FREngine.dll must be present in the system directory (e.g. WINDOWS or WINNT\SYSTEM32)
-    ' or in one of the folders in which the system searches for DLLs.
-    Private Declare Auto Function GetEngineObject Lib "FREngine.dll" ( _
+    ' The FREngine.dll exports are forwarded to the managed stand-in FREngineDll.
+    Private Function GetEngineObject( _
             ByVal devSN As String, _
             ByVal opLicPathName As String, _
             ByVal opLicPassword As String, _
             ByRef engineObj As Engine) As Integer
+        Return FREngineDll.GetEngineObject(devSN, opLicPathName, opLicPassword, engineObj)
+    End Function
 
     ' DeinitializeEngine function 
-    Private Declare Function DeinitializeEngine Lib "FREngine.dll" () As Integer
+    Private Function DeinitializeEngine() As Integer
+        Return FREngineDll.DeinitializeEngine()
+    End Function
 
 
     '''<summary>
@@ -30,8 +33,8 @@ Module FREngineLoader
             Exit Sub
         End If
         ' ChDir does not switch drives, so the drive is changed first. For example, a folder of
-        ' "D:\FRE\Bin" gives "D:".
-        ChDrive(Left(VBSamplesConfig.GetFreDllFolder, 2))
+        ' "D:\FRE\Bin" gives "D:", and "/opt/fre" gives "" (no drive to change).
+        ChDrive(IO.Path.GetPathRoot(VBSamplesConfig.GetFreDllFolder).TrimEnd("\"c, "/"c))
         ChDir(VBSamplesConfig.GetFreDllFolder)
         Dim engineLoaderSN As String = VBSamplesConfig.GetFreDeveloperSN
         Dim opLicPath As String = ""

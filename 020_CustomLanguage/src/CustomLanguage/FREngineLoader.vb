@@ -4,14 +4,19 @@ Namespace CustomLanguage
 Module FREngineLoader
 #Region "Declarations"
 
-	Private Declare Auto Function GetEngineObject Lib "FREngine.dll" ( _
+	' The FREngine.dll exports are forwarded to the managed stand-in FREngineDll.
+	Private Function GetEngineObject( _
 				ByVal devSN As String, _
 				ByVal opLicPathName As String, _
 				ByVal opLicPassword As String, _
 				ByRef engineObj As FREngine.Engine _
 			) As Integer
+		Return FREngine.FREngineDll.GetEngineObject(devSN, opLicPathName, opLicPassword, engineObj)
+	End Function
 
-	Private Declare Ansi Function DeinitializeEngine Lib "FREngine.dll" () As Integer
+	Private Function DeinitializeEngine() As Integer
+		Return FREngine.FREngineDll.DeinitializeEngine()
+	End Function
 
 #End Region
 
@@ -27,8 +32,8 @@ Module FREngineLoader
 		' A second call keeps the existing engine.
 		If Not Engine Is Nothing Then Exit Sub
 
-		'Sets current directory to folder from which we will load dlls
-		ChDrive(Left(VBSamplesConfig.GetFreDllFolder(), 2))
+		'Sets current directory to folder from which we will load dlls ("D:" for "D:\FRE", none for "/opt/fre")
+		ChDrive(IO.Path.GetPathRoot(VBSamplesConfig.GetFreDllFolder()).TrimEnd("\"c, "/"c))
 		ChDir(VBSamplesConfig.GetFreDllFolder())
 
 		Dim resultCode As Integer = GetEngineObject(VBSamplesConfig.GetFreDeveloperSN(), "", "", Engine)

@@ -6,14 +6,14 @@ namespace EngineLoader
 {
     public class EngineLoader: IDisposable
     {
-        [DllImport("FREngine.dll", CharSet = CharSet.Unicode, EntryPoint="GetEngineObject")]
-        extern static int GetEngineObject(String devSN, // Developer's serial number
+        // The FREngine.dll exports, forwarded to the managed stand-in FREngineDll.
+        static int GetEngineObject(String devSN, // Developer's serial number
                                             String reserved1, // reserved1 must be empty
                                             String reserved2, // reserved2 must be empty
-                                            ref IEngine engine); // Engine object
+                                            ref IEngine engine) // Engine object
+        { return FREngineDll.GetEngineObject(devSN, reserved1, reserved2, ref engine); }
         // Deinitializes engine. Call this function before each program exit.
-        [DllImport("FREngine.dll", CharSet = CharSet.Unicode, EntryPoint="DeinitializeEngine")]
-        extern static int DeinitializeEngine();
+        static int DeinitializeEngine() { return FREngineDll.DeinitializeEngine(); }
 
         private IEngine engine = null;
 

@@ -10,13 +10,12 @@ namespace EngineLoader
   /// </summary>
   public class EngineLoader : IDisposable
   {
-    // Returns an Engine object that wraps COM's IEngineLoader
-    [DllImport("FREngine.dll", CharSet=CharSet.Unicode)] 
-    static extern int		GetEngineObject(string devSN, string reserved1, string reserved2, ref IEngine engine);
+    // Returns an Engine object (FREngine.dll export, forwarded to the managed stand-in FREngineDll)
+    static int		GetEngineObject(string devSN, string reserved1, string reserved2, ref IEngine engine)
+    { return FREngineDll.GetEngineObject(devSN, reserved1, reserved2, ref engine); }
 
-    // Calls COM's IEngineLoader.Deinitialize()
-    [DllImport("FREngine.dll", CharSet=CharSet.Unicode)] 
-    static extern int		DeinitializeEngine();
+    // Deinitializes the engine (FREngine.dll export, forwarded to FREngineDll)
+    static int		DeinitializeEngine() { return FREngineDll.DeinitializeEngine(); }
 
     IEngine					engine = null;
 

@@ -10,8 +10,13 @@ Namespace RecognizedTextProcessing
     Module FREngineLoader
         Public Engine As Engine
 
-        Private Declare Auto Function GetEngineObject Lib "FREngine.dll" (ByVal devSN As String, ByVal opLicPathName As String, ByVal opLicPassword As String, ByRef engineObj As Engine) As Integer
-        Private Declare Function DeinitializeEngine Lib "FREngine.dll" () As Integer
+        ' The FREngine.dll exports, forwarded to the managed stand-in FREngineDll.
+        Private Function GetEngineObject(ByVal devSN As String, ByVal opLicPathName As String, ByVal opLicPassword As String, ByRef engineObj As Engine) As Integer
+            Return FREngineDll.GetEngineObject(devSN, opLicPathName, opLicPassword, engineObj)
+        End Function
+        Private Function DeinitializeEngine() As Integer
+            Return FREngineDll.DeinitializeEngine()
+        End Function
 
         ' ---------------------------------------------------------------------
         '   LoadFREngine
@@ -27,9 +32,9 @@ Namespace RecognizedTextProcessing
 
             ' Set the current folder with FREngine DLLs.
             ' The path given by the user during the installation of product
-            ChDrive(Left(VBSamplesConfig.GetFreDllFolder, 2))
-            ' With the drive change above (the first two characters, e.g. "D:" from
-            ' "D:\Engine\Bin"), this makes the DLL folder current so the "FREngine.dll" in the
+            ChDrive(Path.GetPathRoot(VBSamplesConfig.GetFreDllFolder).TrimEnd("\"c, "/"c))
+            ' With the drive change above (the path root, e.g. "D:" from "D:\Engine\Bin", none
+            ' from "/opt/engine"), this makes the DLL folder current so the "FREngine.dll" in the
             ' Declare statements can be found. The process stays in that folder afterwards.
             ChDir(VBSamplesConfig.GetFreDllFolder)
 

@@ -1,0 +1,30 @@
+Public Class EventsHandlingFormTests
+    <Fact>
+    Public Sub GoRecognizesDemoAndExportsItsTextToRtfShowingProgress()
+        Dim images As String = SeedSamples()
+        Using form As New EventsHandling.EventsHandlingForm
+            form.Show()
+            Dim statuses As New List(Of String)
+            Dim status As Control = Find(form, "statusBar")
+            AddHandler status.TextChanged, Sub() statuses.Add(status.Text)
+            Assert.Empty(Click(form, "goButton"))
+            Assert.Contains("Recognizing... 100% recognized", statuses)
+            Assert.Contains("Saving results... 100% exported", statuses)
+            Dim rtf As String = IO.File.ReadAllText(IO.Path.Combine(images, "Demo.rtf"))
+            Assert.StartsWith("{\rtf1", rtf)
+            For Each line As String In DemoLines
+                Assert.Contains(line, rtf)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GoWithoutTheEngineSettingsReportsTheRegistryError()
+        RemoveSettings()
+        Using form As New EventsHandling.EventsHandlingForm
+            form.Show()
+            Assert.Equal({"Error in registry."}, Click(form, "goButton"))
+            Assert.True(Find(form, "goButton").Enabled)
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,14 @@
+Public Class RecognizedTextProcessingFormTests
+    <Fact>
+    Public Sub GoCountsSymbolsAndWordsOfDemo()
+        SeedSamples()
+        Using form As Form = NewForm("RecognizedTextProcessing.RecognizedTextProcessingForm, RecognizedTextProcessing")
+            Assert.Empty(Click(form, "Go"))
+            Assert.Equal("All symbols: 70", Find(form, "labelAllSymbols").Text)
+            Assert.Equal("Suspicious symbols: 0", Find(form, "labelSuspiciosSymbols").Text)
+            Assert.Equal("Unrecognized symbols: 0", Find(form, "labelUnrecognizedSymbols").Text)
+            Assert.Equal("All words: 18", Find(form, "labelAllWords").Text)
+            Assert.Equal("Non-dictionary words: 1", Find(form, "labelNotDictionaryWords").Text)
+        End Using
+    End Sub
+End Class
