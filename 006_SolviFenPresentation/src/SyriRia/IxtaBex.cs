@@ -82,6 +82,8 @@ namespace SyriRia
                     }
                 }
 
+                try
+                {
                 if (loadFavIcon)
                 {
                     // The path is set whether or not the file exists. The same is true for the
@@ -90,6 +92,11 @@ namespace SyriRia
                 }
 
                 System.Configuration.ConfigurationManager.AppSettings.Set("BranchLogo", Path.Combine(StyleFilesFolder, @"masterlogo.jpg"));
+                }
+                catch (NotSupportedException)
+                {
+                    // Mono keeps AppSettings read-only: the app.config values stand.
+                }
 
             }
 
