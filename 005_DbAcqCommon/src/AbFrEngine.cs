@@ -51,19 +51,17 @@ namespace DbAcqCommon
         }
 
         /**********************************/
-        [DllImport(@"FREngine.dll", EntryPoint = "GetEngineObject",
-            CharSet = CharSet.Unicode)]
-        private static extern int GetEngineObject(string devSN, string reserved1, string reserved2, ref IEngine engine);
+        // FREngine.dll export, forwarded to the managed engine stand-in
+        private static int GetEngineObject(string devSN, string reserved1, string reserved2, ref IEngine engine)
+        { return FREngineDll.GetEngineObject(devSN, reserved1, reserved2, ref engine); }
 
         /// <summary>
         /// FREngine.dll is resolved on the first call into it, so it is found through the PATH that
         /// LoadEngine extends.
         /// </summary>
-        [DllImport(@"FREngine.dll", EntryPoint = "DeinitializeEngine", CharSet = CharSet.Unicode)]
-        private static extern int DeinitializeEngine();
+        private static int DeinitializeEngine() { return FREngineDll.DeinitializeEngine(); }
 
-        [DllImport(@"kernel32.dll", SetLastError = true)]
-        static extern int SetEnvironmentVariableA(string lpName, string lpValue);
+        static int SetEnvironmentVariableA(string lpName, string lpValue) { return Win32.ProcessEnvironment.SetEnvironmentVariableA(lpName, lpValue); }
 
         /*************************************************************************/
         public bool LoadEngine()

@@ -104,9 +104,9 @@ namespace DbAcqCommon
 
             foreach (string filename in filenames)
             {
-                // The target keeps only the part after the last backslash, so "C:\in\p1.tif"
-                // becomes dirto + "p1.tif". Subfolders of dirfrom are not copied.
-                itemp = filename.LastIndexOf('\\');
+                // The target keeps only the part after the last separator ('\\' or '/'), so
+                // "C:\in\p1.tif" becomes dirto + "p1.tif". Subfolders of dirfrom are not copied.
+                itemp = filename.LastIndexOfAny(new char[] { '\\', '/' });
                 strtemp = "";
                 if (itemp > 0 && itemp <= (filename.Length-1))
                     strtemp = dirto + filename.Substring(itemp + 1);

@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
+using BitMiracle.LibTiff.Classic;
 
 namespace DbAcqCommon
 {
@@ -193,8 +194,8 @@ namespace DbAcqCommon
                     try
                     {
                         // bmpsource is typed Image, so this calls the private overload, which
-                        // saves the selected frame as it is. The static Bitmap overload, which
-                        // converts to bitonal first, is not used here.
+                        // saves the selected frame black and white at half brightness. The static
+                        // Bitmap overload, which converts to bitonal first, is not used here.
                         SaveTIFF(bmpsource, targetname, EncoderValue.CompressionCCITT4);
 
                         // A name is recorded only if the file now exists. Pages saved before a
@@ -239,7 +240,7 @@ namespace DbAcqCommon
 
             try
             {
-                image = Image.FromFile(filename);
+                image = Image.FromFile(filename.Replace('\\', Path.DirectorySeparatorChar));
             }
             catch (System.Exception exc1)    // assuming general exception as ImageAnimator exceptions are not well documented
             {
@@ -350,7 +351,7 @@ namespace DbAcqCommon
                 EncoderParameter encoder = new EncoderParameter(encodercompression, (long)tiffcompression);
                 encoderparameters.Param[0] = encoder;
 
-                bmp.Save(outfile, codecinfo, encoderparameters);
+                SaveBitonalTIFF(bmp, outfile, tiffcompression);
             }
             catch (System.Exception exc)
             {
@@ -382,7 +383,7 @@ namespace DbAcqCommon
                 EncoderParameter encoder = new EncoderParameter(encodercompression, (long)quality);
                 encoderparameters.Param[0] = encoder;
 
-                bmp.Save(outfile, codecinfo, encoderparameters);
+                bmp.Save(outfile.Replace('\\', Path.DirectorySeparatorChar), codecinfo, encoderparameters);
             }
             catch (System.Exception exc)
             {
@@ -416,12 +417,50 @@ namespace DbAcqCommon
                 // The CCITT compressions are intended for 1-bit images, so every input is
                 // converted to bitonal first. The converted copy is disposed after saving.
                 Bitmap bonitalbmp = ConvertToBitonal(bmp);
-                bonitalbmp.Save(outfile, codecinfo, encoderparameters);
+                SaveBitonalTIFF(bonitalbmp, outfile, tiffcompression);
                 bonitalbmp.Dispose();
             }
             catch (System.Exception exc)
             {
                 throw new Exception("Save TIFF format failed, " + exc.ToString());
+            }
+        }
+        /// <summary>
+        /// Writes the page as a black and white TIFF (black below half brightness) with CCITT group 3
+        /// or 4 compression through LibTiff.NET, as the GDI+ of Mono has no CCITT encoder.
+        /// </summary>
+        private static void SaveBitonalTIFF(Image page, string outfile, EncoderValue tiffcompression)
+        {
+            using (Bitmap bmp = new Bitmap(page))
+            using (Tiff tif = Tiff.Open(outfile.Replace('\\', Path.DirectorySeparatorChar), "w"))
+            {
+                if (tif == null)
+                    throw new IOException("Unable to create " + outfile);
+                tif.SetField(TiffTag.IMAGEWIDTH, bmp.Width);
+                tif.SetField(TiffTag.IMAGELENGTH, bmp.Height);
+                tif.SetField(TiffTag.BITSPERSAMPLE, 1);
+                tif.SetField(TiffTag.SAMPLESPERPIXEL, 1);
+                tif.SetField(TiffTag.PHOTOMETRIC, Photometric.MINISWHITE);
+                tif.SetField(TiffTag.COMPRESSION, tiffcompression == EncoderValue.CompressionCCITT3 ? Compression.CCITTFAX3 : Compression.CCITTFAX4);
+                tif.SetField(TiffTag.ROWSPERSTRIP, bmp.Height);
+                if (page.HorizontalResolution > 0 && page.VerticalResolution > 0)
+                {
+                    tif.SetField(TiffTag.XRESOLUTION, page.HorizontalResolution);
+                    tif.SetField(TiffTag.YRESOLUTION, page.VerticalResolution);
+                    tif.SetField(TiffTag.RESOLUTIONUNIT, ResUnit.INCH);
+                }
+                BitmapData data = bmp.LockBits(new Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadOnly, PixelFormat.Format24bppRgb);
+                byte[] row = new byte[data.Stride];
+                for (int y = 0; y < bmp.Height; y++)
+                {
+                    System.Runtime.InteropServices.Marshal.Copy(data.Scan0 + y * data.Stride, row, 0, data.Stride);
+                    byte[] line = new byte[(bmp.Width + 7) / 8];
+                    for (int x = 0; x < bmp.Width; x++)
+                        if (row[x * 3] + row[x * 3 + 1] + row[x * 3 + 2] < 384)
+                            line[x >> 3] |= (byte)(0x80 >> (x & 7));
+                    tif.WriteScanline(line, y);
+                }
+                bmp.UnlockBits(data);
             }
         }
         /// <summary>

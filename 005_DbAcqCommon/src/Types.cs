@@ -47,7 +47,11 @@ namespace DbAcqCommon
         {
             ACQUIRE_KOFAX,
             ACQUIRE_DBTWAIN,
-            ACQUIRE_DBFILEIMPORT
+            ACQUIRE_DBFILEIMPORT,
+            // The names the acquisition screens use, as the same values.
+            ACQUIRE_TWAIN = ACQUIRE_DBTWAIN, ACQUIRE_FILEIMPORT = ACQUIRE_DBFILEIMPORT,
+            ACQ_KOFAX = ACQUIRE_KOFAX, ACQ_TWAIN = ACQUIRE_DBTWAIN, ACQ_FILEIMPORT = ACQUIRE_DBFILEIMPORT,
+            AT_KOFAX = ACQUIRE_KOFAX, AT_TWAIN = ACQUIRE_DBTWAIN, AT_FILEIMPORT = ACQUIRE_DBFILEIMPORT
         }
 
         /// <summary>
@@ -67,7 +71,10 @@ namespace DbAcqCommon
             BI_PLESSEY = 0x0100,
             BI_UPCA = 0x0200,
             BI_UPCE = 0x0400,
-            BI_CODE11 =	0x0800
+            BI_CODE11 =	0x0800,
+            Code39 = BI_CODE39, Code128 = BI_CODE128, Codabar = BI_CODABAR, EAN8 = BI_EAN8, EAN13 = BI_EAN13,
+            Industrial20F5 = BI_INDUSTRIAL2OF5, Interleaved2of5 = BI_INTERLEAVED2OF5, Matrix2of5 = BI_MATRIX2OF5,
+            Plessey = BI_PLESSEY, UPCA = BI_UPCA, UPCE = BI_UPCE, Code11 = BI_CODE11
         }
 
         /// <summary>
@@ -77,7 +84,8 @@ namespace DbAcqCommon
         {
             BAR_KOFAX,
             BAR_MODULE_BLACKICE,
-            BAR_MODULE_ABBYYFINEREADER
+            BAR_MODULE_ABBYYFINEREADER,
+            BC_KOFAX = BAR_KOFAX, BC_BIADVANCEDGEAR = BAR_MODULE_BLACKICE, BC_ABBYY = BAR_MODULE_ABBYYFINEREADER
         }
 
         /// <summary>
@@ -88,6 +96,7 @@ namespace DbAcqCommon
             BW = 0,
             Gray = 1,
             RGB = 2,
+            TWPT_BW = BW, TWPT_GRAY = Gray, TWPT_RGB = RGB, pt_bw = BW,
         }
 
         /// <summary>
@@ -103,6 +112,7 @@ namespace DbAcqCommon
             A1 = 20,
             A2 = 21,
             ISOB5 = 29,
+            B5ISO = ISOB5,
         }
 
         /// <summary>
@@ -171,7 +181,8 @@ namespace DbAcqCommon
         public enum ImageFormat
         {
             IMG_TIF = 1,
-            IMG_JPG = 2
+            IMG_JPG = 2,
+            IM_TIF = IMG_TIF, IM_JPG = IMG_JPG
         }
     }
 

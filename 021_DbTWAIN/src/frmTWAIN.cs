@@ -15,6 +15,12 @@ using System.Reflection;
 namespace DbTWAIN
 {
 	/// <summary>
+	/// Raised for every page acquired: the saved file (empty when deleted), whether it is a back side,
+	/// and whether it was deleted as blank.
+	/// </summary>
+	public delegate void PageEnd2(string filename, bool back, bool deleted);
+
+	/// <summary>
 	/// TWAIN specific methods
 	/// </summary>
 	public class frmTWAIN : System.Windows.Forms.Form, IMessageFilter
@@ -47,12 +53,10 @@ namespace DbTWAIN
 		private static extern int GdipCreateBitmapFromGdiDib(IntPtr bminfo, IntPtr pixdat, ref IntPtr image);
 		[DllImport("gdiplus.dll", CallingConvention=CallingConvention.Winapi, ExactSpelling=true, CharSet=CharSet.Unicode)]
 		private static extern int GdipBitmapSetResolution(IntPtr bitmap, float dpix, float dpiy);
-		[DllImport("kernel32.dll", CallingConvention=CallingConvention.Winapi, ExactSpelling=true)]
-		private static extern IntPtr GlobalLock(IntPtr handle);
+		private static IntPtr GlobalLock(IntPtr handle) { return Win32.GlobalMemory.GlobalLock(handle); }
 		[DllImport("kernel32.dll", CallingConvention=CallingConvention.Winapi, ExactSpelling=true)]
 		private static extern IntPtr GlobalUnlock(IntPtr handle);
-		[DllImport("kernel32.dll", CallingConvention=CallingConvention.Winapi, ExactSpelling=true)]
-		static extern IntPtr GlobalFree (IntPtr handle);
+		static IntPtr GlobalFree (IntPtr handle) { return Win32.GlobalMemory.GlobalFree(handle); }
 	
 		private string errortitle=MessageFactory.GetString("DbAcquire_Title", "DbAcquire");
 		private AcqSource m_acqsource =null;
@@ -131,7 +135,9 @@ namespace DbTWAIN
 		{
 			NONE=0,
 			IMAGEACQUIRE=1,
-			SETUP=2
+			SETUP=2,
+			AUTO_ACQUIRE=IMAGEACQUIRE,
+			DefaultScanOptions=SETUP
 		}
 
 		/// <summary>
@@ -796,32 +802,16 @@ namespace DbTWAIN
 			{
 				IntPtr bmpptr=GlobalLock(dibhand);
 
-				IntPtr pixptr=GetPixelInfo(bmpptr);
-
-				IntPtr zptr=System.IntPtr.Zero;
-
-				int status = GdipCreateBitmapFromGdiDib(bmpptr, pixptr, ref zptr);
-
-				if (!(status == 0) || !(zptr != System.IntPtr.Zero))
+				// The locked DIB block holds a managed bitmap, copied here (no GDI+ DIB import off Windows).
+				Image dib=Win32.GlobalMemory.Contents(bmpptr) as Image;
+				if (dib==null)
 				{
-					Globals.LogErrorMessage("frmTwain->bitmapFromDIB GdipCreateBitmapFromGdiDib returned 0");
+					Globals.LogErrorMessage("frmTwain->bitmapFromDIB the DIB handle holds no image");
 					return null;
 				}
 
-				// Bitmap has no public way to wrap a native GDI+ image handle, so its non-public
-				// static factory is reached by reflection. A null result means that member is not
-				// present in the running framework.
-				MethodInfo staticMethod = typeof(Bitmap).GetMethod("FromGDIplus", BindingFlags.Static | BindingFlags.NonPublic);
-				if (staticMethod == null)
-				{
-					Globals.LogErrorMessage("frmTwain->bitmapFromDIB typeof(Bitmap).GetMethod returned null");
-					return null;
-				}
-
-				MethodInfo methodInfo = staticMethod; object[] parameters = new object[1] { zptr };
-				// The new Bitmap(Image) copy is made before the DIB is freed below, because the
-				// image created from the DIB points into that locked memory.
-				Bitmap bmp = new Bitmap(methodInfo.Invoke(null, parameters) as Image);
+				// The copy is made before the DIB is freed below.
+				Bitmap bmp = new Bitmap(dib);
 				// The resolution comes from the transfer, not from the DIB header.
 				bmp.SetResolution((float)resx, (float)resy);
 

@@ -18,12 +18,9 @@ namespace BlackIceBarcodes
 		// define the necessary dll functions to free image memory
 		[DllImport("kernel32.dll", EntryPoint="GlobalAlloc", ExactSpelling=true)]
 		internal static extern IntPtr GlobalAlloc(int flags, int size);
-		[DllImport("kernel32.dll", EntryPoint="GlobalLock", ExactSpelling=true)]
-		internal static extern IntPtr GlobalLock(IntPtr handle);
-		[DllImport("kernel32.dll", EntryPoint="GlobalUnlock", ExactSpelling=true)]
-		internal static extern bool GlobalUnlock(IntPtr handle);
-		[DllImport("kernel32.dll", EntryPoint="GlobalFree", ExactSpelling=true)]
-		internal static extern IntPtr GlobalFree(IntPtr handle);
+		internal static IntPtr GlobalLock(IntPtr handle) { return Win32.GlobalMemory.GlobalLock(handle); }
+		internal static bool GlobalUnlock(IntPtr handle) { return Win32.GlobalMemory.GlobalUnlock(handle); }
+		internal static IntPtr GlobalFree(IntPtr handle) { return Win32.GlobalMemory.GlobalFree(handle); }
       
 		private AxBIBRW1DLib.AxBiBrw1D axBiBrw1D1;
 		private AxBITIFFLib.AxBITiff axBITiff1;

@@ -119,7 +119,7 @@ namespace DbAcquire
 
                 foreach (string scansourcedir in scansourcedirs)
                 {
-                    int filenameindex = scansourcedir.LastIndexOf("\\");
+                    int filenameindex = scansourcedir.LastIndexOfAny(new char[] { '\\', '/' });
                     if ((filenameindex < 0) || (filenameindex == (scansourcedir.Length - 1)))
                         continue;
 
@@ -1139,7 +1139,7 @@ namespace DbAcquire
 
             foreach (String fname in filenames)
             {
-                int fileindex = fname.LastIndexOf("\\");
+                int fileindex = fname.LastIndexOfAny(new char[] { '\\', '/' });
                 if ((fileindex <= 0) || (fileindex == (fname.Length - 1)))
                     continue;
 
@@ -1185,7 +1185,7 @@ namespace DbAcquire
                 filterextn = ".JPG";
             try
             {
-                filterfiles = System.IO.Directory.GetFiles(batchsourcedir, "*" + filterextn);
+                filterfiles = Array.FindAll(System.IO.Directory.GetFiles(batchsourcedir), f => Path.GetExtension(f).ToUpper().StartsWith(filterextn));
                 if (filterfiles.Length == 0)
                 {
                     string errstr = "";
@@ -1239,7 +1239,7 @@ namespace DbAcquire
                 return null;
             }
             filename = openFileDialog1.FileNames[0];
-            fileindex = filename.LastIndexOf("\\");
+            fileindex = filename.LastIndexOfAny(new char[] { '\\', '/' });
             directory = "";
             if (fileindex > 0)
             {
@@ -2181,12 +2181,10 @@ namespace DbAcquire
             return col;
         }
 
-        [DllImport("kernel32")]
-        private static extern long WritePrivateProfileString(string section, string key,
-            string val, string filePath);
-        [DllImport("kernel32")]
-        private static extern int GetPrivateProfileString(string section, string key, string def,
-            StringBuilder retVal, int size, string filePath);
+        private static long WritePrivateProfileString(string section, string key,
+            string val, string filePath) { return Win32.Kernel32.WritePrivateProfileString(section, key, val, filePath) ? 1 : 0; }
+        private static int GetPrivateProfileString(string section, string key, string def,
+            StringBuilder retVal, int size, string filePath) { return Win32.Kernel32.GetPrivateProfileString(section, key, def, retVal, size, filePath); }
 
         private void kfxSetBarcodeDefaults()
         {

@@ -61,7 +61,7 @@ namespace DbAcquire
         /// </summary>
         private void btnCancel_Click(object sender, System.EventArgs e)
         {
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         private void DisplayReverseSide()
@@ -260,7 +260,7 @@ namespace DbAcquire
             UpdateBarType();
             UpdateReverseSide();
             m_okclicked = true;
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         protected override void Dispose( bool disposing )

@@ -88,12 +88,12 @@ namespace DbAcquire
             UpdateBarType();
             UpdateReverseSide();
             m_okclicked = true;
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         /// <summary>

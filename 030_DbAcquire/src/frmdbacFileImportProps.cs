@@ -5,7 +5,7 @@ using System.Text;
 using System.Windows.Forms;
 
 using DbAcqCommon;
-using DbAcqCommon.Types;
+using static DbAcqCommon.Types;
 
 using ZALBEREN.Globalization;
 
@@ -48,7 +48,7 @@ namespace DbAcquire
             // Settings are written before the flag is set.
             UpdateSettings();
             m_okclicked = true;
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         /// <summary>
@@ -56,7 +56,7 @@ namespace DbAcquire
         /// </summary>
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         private void UpdateSettings()

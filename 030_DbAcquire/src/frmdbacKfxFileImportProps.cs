@@ -169,7 +169,7 @@ namespace DbAcquire
             UpdateSettings();
             // The form is hidden rather than closed, so the caller can still read the properties
             // afterwards.
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         private void UpdateSettings()
@@ -204,7 +204,7 @@ namespace DbAcquire
         /// </summary>
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
     }
 }

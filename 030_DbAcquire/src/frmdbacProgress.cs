@@ -5,6 +5,8 @@ using System.Windows.Forms;
 
 namespace DbAcquire
 {
+    public delegate void InterventionAction();
+
     /// <summary>
     /// The constructor decides once, from the mode, which labels and whether the Abort button show.
     /// Setting Mode later changes no control.

@@ -1028,7 +1028,7 @@ namespace DbAcquire
             // The dialog hides rather than closes, so the caller can still read AcqSource and the
             // props objects afterwards.
             m_okclicked = true;
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         private bool m_okclicked = false;
@@ -1217,7 +1217,7 @@ namespace DbAcquire
 		/// </summary>
 		private void cmdCancel_Click(object sender, System.EventArgs e)
 		{
-			this.Hide();
+			this.DialogResult = DialogResult.Cancel;
 		}
 
 		/// <summary>

@@ -1,6 +1,6 @@
 using ZALBEREN.Globalization;
 using DbAcqCommon;
-using DbAcqCommon.Types;
+using static DbAcqCommon.Types;
 using System;
 using System.ComponentModel;
 using System.Drawing;
@@ -56,7 +56,7 @@ namespace DbAcquire
             m_okclicked = true;
             if (!ValidateSourceName()) return;
             SaveSource();
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
         /// <summary>
         /// Setting ActiveControl can throw when the control cannot take focus. The failure is
@@ -158,7 +158,7 @@ namespace DbAcquire
         }
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
         protected override void Dispose(bool disposing)
         {

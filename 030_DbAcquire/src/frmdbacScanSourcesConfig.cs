@@ -1,4 +1,4 @@
-using DbAcqCommon.Types;
+using static DbAcqCommon.Types;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -253,7 +253,7 @@ namespace DbAcquire
         }
         private void btnClose_Click(object sender, EventArgs e)
         {
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
         private void btnConfig_Click(object sender, EventArgs e)
         {

@@ -4,7 +4,7 @@ using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 using DbAcqCommon;
-using DbAcqCommon.Types;
+using static DbAcqCommon.Types;
 
 namespace DbAcquire
 {
@@ -55,7 +55,7 @@ namespace DbAcquire
         {
             UpdateSettings();
             m_okclicked = true;
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         private void UpdateSettings()
@@ -72,7 +72,7 @@ namespace DbAcquire
 
         private void btnCancel_Click(object sender, EventArgs e)
         {
-            this.Hide();
+            this.DialogResult = DialogResult.Cancel;
         }
 
         /// <summary>
