@@ -138,7 +138,7 @@ namespace DbLoginLib
         /// <param name="key">Key string</param>
         /// <param name="strdefault">Return string if there is no reseource string</param>
         /// <returns>string resource or strdefault if there is no resource string</returns>
-        public static string GetString(string key, string strdefault, string[] list)
+        public static string GetString(string key, string strdefault, params string[] list)
         {
             string strBufferFormat = null;
             string strFinal = string.Empty;

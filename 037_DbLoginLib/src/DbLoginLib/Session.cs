@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using System.Xml;
 using System.Collections;
 using SyriRia;
-using Util;
+using DbLoginLib.Util;
 
 namespace DbLoginLib
 {
@@ -25,7 +25,11 @@ namespace DbLoginLib
 		/// Values are bit flags, so a set of allowed types is their sum; 7 (1|2|4) allows every
 		/// type, and LoginForm.LoginTypesAvailable takes such a sum.
 		/// </summary>
-		public enum LoginTypes : int{UNKNOWN=0, WINDOWS=1, INTERNAL=2, CURRENTWINDOWSUSER=4};
+		public enum LoginTypes : int{UNKNOWN=0, WINDOWS=1, INTERNAL=2, CURRENTWINDOWSUSER=4,
+			// the names the programs use; each pair that turns Change Password off is WINDOWS and CURRENTWINDOWSUSER
+			Unknown=UNKNOWN, Internal=INTERNAL, ActiveDirectory=WINDOWS, ActiveDirectoryUserNamePassword=WINDOWS, Windows=CURRENTWINDOWSUSER,
+			DBL_ACTIVE_DIRECTORY=WINDOWS, DBL_BY_PASS=CURRENTWINDOWSUSER, DbLocal=WINDOWS, SolviFenLocal=CURRENTWINDOWSUSER, ApplicationLogin=WINDOWS,
+			SSOLogin=CURRENTWINDOWSUSER, WindowsUser=WINDOWS, OSIntegrate=CURRENTWINDOWSUSER, GuestUser=WINDOWS, AdminToken=CURRENTWINDOWSUSER};
 		private LoginTypes m_defaultlogintype=LoginTypes.WINDOWS;
 
 		private bool m_LoginFailed = false;

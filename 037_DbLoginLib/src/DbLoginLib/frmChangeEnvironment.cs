@@ -4,7 +4,7 @@ using System.Windows.Forms;
 using Infragistics.Win;
 using System.Collections;
 using System.Xml;
-using Util;
+using DbLoginLib.Util;
 using SyriRia;
 
 
