@@ -31,7 +31,7 @@ namespace DbCapComms
       public static void ServiceNameFromFile(string filename, ref string servicename)
       {
          int pos = 0;
-         pos = filename.LastIndexOf("\\");
+         pos = filename.LastIndexOfAny(new char[] { '\\', '/' });
          string temp = "";
          string tempstr = filename;
          if (pos >= 0 && pos < filename.Length)

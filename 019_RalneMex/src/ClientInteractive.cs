@@ -7,7 +7,6 @@ using System.Reflection;
 using DbCapCommon;
 using DbCapRemote;
 
-using V1Graphics;
 using V1DocumentList;
 
 using VBA;
@@ -2745,7 +2744,10 @@ namespace RalneMex
             // final release will kill all session, final release on COM object when object is instanciated in client side
             // will also guarantee object disposal, in this instance object has been created in server side and will be passed by reference to client
             // non final release will default to normal garbage collection handling in .Net clr
-            if (m_comengine is DbCaptureVB.Engine)
+            // a managed engine is no COM object: it is only let go
+            if (!System.Runtime.InteropServices.Marshal.IsComObject(m_comengine))
+               m_comengine = null;
+            else if (m_comengine is DbCaptureVB.Engine)
             {
                result = System.Runtime.InteropServices.Marshal.ReleaseComObject(m_comengine);
                m_comengine = null;

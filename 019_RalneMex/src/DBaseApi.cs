@@ -26,7 +26,7 @@ namespace RalneMex
 			string strsqlreturn = "";
 			strsqldeclare = "DECLARE @retval AS INT";
 			strsqlsetvaliable = "SET @retval = 0";
-			string value = QuaneRo.RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\Version One\\DbCapture Server\\Default", "QueueTable2250", "0");
+			string value = QuaneRo.RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\ElviRa\\DbCapture Server\\Default", "QueueTable2250", "0");
 			if (value == "1")
 			{
 				strsqlqueue = "CREATE TABLE Queue(doc_id int IDENTITY(1,1) NOT NULL, dbc_state INT NOT NULL, priority INT NOT NULL, on_hold BIT NOT NULL, on_hold_message VARCHAR(512) NOT NULL, date_scanned VARCHAR(50) NOT NULL, date_modified VARCHAR(50) NOT NULL, page_count SMALLINT NOT NULL, data_state TINYINT NOT NULL, data_state_message VARCHAR(512) NOT NULL, locked_state tinyint NOT NULL, locked_owner VARCHAR(256) NOT NULL, profile VARCHAR(256) NOT NULL, unpacked BIT NOT NULL, deposit_type TINYINT NOT NULL, primary_template_id VARCHAR(256) NOT NULL, primary_template_text VARCHAR(256) NOT NULL, secondary_template_id INT NOT NULL, secondary_template_text VARCHAR(256) NOT NULL, template_type INT NOT NULL, template_type_display VARCHAR(256) NOT NULL, PRIMARY KEY (doc_id) )";
@@ -411,7 +411,7 @@ namespace RalneMex
 			strsqldeclare = "DECLARE @retval AS INT";
 			strsqlsetvaliable = "SET @retval = 0";
 
-			string value = QuaneRo.RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\Version One\\DbCapture Server\\Default", "QueueTable2250", "0");
+			string value = QuaneRo.RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\ElviRa\\DbCapture Server\\Default", "QueueTable2250", "0");
 
 			if (value == "1")
 			{

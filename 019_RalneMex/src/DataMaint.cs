@@ -14,8 +14,8 @@ namespace RalneMex
     /// </summary>
     public class DataMaint
     {
-        private const string REGSERVERDEFAULT = "HKEY_LOCAL_MACHINE\\SOFTWARE\\SampleVendor\\DbCapture Server\\Default";
-        private const string REGSERVERDATABASE = "HKEY_LOCAL_MACHINE\\SOFTWARE\\SampleVendor\\DbCapture Server\\Database";
+        private const string REGSERVERDEFAULT = "HKEY_LOCAL_MACHINE\\SOFTWARE\\ElviRa\\DbCapture Server\\Default";
+        private const string REGSERVERDATABASE = "HKEY_LOCAL_MACHINE\\SOFTWARE\\ElviRa\\DbCapture Server\\Database";
 
         /// <summary>
         /// queueupdate decides whether the queue is rebuilt from disk or only checked. In file

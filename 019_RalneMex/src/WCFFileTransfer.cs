@@ -14,12 +14,12 @@ namespace RalneMex
         private void SetQueueDir()
 		{
             #region V1B00026237_NT_BYTES
-            m_queuedir = RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\Version One\\DbCapture Server\\Default", "QueueDir", "");
+            m_queuedir = RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\ElviRa\\DbCapture Server\\Default", "QueueDir", "");
             m_queuedir = Environment.ExpandEnvironmentVariables(m_queuedir);
             m_queuedir = m_queuedir.Trim();
             if (!Directory.Exists(m_queuedir))
             {
-                m_queuedir = RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\Version One\\DbCapture Server\\Default", "QueueRemoteDir", "");
+                m_queuedir = RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\ElviRa\\DbCapture Server\\Default", "QueueRemoteDir", "");
                 m_queuedir = Environment.ExpandEnvironmentVariables(m_queuedir);
                 m_queuedir = m_queuedir.Trim();
             }
