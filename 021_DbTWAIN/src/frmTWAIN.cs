@@ -769,6 +769,7 @@ namespace DbTWAIN
 				Application.RemoveMessageFilter(this);		// Don't use modal dialog wrapper for now
 				WaitCursorEnabled(false);
 				msgfilter = false;
+				this.Enabled=true;	// closing a disabled modal form leaves its owner disabled under Mono
 
 				Globals.LogEventMessage("Closing TWAIN modal dialog wrapper");
 				CloseForm();

@@ -245,13 +245,13 @@ namespace BlackIceBarcodes
 			string tif_filename = "";
 			long hDIB = 0;
 
-			tif_filename = filename + ".bmp";
+			tif_filename = filename.Replace('\\', Path.DirectorySeparatorChar) + ".bmp";
 
 			Image im = null;
 			
 			try
 			{
-				im = Image.FromFile(filename);
+				im = Image.FromFile(filename.Replace('\\', Path.DirectorySeparatorChar));
 				im.Save(tif_filename,ImageFormat.Bmp);
 				// dispose of generated image to prevent locking the image
 				im.Dispose();

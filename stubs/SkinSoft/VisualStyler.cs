@@ -16,9 +16,11 @@ namespace SkinSoft.VisualStyler
 
     public enum ShadowStyle { None, NonClientAreaShadow, AllWindows, All }
 
-    public class VisualStyler : Component
+    public class VisualStyler : Component, ISupportInitialize
     {
         public VisualStyler() { }
+        public void BeginInit() { }
+        public void EndInit() { }
         public VisualStyler(IContainer container) { container?.Add(this); }
         public Licensing.VisualStylerLicense License { get; set; }
         public TargetControls TargetControls { get; set; }

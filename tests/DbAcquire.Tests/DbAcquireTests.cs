@@ -152,6 +152,20 @@ namespace DbAcquire.Tests
                 Assert.Equal(new Size(600, 800), stored.Size);
         }
 
+        [Fact]
+        public void BlackIceReadsTheBarcodeOfAColourPageNamedWithABackslash()
+        {
+            // Acquired pages are named <target folder>\PG####.<ext>, as in the file import above.
+            Directory.CreateDirectory(m_target);
+            using (Bitmap page = Page("JPG7"))
+                page.Save(Path.Combine(m_target, "PG0001.jpg"), ImageFormat.Jpeg);
+            using (BlackIceBarcodes.frmBarcodes reader = new BlackIceBarcodes.frmBarcodes())
+            {
+                reader.GetBarcodes(m_target + "\\PG0001.jpg", (int)Types.BIBarcodeType.Code39, 3, 5, 25, 38, 10, 20);
+                Assert.Equal(new[] { "JPG7" }, reader.BarValue);
+            }
+        }
+
         // Runs the steps one after the other from a Windows Forms timer, which ticks inside modal dialogs (but not
         // inside its own tick): each step is tried on every tick until it returns true.
         private sealed class Driver : IDisposable

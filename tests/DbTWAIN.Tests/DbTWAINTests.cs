@@ -112,6 +112,18 @@ namespace DbTWAIN.Tests
         }
 
         [Fact]
+        public void TheFormThatStartsAnAcquisitionIsEnabledAgainAfterIt()
+        {
+            using (Bitmap sheet = BarcodePage(BarcodeFormat.CODE_128, "ONE")) sheet.Save(Path.Combine(m_feeder, "a.png"), ImageFormat.Png);
+            using (Form owner = new Form())
+            {
+                owner.Show();
+                Acquire(false, true, Types.twnPixelType.BW, new List<KeyValuePair<string, string>>());
+                Assert.True(owner.Enabled);
+            }
+        }
+
+        [Fact]
         public void SimplexSinglePageInColourGivesOneJpegPage()
         {
             using (Bitmap sheet = BarcodePage(BarcodeFormat.CODE_128, "ONE")) sheet.Save(Path.Combine(m_feeder, "a.png"), ImageFormat.Png);

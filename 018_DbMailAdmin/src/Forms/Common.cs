@@ -131,13 +131,13 @@ namespace DbMailAdmin.Forms
             }
             catch (Exception exp)
             {
-                // These tests compare the English message text, so a localized message matches
-                // none of them.
+                // These tests compare the start of the English message text (Mono puts the
+                // server's own reply after the code), so a localized message matches none of them.
                 if (exp.Message.StartsWith("The remote name could not be resolved"))
                     result = 0;
-                else if (exp.Message.Equals("The remote server returned an error: (530) Not logged in."))
+                else if (exp.Message.StartsWith("The remote server returned an error: (530)"))
                     result = 1;
-                else if (exp.Message.Equals("The remote server returned an error: (550) File unavailable (e.g., file not found, no access)."))
+                else if (exp.Message.StartsWith("The remote server returned an error: (550)"))
                     result = 2;
 
                 return null;
@@ -186,9 +186,9 @@ namespace DbMailAdmin.Forms
             {
                 if (exp.Message.StartsWith("The remote name could not be resolved"))
                     intReturn = 0;
-                else if (exp.Message.Equals("The remote server returned an error: (530) Not logged in."))
+                else if (exp.Message.StartsWith("The remote server returned an error: (530)"))
                     intReturn = 1;
-                else if (exp.Message.Equals("The remote server returned an error: (550) File unavailable (e.g., file not found, no access)."))
+                else if (exp.Message.StartsWith("The remote server returned an error: (550)"))
                     intReturn = 2;
             }
             return intReturn;

@@ -56,7 +56,7 @@ namespace DbMailAdmin.Forms
 			InitializeComponent();
 			UIFactory.Instance.AddForm(this);
 			this.firstRun = _firstRun;
-			profile = new ZALBEREN.ProfileUtilities.Registry(Microsoft.Win32.Registry.CurrentUser, @"Software\Version One\DbMailAdmin");
+			profile = new ZALBEREN.ProfileUtilities.Registry(Microsoft.Win32.Registry.CurrentUser, @"Software\ElviRa\DbMailAdmin");
 		}
 
 		/// <summary>

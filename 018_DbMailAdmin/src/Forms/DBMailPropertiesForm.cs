@@ -984,7 +984,6 @@ namespace DbMailAdmin.Forms
             // 
             // err
             // 
-            this.err.BlinkRate = 0;
             this.err.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink;
             this.err.ContainerControl = this;
             // 

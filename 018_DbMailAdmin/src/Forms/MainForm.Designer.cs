@@ -338,7 +338,7 @@ namespace DbMailAdmin.Forms
             // 
             // mailInfoBindingSource
             // 
-            this.mailInfoBindingSource.DataSource = typeof(DbMailAdmin.MailInfo);
+            this.mailInfoBindingSource.DataSource = typeof(DbMailAdmin.Forms.MailInfo);
             // 
             // _MainForm_Toolbars_Dock_Area_Left
             // 
@@ -538,18 +538,18 @@ namespace DbMailAdmin.Forms
             buttonTool38.SharedPropsInternal.AppearancesLarge.Appearance = appearance36;
             stateButtonTool7.SharedPropsInternal.Caption = "Show OK";
             stateButtonTool7.SharedPropsInternal.Enabled = false;
-            stateButtonTool7.SharedPropsInternal.Visible = false;
+            stateButtonTool7.SharedPropsInternal.Visible = true;
             stateButtonTool8.SharedPropsInternal.Caption = "Show Fail";
             stateButtonTool8.SharedPropsInternal.Enabled = false;
-            stateButtonTool8.SharedPropsInternal.Visible = false;
+            stateButtonTool8.SharedPropsInternal.Visible = true;
             appearance27.Image = global::DbMailAdmin.Forms.Properties.Resources.OK24;
             stateButtonTool9.SharedPropsInternal.AppearancesLarge.Appearance = appearance27;
             stateButtonTool9.SharedPropsInternal.Enabled = false;
-            stateButtonTool9.SharedPropsInternal.Visible = false;
+            stateButtonTool9.SharedPropsInternal.Visible = true;
             appearance20.Image = global::DbMailAdmin.Forms.Properties.Resources.Delete24;
             stateButtonTool10.SharedPropsInternal.AppearancesLarge.Appearance = appearance20;
             stateButtonTool10.SharedPropsInternal.Enabled = false;
-            stateButtonTool10.SharedPropsInternal.Visible = false;
+            stateButtonTool10.SharedPropsInternal.Visible = true;
             stateButtonTool11.Checked = true;
             stateButtonTool11.SharedPropsInternal.AllowMultipleInstances = false;
             stateButtonTool11.SharedPropsInternal.Caption = "Toolbar";

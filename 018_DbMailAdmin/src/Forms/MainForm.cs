@@ -8,7 +8,6 @@ using Infragistics.Win.UltraWinToolbars;
 using ZALBEREN.ProfileUtilities;
 using Infragistics.Win;
 using System.Configuration;
-using DbMailAdmin.Common;
 using DbLoginLib;
 using ZALBEREN.Globalization;
 using System.Collections;
@@ -133,6 +132,10 @@ namespace DbMailAdmin.Forms
                     "DbMailAdmin", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 DBMailAdminConfigurationForm config = new DBMailAdminConfigurationForm(true);
                 config.ShowDialog();
+                // The dialog's Application.Exit cannot end a program whose message loop has not
+                // started yet, so a first run left unconfigured ends here.
+                if (!config.Result)
+                    Environment.Exit(0);
             }
             #region SetTooltip
             //Button
@@ -234,6 +237,23 @@ namespace DbMailAdmin.Forms
                 case "mniViewDetail":
                     {
                         this.ShowViewDetail();
+                        return;
+                    }
+                case "mniShowOk":
+                case "btnShowOk":
+                case "mniShowFail":
+                case "btnShowFail":
+                    {
+                        // OK and Fail exclude each other and menu and button keep one state;
+                        // with neither checked every row shows.
+                        bool showOk = e.Tool.Key.EndsWith("Ok");
+                        bool isChecked = (e.Tool as StateButtonTool).Checked;
+                        foreach (string key in new string[] { "mniShowOk", "btnShowOk", "mniShowFail", "btnShowFail" })
+                            (this.tbmMain.Tools[key] as StateButtonTool).Checked = isChecked && key.EndsWith(showOk ? "Ok" : "Fail");
+                        if (isChecked)
+                            this.ShowGrid(showOk);
+                        else
+                            this.ShowAllGrid();
                         return;
                     }
                 case "mniToolbarShow":
@@ -645,19 +665,21 @@ namespace DbMailAdmin.Forms
 		{
             // Subscribed before LoadSession so that status messages raised during login reach the
             // status bar.
-            m_dblilogon.updateStatus += new Util.UpdateStatus(this.UpdateStatus);
+            m_dblilogon.updateStatus += new DbLoginLib.Util.UpdateStatus(this.UpdateStatus);
 			LoadSession();
             string filename = string.Empty;
-            // Takes whatever follows the last double quote on the command line as a log path. For
-            // "C:\app\DbMailAdmin.exe" C:\logs\mail.log that is " C:\logs\mail.log". A quoted
-            // argument leaves nothing after its closing quote, so it is not picked up. With no
-            // argument the substring is empty and nothing loads.
-            int first = Environment.CommandLine.LastIndexOf(@"""");
-            if (first != -1 && (first + 2) != Environment.CommandLine.Length)
+            // Takes whatever follows the last double quote on the command line as a log path. Mono
+            // leaves the program path unquoted, so the line is rebuilt as Windows gives it: for
+            // "C:\app\DbMailAdmin.exe" C:\logs\mail.log that is " C:\logs\mail.log", trimmed
+            // before loading. With no argument the substring is empty and nothing loads.
+            string[] args = Environment.GetCommandLineArgs();
+            string commandLine = "\"" + args[0] + "\" " + string.Join(" ", args, 1, args.Length - 1);
+            int first = commandLine.LastIndexOf(@"""");
+            if (first != -1 && (first + 2) != commandLine.Length)
             {
-                filename = Environment.CommandLine.Substring(first + 1);
+                filename = commandLine.Substring(first + 1);
                 if (!string.IsNullOrEmpty(filename.Trim()))
-                    LoadGridOpen(filename);
+                    LoadGridOpen(filename.Trim());
             }
 		}
 
