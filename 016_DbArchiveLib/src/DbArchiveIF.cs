@@ -16,46 +16,35 @@ namespace DbArchiveLib
 		// server
 		////////////////////////////////////////////////////////////////
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSConnect" ) ]
-		public static extern int DbCSConnect(string servername, int port);
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSDisconnect" ) ]
-		public static extern int DbCSDisconnect(int connection);
+		public static int DbCSConnect(string servername, int port) { return DbCSArchive.ArchiveClient.DbCSConnect(servername, port); }
+		public static int DbCSDisconnect(int connection) { return DbCSArchive.ArchiveClient.DbCSDisconnect(connection); }
 
 		/// <summary>
 		/// failreason is passed by reference, so the native side can write to the caller's
 		/// variable. C# requires the variable to be assigned before the call, and the same holds
 		/// for the other ref parameters.
 		/// </summary>
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSLogon" ) ]
-		public static extern int DbCSLogon(
-			int connection, string username, string password, ref int failreason);
+		public static int DbCSLogon(
+			int connection, string username, string password, ref int failreason) { return DbCSArchive.ArchiveClient.DbCSLogon(connection, username, password, ref failreason); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSSetLogonToken" ) ]
-		public static extern int DbCSSetLogonToken(int connection, int sid);
+		public static int DbCSSetLogonToken(int connection, int sid) { return DbCSArchive.ArchiveClient.DbCSSetLogonToken(connection, sid); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSLogoff" ) ]
-		public static extern int DbCSLogoff(int connection);
+		public static int DbCSLogoff(int connection) { return DbCSArchive.ArchiveClient.DbCSLogoff(connection); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSServerVersion" ) ]
-		public static extern int DbCSServerVersion(int connection);
+		public static int DbCSServerVersion(int connection) { return DbCSArchive.ArchiveClient.DbCSServerVersion(connection); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetNumDocumentTypes" ) ]
-		public static extern int DbCSGetNumDocumentTypes(int connection);
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetDocumentTypeN" ) ]
-		public static extern int DbCSGetDocumentTypeN( int connection, int n );
+		public static int DbCSGetNumDocumentTypes(int connection) { return DbCSArchive.ArchiveClient.DbCSGetNumDocumentTypes(connection); }
+		public static int DbCSGetDocumentTypeN( int connection, int n ) { return DbCSArchive.ArchiveClient.DbCSGetDocumentTypeN(connection, n); }
 		/// <summary>
 		/// A StringBuilder is marshaled as a writable buffer sized by its Capacity. Its capacity
 		/// must be at least buflen characters, and the same holds for every buf and buflen pair
 		/// below.
 		/// </summary>
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetDocumentTypeName" ) ]
-		public static extern int DbCSGetDocumentTypeName(
-			int hdoctype, System.Text.StringBuilder buf, int buflen);
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetDocumentTypeDisplayName" ) ]
-		public static extern int DbCSGetDocumentTypeDisplayName(
-			int hdoctype, System.Text.StringBuilder buf, int buflen);
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSReleaseDocumentTypeHandle" ) ]
-		public static extern void DbCSReleaseDocumentTypeHandle(int hdoctype);
+		public static int DbCSGetDocumentTypeName(
+			int hdoctype, System.Text.StringBuilder buf, int buflen) { return DbCSArchive.ArchiveClient.DbCSGetDocumentTypeName(hdoctype, buf, buflen); }
+		public static int DbCSGetDocumentTypeDisplayName(
+			int hdoctype, System.Text.StringBuilder buf, int buflen) { return DbCSArchive.ArchiveClient.DbCSGetDocumentTypeDisplayName(hdoctype, buf, buflen); }
+		public static void DbCSReleaseDocumentTypeHandle(int hdoctype) { DbCSArchive.ArchiveClient.DbCSReleaseDocumentTypeHandle(hdoctype); }
 
 		/// <summary>
 		/// Several bits can be set in one flags value. Test each bit with a bitwise AND against the
@@ -68,24 +57,17 @@ namespace DbArchiveLib
 			DF_HIDDEN   = 0x0002,					// not tangible, do not show to the user unless it's accidental
 			DF_VERIFY_WITH_DEF			 = 0x0004,	// has a definition file
 		};
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetDocumentFlags" ) ]
-		public static extern int DbCSGetDocumentFlags(int hdoctype);
+		public static int DbCSGetDocumentFlags(int hdoctype) { return DbCSArchive.ArchiveClient.DbCSGetDocumentFlags(hdoctype); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetNumFields" ) ]
-		public static extern int DbCSGetNumFields(int hdoctype);
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetFieldName" ) ]
-		public static extern int DbCSGetFieldName(
-			int hdoctype, int pos, System.Text.StringBuilder buf, int buflen );
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetFieldDisplayName" ) ]
-		public static extern int DbCSGetFieldDisplayName(
-			int hdoctype, int pos, System.Text.StringBuilder buf, int buflen );
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetFieldComment" ) ]
-		public static extern int DbCSGetFieldComment(
-			int hdoctype, int pos, System.Text.StringBuilder buf, int buflen );
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetFieldMaxLen" ) ]
-		public static extern int DbCSGetFieldMaxLen(int hdoctype, int pos);
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetFieldSize" ) ]
-		public static extern int DbCSGetFieldSize(int hdoctype, int pos);
+		public static int DbCSGetNumFields(int hdoctype) { return DbCSArchive.ArchiveClient.DbCSGetNumFields(hdoctype); }
+		public static int DbCSGetFieldName(
+			int hdoctype, int pos, System.Text.StringBuilder buf, int buflen ) { return DbCSArchive.ArchiveClient.DbCSGetFieldName(hdoctype, pos, buf, buflen); }
+		public static int DbCSGetFieldDisplayName(
+			int hdoctype, int pos, System.Text.StringBuilder buf, int buflen ) { return DbCSArchive.ArchiveClient.DbCSGetFieldDisplayName(hdoctype, pos, buf, buflen); }
+		public static int DbCSGetFieldComment(
+			int hdoctype, int pos, System.Text.StringBuilder buf, int buflen ) { return DbCSArchive.ArchiveClient.DbCSGetFieldComment(hdoctype, pos, buf, buflen); }
+		public static int DbCSGetFieldMaxLen(int hdoctype, int pos) { return DbCSArchive.ArchiveClient.DbCSGetFieldMaxLen(hdoctype, pos); }
+		public static int DbCSGetFieldSize(int hdoctype, int pos) { return DbCSArchive.ArchiveClient.DbCSGetFieldSize(hdoctype, pos); }
 
 		/// <summary>
 		/// Every value is fixed explicitly, so reordering the members does not change their
@@ -110,9 +92,8 @@ namespace DbArchiveLib
 			FT_ASCII			= 14,
 			FT_UTF8				= 15,
 		};
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetFieldType" ) ]
-		public static extern int DbCSGetFieldType(
-			int hdoctype, int pos, ref int maxlen );
+		public static int DbCSGetFieldType(
+			int hdoctype, int pos, ref int maxlen ) { return DbCSArchive.ArchiveClient.DbCSGetFieldType(hdoctype, pos, ref maxlen); }
 
 		/// <summary>
 		/// The bits combine: a required field that uses min/max is 0x0004 | 0x0008 = 0x000C.
@@ -125,43 +106,34 @@ namespace DbArchiveLib
 			FF_REQUIRED		= 0x0004,					// a value is required
 			FF_USE_MINMAX 	= 0x0008,					// min/max vals are used
 		};
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetFieldFlags") ]
-		public static extern int DbCSGetFieldFlags(int hdoctype, int pos);
+		public static int DbCSGetFieldFlags(int hdoctype, int pos) { return DbCSArchive.ArchiveClient.DbCSGetFieldFlags(hdoctype, pos); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "CreateLinkSearch" ) ]
-		public static extern int CreateLinkSearch(int connection, string tablename);
+		public static int CreateLinkSearch(int connection, string tablename) { return DbCSArchive.ArchiveClient.CreateLinkSearch(connection, tablename); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSEndLinkSearch" ) ]
-		public static extern int DbCSEndLinkSearch(int connection, int hresults);
+		public static int DbCSEndLinkSearch(int connection, int hresults) { return DbCSArchive.ArchiveClient.DbCSEndLinkSearch(connection, hresults); }
 
 		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetNumLinks" ) ]
 		public static extern int DbCSGetNumLinks(int connection, int hresults);
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetLinks" ) ]
-		public static extern int DbCSGetLinks (
-			int connection, int hresults, ref int numlinks);
+		public static int DbCSGetLinks(
+			int connection, int hresults, ref int numlinks) { return DbCSArchive.ArchiveClient.DbCSGetLinks(connection, hresults, ref numlinks); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetLinkNDestTable" ) ]
-		public static extern int DbCSGetLinkNDestTable(
+		public static int DbCSGetLinkNDestTable(
 			int buflink, int n,
-			System.Text.StringBuilder bufresult, int maxlen);
+			System.Text.StringBuilder bufresult, int maxlen) { return DbCSArchive.ArchiveClient.DbCSGetLinkNDestTable(buflink, n, bufresult, maxlen); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetLinkNDescription" ) ]
-		public static extern int DbCSGetLinkNDescription(
+		public static int DbCSGetLinkNDescription(
 			int buflink, int n,
-			System.Text.StringBuilder bufresult, int maxlen);
+			System.Text.StringBuilder bufresult, int maxlen) { return DbCSArchive.ArchiveClient.DbCSGetLinkNDescription(buflink, n, bufresult, maxlen); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetLinkNSrcField" ) ]
-		public static extern int DbCSGetLinkNSrcField(int buflink, int n);
+		public static int DbCSGetLinkNSrcField(int buflink, int n) { return DbCSArchive.ArchiveClient.DbCSGetLinkNSrcField(buflink, n); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetLinkNDestField" ) ]
-		public static extern int DbCSGetLinkNDestField(int buflink, int n);
+		public static int DbCSGetLinkNDestField(int buflink, int n) { return DbCSArchive.ArchiveClient.DbCSGetLinkNDestField(buflink, n); }
 		
 		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSReleaseLinkHandle" ) ]
 		public static extern void DbCSReleaseLinkHandle();
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSFreeBuffer" ) ]
-		public static extern void DbCSFreeBuffer(int hresults);
+		public static void DbCSFreeBuffer(int hresults) { DbCSArchive.ArchiveClient.DbCSFreeBuffer(hresults); }
 
 		/// <summary>
 		/// TagLookup and DocLookup share the numbering 0, 1 and 2 but are separate types. One needs
@@ -182,31 +154,27 @@ namespace DbArchiveLib
 			DOC_VERIFIED_FAIL	 = 2,
 		};
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSLookup" ) ]
-		public static extern int DbCSLookup (
+		public static int DbCSLookup(
 			int connection,
-			string resultfile, string tags, int cmd );
+			string resultfile, string tags, int cmd ) { return DbCSArchive.ArchiveClient.DbCSLookup(connection, resultfile, tags, cmd); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSServerValidate" ) ]
-		public static extern int DbCSServerValidate(
-			int connection, string resultfile, string tags, int useadddoc);
+		public static int DbCSServerValidate(
+			int connection, string resultfile, string tags, int useadddoc) { return DbCSArchive.ArchiveClient.DbCSServerValidate(connection, resultfile, tags, useadddoc); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSClientValidate" ) ]
-		public static extern int DbCSClientValidate(
+		public static int DbCSClientValidate(
 			int hdoctype,
-			System.Text.StringBuilder bufresult, string tags);
+			System.Text.StringBuilder bufresult, string tags) { return DbCSArchive.ArchiveClient.DbCSClientValidate(hdoctype, bufresult, tags); }
 
 		/// <summary>
 		/// displayname and restrictdate are ints, not bools, so they are marshaled as 32-bit values
 		/// exactly as passed.
 		/// </summary>
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSClientValidateEx" ) ]
-		public static extern int DbCSClientValidateEx(
+		public static int DbCSClientValidateEx(
 			int hdoctype,
 			System.Text.StringBuilder bufresult, string tags,
 			int displayname,		// for error strings
 			int restrictdate		// to check date against current day
-			);
+			) { return DbCSArchive.ArchiveClient.DbCSClientValidateEx(hdoctype, bufresult, tags, displayname, restrictdate); }
 
 		public enum BLOBTypes
 		{
@@ -235,71 +203,56 @@ namespace DbArchiveLib
 		/// </summary>
 		public static uint BT_CONTAINER = 0x80000000;
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetBLOBType" ) ]
-		public static extern int DbCSGetBLOBType(int connection, int blob);
+		public static int DbCSGetBLOBType(int connection, int blob) { return DbCSArchive.ArchiveClient.DbCSGetBLOBType(connection, blob); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSConvertBLOB" ) ]
-		public static extern int DbCSConvertBLOB(
-			int connection, int blob, int type, int rotation);
+		public static int DbCSConvertBLOB(
+			int connection, int blob, int type, int rotation) { return DbCSArchive.ArchiveClient.DbCSConvertBLOB(connection, blob, type, rotation); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetConvertedBLOBPage" ) ]
-		public static extern int DbCSGetConvertedBLOBPage(
-			int connection, int blob, string localname, int pgno, int pgyype);
+		public static int DbCSGetConvertedBLOBPage(
+			int connection, int blob, string localname, int pgno, int pgyype) { return DbCSArchive.ArchiveClient.DbCSGetConvertedBLOBPage(connection, blob, localname, pgno, pgyype); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetContainerEntry" ) ]
-		public static extern int DbCSGetContainerEntry(
-			int connection, int blob, string localName, int pgNo);
+		public static int DbCSGetContainerEntry(
+			int connection, int blob, string localName, int pgNo) { return DbCSArchive.ArchiveClient.DbCSGetContainerEntry(connection, blob, localName, pgNo); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetBLOB" ) ]
-		public static extern int DbCSGetBLOB(int connection, int blob, string localName);
+		public static int DbCSGetBLOB(int connection, int blob, string localName) { return DbCSArchive.ArchiveClient.DbCSGetBLOB(connection, blob, localName); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetBLOBMimeArray" ) ]
-		public static extern int DbCSGetBLOBMimeArray(
-			int connection, System.Text.StringBuilder err);
+		public static int DbCSGetBLOBMimeArray(
+			int connection, System.Text.StringBuilder err) { return DbCSArchive.ArchiveClient.DbCSGetBLOBMimeArray(connection, err); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "GetExtnFromBLOBType" ) ]
-		public static extern int GetExtnFromBLOBType(
-			int type, System.Text.StringBuilder extn);
+		public static int GetExtnFromBLOBType(
+			int type, System.Text.StringBuilder extn) { return DbCSArchive.ArchiveClient.GetExtnFromBLOBType(type, extn); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "EReadMimeArrayFile" ) ]
-		public static extern int EReadMimeArrayFile( string filename);
+		public static int EReadMimeArrayFile( string filename) { return DbCSArchive.ArchiveClient.EReadMimeArrayFile(filename); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "EWriteMimeArrayFile" ) ]
-		public static extern int EWriteMimeArrayFile(
-			string filename, System.Text.StringBuilder err);
+		public static int EWriteMimeArrayFile(
+			string filename, System.Text.StringBuilder err) { return DbCSArchive.ArchiveClient.EWriteMimeArrayFile(filename, err); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "GetBLOBMimeArrayCount" ) ]
-		public static extern int GetBLOBMimeArrayCount();
+		public static int GetBLOBMimeArrayCount() { return DbCSArchive.ArchiveClient.GetBLOBMimeArrayCount(); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "GetBMSName" ) ]
-		public static extern int GetBMSName( int index, System.Text.StringBuilder name);
+		public static int GetBMSName( int index, System.Text.StringBuilder name) { return DbCSArchive.ArchiveClient.GetBMSName(index, name); }
 
 		// for BLOB viewing
-		[ DllImport("dbcsarchive.dll", EntryPoint = "UseMessageBoxErrors" ) ]
-		public static extern void UseMessageBoxErrors(int value);
+		public static void UseMessageBoxErrors(int value) { DbCSArchive.ArchiveClient.UseMessageBoxErrors(value); }
 
 		// for adding batching definition files
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSGetBLOBTypeFromName" ) ]
-		public static extern int DbCSGetBLOBTypeFromName(
-			int connection, string BLOBTypeName, System.Text.StringBuilder err);
+		public static int DbCSGetBLOBTypeFromName(
+			int connection, string BLOBTypeName, System.Text.StringBuilder err) { return DbCSArchive.ArchiveClient.DbCSGetBLOBTypeFromName(connection, BLOBTypeName, err); }
 
 		/// <summary>
 		/// BLOBType is an int, so a BLOBTypes member needs a cast. The int from
 		/// GetBLOBTypeFromString, including the container value, can be passed as is.
 		/// BLOBHandleResult is passed by reference.
 		/// </summary>
-		[ DllImport("dbcsarchive.dll", EntryPoint = "UniversalAddSingleDocument" ) ]
-		public static extern int UniversalAddSingleDocument(
+		public static int UniversalAddSingleDocument(
 			int connection,
 			string tagFileName, 
 			string BLOBFileName, 
 			string FTSFileName, 
 			int BLOBType,
 			string source,
-			ref int BLOBHandleResult);
+			ref int BLOBHandleResult) { return DbCSArchive.ArchiveClient.UniversalAddSingleDocument(connection, tagFileName, BLOBFileName, FTSFileName, BLOBType, source, ref BLOBHandleResult); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "UniversalAddCompoundDocument" ) ]
-		public static extern int UniversalAddCompoundDocument(
+		public static int UniversalAddCompoundDocument(
 			int connection,
 			string tagFileName, 
 			string BLOBFileName, 
@@ -307,15 +260,13 @@ namespace DbArchiveLib
 			int BLOBType,
 			string source,
 			ref int BLOBHandleResult
-			);
+			) { return DbCSArchive.ArchiveClient.UniversalAddCompoundDocument(connection, tagFileName, BLOBFileName, FTSFileName, BLOBType, source, ref BLOBHandleResult); }
 
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSFELogMessage" ) ]
-		public static extern int DbCSFELogMessage(
-			int connection, string source, string msg);
+		public static int DbCSFELogMessage(
+			int connection, string source, string msg) { return DbCSArchive.ArchiveClient.DbCSFELogMessage(connection, source, msg); }
 
 		// All-in-one support for damaged documents and definition files
-		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSHasServerDefFile" ) ]
-		public static extern int DbCSHasServerDefFile(int connection, string tableName);
+		public static int DbCSHasServerDefFile(int connection, string tableName) { return DbCSArchive.ArchiveClient.DbCSHasServerDefFile(connection, tableName); }
 
 		// Used to build up a binary search request
 		[ DllImport("dbcsarchive.dll", EntryPoint = "DbCSAddIntSearchRequestOperation" ) ]

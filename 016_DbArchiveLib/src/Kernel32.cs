@@ -19,11 +19,10 @@ namespace DbArchiveLib
                  [MarshalAs(UnmanagedType.LPTStr)] StringBuilder pszShortPath,
                  uint cchBuffer);
 
-          [DllImport("kernel32.dll", SetLastError = true, CharSet = CharSet.Auto)]
-          static extern uint GetLongPathName(
-                 [MarshalAs(UnmanagedType.LPTStr)] string lpszShortPath,
-                 [MarshalAs(UnmanagedType.LPTStr)] StringBuilder lpszLongPath,
-                 uint cchBuffer);
+          static uint GetLongPathName(
+                 string lpszShortPath,
+                 StringBuilder lpszLongPath,
+                 uint cchBuffer) { return (uint)Win32.LongPaths.GetLongPathName(lpszShortPath, lpszLongPath, (int)cchBuffer); }
          /// <summary>
          /// Convert a long path name to an equivalent short path name.
          /// </summary>

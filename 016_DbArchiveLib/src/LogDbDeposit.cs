@@ -19,7 +19,7 @@ namespace DbArchiveLib
             string sTime = lDate.ToLongTimeString();
             // Read from the registry on every call. 1 means event log, 2 means temp file, 3 means
             // both. A missing value gives 1, and any other value means console only.
-            int logmode = RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\Version One\\DbDeposit\\Settings", "logmode", 1); // Use the Windows event viewer, by default
+            int logmode = RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbDeposit\\Settings", "logmode", 1); // Use the Windows event viewer, by default
             if (logmode == 1 || logmode == 3) // Windows Event viewer
                 EventViewer.WriteWindowsEvent(strmsg, "DbDeposit", id, type);
             if (logmode == 2 || logmode == 3) //Temp file

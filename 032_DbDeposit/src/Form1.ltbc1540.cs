@@ -20,7 +20,6 @@ using System.Xml;
 using System.Collections;
 using System.Configuration;
 using ZALBEREN.Globalization;
-using ZALBEREN.Grouping;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 using RegEdit = DbArchiveLib.RegEdit;
 

@@ -10,8 +10,8 @@ namespace DbDeposit
 {
     static class Program
     {
-        private const string SettingsRegKey = "HKEY_CURRENT_USER\\Software\\Version One\\DbDeposit\\Settings";
-        private const string DbLoginRegKey = "HKEY_LOCAL_MACHINE\\Software\\Version One\\DbLogin";
+        private const string SettingsRegKey = "HKEY_CURRENT_USER\\Software\\ElviRa\\DbDeposit\\Settings";
+        private const string DbLoginRegKey = "HKEY_LOCAL_MACHINE\\Software\\ElviRa\\DbLogin";
 
         [STAThread]
         static void Main(string[] args)
@@ -62,11 +62,11 @@ namespace DbDeposit
             }
             else if(sIKSwitch == "0")
             {
-                SilentMode(ref args);
+                Environment.ExitCode = SilentMode(ref args);
             }
             else
             {
-                int Result = SilentMode(ref args);
+                int Result = Environment.ExitCode = SilentMode(ref args);
                 if (Result < 0)
                     WinAppMode(args);
             }
