@@ -14,7 +14,6 @@ using Infragistics.Win.UltraWinToolbars;
 using SolviFen.Presentation.Helpers;
 
 using ZALBEREN.CustomControls;
-using GUIDbAccess;
 using ZALBEREN.Globalization;
 using DbPrint;
 using System.Drawing.Drawing2D;

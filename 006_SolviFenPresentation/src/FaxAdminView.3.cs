@@ -16,7 +16,6 @@ using ZALBEREN.CustomControls;
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinToolbars;
-using GUIDbACmLib;
 using ZALBEREN.Globalization;
 
 namespace SolviFen.Presentation

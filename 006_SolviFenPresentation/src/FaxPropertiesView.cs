@@ -5,7 +5,6 @@ namespace SolviFen.Presentation
     using System.ComponentModel;
     using System.Windows.Forms;
     using ZALBEREN.Globalization;
-    using SolviFen.Presentation.Common;
     using Infragistics.Win.Misc;
     using SolviFen.BusinessEntities;
 

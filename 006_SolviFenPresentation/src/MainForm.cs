@@ -41,6 +41,7 @@ namespace SolviFen.Presentation
     public enum DisplayMode
     {
         DisplayConfirm,
-        DisplayNoConfirm
+        DisplayNoConfirm,
+        MODALWINDOW = DisplayConfirm
     }
 }

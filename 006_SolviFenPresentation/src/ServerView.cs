@@ -98,7 +98,7 @@ namespace SolviFen.Presentation
             this.errorProvider = new ErrorProvider(this.components);
             this.txtName.BeginInit();
             this.txtPort.BeginInit();
-            this.errorProvider.BeginInit();
+            ((ISupportInitialize)this.errorProvider).BeginInit();
             base.SuspendLayout();
             appearance.TextVAlignAsString = "Middle";
             this.lbServerName.Appearance = appearance;
@@ -167,7 +167,7 @@ namespace SolviFen.Presentation
             base.KeyUp += new KeyEventHandler(this.ServerView_KeyUp);
             this.txtName.EndInit();
             this.txtPort.EndInit();
-            this.errorProvider.EndInit();
+            ((ISupportInitialize)this.errorProvider).EndInit();
             base.ResumeLayout(false);
             base.PerformLayout();
         }

@@ -28,6 +28,9 @@ namespace SolviFen.BusinessEntities
         int _serverMail;                //[fax_opt].,[server_mail]
         
 
+        public static int FaxIniType = (int)FaxInitType.FAX_INI_SOLVIFEN;
+        public static int ModemIniType = (int)FaxInitType.FAX_INI_DBMODEM;
+
         public FaxSetting()
         {
             

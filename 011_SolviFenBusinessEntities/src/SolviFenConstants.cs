@@ -17,6 +17,9 @@ namespace SolviFen.BusinessEntities
         public const string SERVER_FILES_TARGER_ID = "DbClient";
         public const string FAX_EXECUTE_FILENAME = "SolviFen.exe";
         public const string DEFAULT_PBG_NAME = "Phonebk.pbg";
+        public const int TRUE = 1;
+        public const int FALSE = 0;
+        public const string EMPTY = "";
 
         /// <summary>
         /// Captions are fetched from MessageFactory on every read rather than cached, which is why

@@ -15,7 +15,7 @@ namespace SolviFen.DataAccess
         {
             List<ColumnProperty> columnProperties = new List<ColumnProperty>();
             string configFile = SystemSettingHelper.GetSetting(SolviFenConstants.SolviFenRegistryPath, "Settings\\FaxAdmin", "NumCols", "0");
-            int numberOfColum = 0;  
+            int numberOfColum = Convert.ToInt32(configFile);
             if (numberOfColum == 0)
             {
                 columnProperties = GenerateDefaultColumn();

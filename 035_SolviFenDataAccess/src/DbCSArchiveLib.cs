@@ -18,8 +18,8 @@ namespace SolviFen.DataAccess
         /// </summary>
         /// <param name="connection">connection handle</param>
         /// <returns>DbClient server version</returns>
-        [DllImport(_dllDbCSArchive, EntryPoint = "DbCSServerVersion")]
-        public static extern int DbCSServerVersion(int connection);
+        public static int DbCSServerVersion(int connection)
+            { return DbCSArchive.ArchiveClient.DbCSServerVersion(connection); }
 
         /// <summary>
         /// Connects to the DbClient Server
@@ -27,15 +27,15 @@ namespace SolviFen.DataAccess
         /// <param name="serverName">Server Name</param>
         /// <param name="serverPort">Server Port</param>
         /// <returns>DbClient Connection Handle</returns>
-        [DllImport(_dllDbCSArchive, EntryPoint = "DbCSConnect")]
-        public static extern int DbCSConnect(string serverName, int serverPort);
+        public static int DbCSConnect(string serverName, int serverPort)
+            { return DbCSArchive.ArchiveClient.DbCSConnect(serverName, serverPort); }
 
         /// <summary>
         /// Disconnect from the dbclient server
         /// </summary>
         /// <param name="connection">connection handle</param>
-        [DllImport(_dllDbCSArchive, EntryPoint = "DbCSDisconnect")]
-        public static extern void DbCSDisconnect(int connection);
+        public static void DbCSDisconnect(int connection)
+            { DbCSArchive.ArchiveClient.DbCSDisconnect(connection); }
 
         /// <summary>
         /// Binds to the DbCSIPAddress export of DbCSArchive.dll by name. With no CharSet given,
@@ -50,8 +50,8 @@ namespace SolviFen.DataAccess
         /// </summary>
         /// <param name="connection">connection handle</param>
         /// <returns>Logoff success or error status</returns>
-        [DllImport(_dllDbCSArchive, EntryPoint = "DbCSLogoff")]
-        public static extern int DbCSLogoff(int connection);
+        public static int DbCSLogoff(int connection)
+            { return DbCSArchive.ArchiveClient.DbCSLogoff(connection); }
 
         /// <summary>
         /// Attempts to log onto server
@@ -61,8 +61,8 @@ namespace SolviFen.DataAccess
         /// <param name="password">password</param>
         /// <param name="failReason">reason why logon failed (if it fails)</param>
         /// <returns>Logon success or negative status and failReason value</returns>
-        [DllImport(_dllDbCSArchive, EntryPoint = "DbCSLogon")]
-        public static extern int DbCSLogon(int connection, string userName, string password, ref int failReason);
+        public static int DbCSLogon(int connection, string userName, string password, ref int failReason)
+            { return DbCSArchive.ArchiveClient.DbCSLogon(connection, userName, password, ref failReason); }
 
         /// <summary>
         /// Perform a lookup from the DLL Table

@@ -18,177 +18,177 @@ namespace SolviFen.DataAccess
         /// </summary>
         private const string _dllDbCSFax = "DbCSFax.dll";
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSDLLVersion")]
-        public static extern int DbCSDLLVersion();
+        public static int DbCSDLLVersion()
+            { return DbCSFax.DbCSFaxDll.DbCSDLLVersion(); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSServerVersion")]
-        public static extern int DbCSServerVersion(int connection);
+        public static int DbCSServerVersion(int connection)
+            { return DbCSFax.DbCSFaxDll.DbCSServerVersion(connection); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSConnect")]
-        public static extern int DbCSConnect(string serverName, int serverPort);
+        public static int DbCSConnect(string serverName, int serverPort)
+            { return DbCSFax.DbCSFaxDll.DbCSConnect(serverName, serverPort); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSDisconnect")]
-        public static extern int DbCSDisconnect(int connection);
+        public static int DbCSDisconnect(int connection)
+            { return DbCSFax.DbCSFaxDll.DbCSDisconnect(connection); }
 
         /// <summary>
         /// The native side writes into ipAddress with no length argument, so give it enough
         /// Capacity before calling.
         /// </summary>
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSIPAddress")]
-        public static extern int DbCSIPAddress(int connection, StringBuilder ipAddress);
+        public static int DbCSIPAddress(int connection, StringBuilder ipAddress)
+            { return DbCSFax.DbCSFaxDll.DbCSIPAddress(connection, ipAddress); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxOpenFindCover")]
-        public static extern int DbCSFaxOpenFindCover(int connection);
+        public static int DbCSFaxOpenFindCover(int connection)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxOpenFindCover(connection); }
 
         /// <summary>
         /// Pass buf.Capacity as buuLen; a larger value would let the native side write past the
         /// managed buffer.
         /// </summary>
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxFindNextCover")]
-        public static extern int DbCSFaxFindNextCover(int findhandle, StringBuilder buf, int buuLen);
+        public static int DbCSFaxFindNextCover(int findhandle, StringBuilder buf, int buuLen)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxFindNextCover(findhandle, buf, buuLen); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxCloseFindCover")]
-        public static extern int DbCSFaxCloseFindCover(int findhandle);
+        public static int DbCSFaxCloseFindCover(int findhandle)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxCloseFindCover(findhandle); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxOpenDeviceList")]
-        public static extern int DbCSFaxOpenDeviceList(int connection);
+        public static int DbCSFaxOpenDeviceList(int connection)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxOpenDeviceList(connection); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxNextDevice")]
-        public static extern int DbCSFaxNextDevice(int findhandle, StringBuilder buf, int bufLen);
+        public static int DbCSFaxNextDevice(int findhandle, StringBuilder buf, int bufLen)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxNextDevice(findhandle, buf, bufLen); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxCloseDeviceList")]
-        public static extern int DbCSFaxCloseDeviceList(int findhandle);
+        public static int DbCSFaxCloseDeviceList(int findhandle)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxCloseDeviceList(findhandle); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxOpenFindOverlay")]
-        public static extern int DbCSFaxOpenFindOverlay(int connection);
+        public static int DbCSFaxOpenFindOverlay(int connection)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxOpenFindOverlay(connection); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxFindNextOverlay")]
-        public static extern int DbCSFaxFindNextOverlay(int findhandle, StringBuilder buf, int buuLen);
+        public static int DbCSFaxFindNextOverlay(int findhandle, StringBuilder buf, int buuLen)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxFindNextOverlay(findhandle, buf, buuLen); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxCloseFindOverlay")]
-        public static extern int DbCSFaxCloseFindOverlay(int findhandle);
+        public static int DbCSFaxCloseFindOverlay(int findhandle)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxCloseFindOverlay(findhandle); }
 
         /// <summary>
         /// Both names are ANSI path strings of the same type, so swapping them still compiles.
         /// </summary>
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetOverlayFile")]
-        public static extern int DbCSFaxGetOverlayFile(int connection, string serverName, string localName);
+        public static int DbCSFaxGetOverlayFile(int connection, string serverName, string localName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetOverlayFile(connection, serverName, localName); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxPutOverlayFile")]
-        public static extern int DbCSFaxPutOverlayFile(int connection, string serverName, string localName);
+        public static int DbCSFaxPutOverlayFile(int connection, string serverName, string localName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxPutOverlayFile(connection, serverName, localName); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxCheckDbModem")]
-        public static extern int DbCSFaxCheckDbModem(int connection, string localFile);
+        public static int DbCSFaxCheckDbModem(int connection, string localFile)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxCheckDbModem(connection, localFile); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxCompileDbModem")]
-        public static extern int DbCSFaxCompileDbModem(int connection, string localFile);
+        public static int DbCSFaxCompileDbModem(int connection, string localFile)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxCompileDbModem(connection, localFile); }
 
 
         /// <summary>
         /// deleteFile is a plain int, not bool, so the value crosses unchanged as 32 bits.
         /// </summary>
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxPutIniFile")]
-        public static extern int DbCSFaxPutIniFile(int connection, int iniType, int deleteFile, string fileName);
+        public static int DbCSFaxPutIniFile(int connection, int iniType, int deleteFile, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxPutIniFile(connection, iniType, deleteFile, fileName); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetIniFile")]                           
-        public static extern int DbCSFaxGetIniFile(int connection, int iniType, string fileName);
+        public static int DbCSFaxGetIniFile(int connection, int iniType, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetIniFile(connection, iniType, fileName); }
  
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxQueue")]
-        public static extern int DbCSFaxQueue(int connection, string filter, string fileName);
+        public static int DbCSFaxQueue(int connection, string filter, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxQueue(connection, filter, fileName); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetCoverFile")]                           
-        public static extern int DbCSFaxGetCoverFile(int connection, string serverName, string localFile);
+        public static int DbCSFaxGetCoverFile(int connection, string serverName, string localFile)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetCoverFile(connection, serverName, localFile); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxPutCoverFile")]                           
-        public static extern int DbCSFaxPutCoverFile(int connection, string serverName, string localFile);
+        public static int DbCSFaxPutCoverFile(int connection, string serverName, string localFile)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxPutCoverFile(connection, serverName, localFile); }
 
 
         /// <summary>
         /// Both file numbers are passed by pointer, so read them after the call; ref requires them
         /// to be assigned first.
         /// </summary>
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetImageList")]                           
-        public static extern int DbCSFaxGetImageList(int connection, int requestId, ref int minFileNo, ref int maxFileNo);
+        public static int DbCSFaxGetImageList(int connection, int requestId, ref int minFileNo, ref int maxFileNo)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetImageList(connection, requestId, ref minFileNo, ref maxFileNo); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetImageFile")]                           
-        public static extern int DbCSFaxGetImageFile(int connection, int requestId, int fileNo, string fileName);
-
-
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetLogFile")]                           
-        public static extern int DbCSFaxGetLogFile(int connection, int requestId, string faxLogFile);
+        public static int DbCSFaxGetImageFile(int connection, int requestId, int fileNo, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetImageFile(connection, requestId, fileNo, fileName); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxStatus")]                           
-        public static extern int DbCSFaxStatus(int connection, string fileName);
-
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxStart")]                           
-        public static extern int DbCSFaxStart(int connection);
-
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxStop")]                           
-        public static extern int DbCSFaxStop(int connection, int removeLocks);
-
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxCancel")]                           
-        public static extern int DbCSFaxCancel(int connection, int requestId);
-
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxAgain")]                           
-        public static extern int DbCSFaxAgain(int connection, int requestId);
+        public static int DbCSFaxGetLogFile(int connection, int requestId, string faxLogFile)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetLogFile(connection, requestId, faxLogFile); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetPhoneGroup")]                           
-        public static extern int DbCSFaxGetPhoneGroup(int connection, string groupName, string localFile);
+        public static int DbCSFaxStatus(int connection, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxStatus(connection, fileName); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetPhonebook")]                           
-        public static extern int DbCSFaxGetPhonebook(int connection, string nickName, string localFile);
+        public static int DbCSFaxStart(int connection)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxStart(connection); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxAddPhonebook")]                           
-        public static extern int DbCSFaxAddPhonebook(int connection, string nickName, string fullName, string company, string faxNo);
+        public static int DbCSFaxStop(int connection, int removeLocks)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxStop(connection, removeLocks); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxSetPhonebook")]                           
-        public static extern int DbCSFaxSetPhonebook(int connection, string nickName, string fullName, string company, string faxNo);
+        public static int DbCSFaxCancel(int connection, int requestId)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxCancel(connection, requestId); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxDelPhonebook")]                           
-        public static extern int DbCSFaxDelPhonebook(int connection, string nickName);
+        public static int DbCSFaxAgain(int connection, int requestId)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxAgain(connection, requestId); }
+
+
+        public static int DbCSFaxGetPhoneGroup(int connection, string groupName, string localFile)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetPhoneGroup(connection, groupName, localFile); }
+
+        public static int DbCSFaxGetPhonebook(int connection, string nickName, string localFile)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetPhonebook(connection, nickName, localFile); }
+
+        public static int DbCSFaxAddPhonebook(int connection, string nickName, string fullName, string company, string faxNo)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxAddPhonebook(connection, nickName, fullName, company, faxNo); }
+
+        public static int DbCSFaxSetPhonebook(int connection, string nickName, string fullName, string company, string faxNo)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxSetPhonebook(connection, nickName, fullName, company, faxNo); }
+
+        public static int DbCSFaxDelPhonebook(int connection, string nickName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxDelPhonebook(connection, nickName); }
 
 
         /// <summary>
         /// failReason is passed by pointer for the native side to fill. The user name and password
         /// go as ANSI strings, so characters outside the system code page are replaced.
         /// </summary>
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSLogon")]                           
-        public static extern int DbCSLogon(int connection, string userName, string password, ref int failReason);
+        public static int DbCSLogon(int connection, string userName, string password, ref int failReason)
+            { return DbCSFax.DbCSFaxDll.DbCSLogon(connection, userName, password, ref failReason); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSLogoff")]                           
-        public static extern int DbCSLogoff(int connection);
+        public static int DbCSLogoff(int connection)
+            { return DbCSFax.DbCSFaxDll.DbCSLogoff(connection); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetUserPermissions")]                           
-        public static extern int DbCSFaxGetUserPermissions(int connection, int nodeNum);
+        public static int DbCSFaxGetUserPermissions(int connection, int nodeNum)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetUserPermissions(connection, nodeNum); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxAssignNodeNumber")]                           
-        public static extern int DbCSFaxAssignNodeNumber(int connection, string userName);
+        public static int DbCSFaxAssignNodeNumber(int connection, string userName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxAssignNodeNumber(connection, userName); }
 
 
         /// <summary>
         /// Here requestId is a string marshalled as ANSI, unlike the int requestId taken by the
         /// cancel, resend, image and log calls.
         /// </summary>
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxSendRequest")]                           
-        public static extern int DbCSFaxSendRequest(int connection, string workDir, string requestId);
+        public static int DbCSFaxSendRequest(int connection, string workDir, string requestId)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxSendRequest(connection, workDir, requestId); }
 
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxGetDbAuditReport")]                           
-        public static extern int DbCSFaxGetDbAuditReport(int connection, string fileName);
+        public static int DbCSFaxGetDbAuditReport(int connection, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxGetDbAuditReport(connection, fileName); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxRunDbAudit")]                           
-        public static extern int DbCSFaxRunDbAudit(int connection, string fileName);
+        public static int DbCSFaxRunDbAudit(int connection, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxRunDbAudit(connection, fileName); }
 
-        [DllImport(_dllDbCSFax, EntryPoint = "DbCSFaxPrintDbAuditReport")]                           
-        public static extern int DbCSFaxPrintDbAuditReport(int connection, string fileName);
+        public static int DbCSFaxPrintDbAuditReport(int connection, string fileName)
+            { return DbCSFax.DbCSFaxDll.DbCSFaxPrintDbAuditReport(connection, fileName); }
 
     }
 

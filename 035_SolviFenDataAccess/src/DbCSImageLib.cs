@@ -11,11 +11,11 @@ namespace SolviFen.DataAccess
         private const string _dllGfxConv = "GfxConv.dll";
 
 
-        [DllImport(_dllGfxConv, EntryPoint = "get_file_type")]
-        public static extern int get_file_type(string name);
+        public static int get_file_type(string name)
+        { return GfxConv.Converter.get_file_type(name); }
 
-        [DllImport(_dllGfxConv, EntryPoint = "convert_to_BMP")]
-        public static extern int convert_to_BMP(string src, string dest, string logName);
+        public static int convert_to_BMP(string src, string dest, string logName)
+        { return GfxConv.Converter.convert_to_BMP(src, dest, logName); }
 
         [DllImport(_dllGfxConv, EntryPoint = "convert_TIF_to_multiple_BMP")]
         public static extern int convert_TIF_to_multiple_BMP(string src, string dest, string logName);
@@ -24,8 +24,8 @@ namespace SolviFen.DataAccess
         /// <summary>
         /// This entry point loads from a different DLL than the other three.
         /// </summary>
-        [DllImport("fax2tif.dll", EntryPoint = "Fax2Tif")]
-        public static extern int Fax2Tif(string faxName, string tifName);
+        public static int Fax2Tif(string faxName, string tifName)
+        { return GfxConv.FaxToTiff.Fax2Tif(faxName, tifName); }
 
     }
     

@@ -18,21 +18,17 @@ namespace SolviFen.DataAccess
         /// These INI calls read and write a file by path. They are used only when a caller passes
         /// AccessMode.PrivateProfile.
         /// </summary>
-        [DllImport("kernel32", EntryPoint = "WritePrivateProfileString")]
-        private static extern bool WritePrivateProfileString(string strSection, string strKeys, string strToWrite, string filePath);
-        [DllImport("kernel32", EntryPoint = "GetPrivateProfileString")]
-        private static extern int GetPrivateProfileString(string strSection, string strKeys, string strDefault, StringBuilder strReturnedValue, int size, string filePath);
-        [DllImport("kernel32", EntryPoint = "GetPrivateProfileInt")]
-        private static extern int GetPrivateProfileInt(string strSection, string strKeys, int strDefault, string filePath);
+        // A null file is win.ini, as in Win32.
+        private static bool WritePrivateProfileString(string strSection, string strKeys, string strToWrite, string filePath) { return Win32.Kernel32.WritePrivateProfileString(strSection, strKeys, strToWrite, filePath ?? "win.ini"); }
+        private static int GetPrivateProfileString(string strSection, string strKeys, string strDefault, StringBuilder strReturnedValue, int size, string filePath) { return Win32.Kernel32.GetPrivateProfileString(strSection, strKeys, strDefault, strReturnedValue, size, filePath ?? "win.ini"); }
+        private static int GetPrivateProfileInt(string strSection, string strKeys, int strDefault, string filePath) { return Win32.Kernel32.GetPrivateProfileInt(strSection, strKeys, strDefault, filePath ?? "win.ini"); }
         /// <summary>
         /// When uUnique is nonzero, Win32 builds the name from the first three prefix characters
         /// plus uUnique in hex, and creates no file. For example, "OPX" with 26 gives "OPX1A.TMP".
         /// When uUnique is zero, it creates an empty file with a unique name.
         /// </summary>
-        [DllImport("kernel32.dll", EntryPoint = "GetTempFileName")]
-        public static extern int GetTempFileName(string lpPathName,string lpPrefixString,int uUnique,StringBuilder lpTempFileName);
-        [DllImport("kernel32.dll", EntryPoint = "GetShortPathNameA")]
-        public static extern int GetShortPathName(string lpszLongPath, StringBuilder lpszShortPath, int cchBuffer);
+        public static int GetTempFileName(string lpPathName,string lpPrefixString,int uUnique,StringBuilder lpTempFileName) { return Win32.TempFiles.GetTempFileName(lpPathName, lpPrefixString, uUnique, lpTempFileName); }
+        public static int GetShortPathName(string lpszLongPath, StringBuilder lpszShortPath, int cchBuffer) { return Win32.TempFiles.GetShortPathName(lpszLongPath, lpszShortPath, cchBuffer); }
 
         #endregion kernel32 Method
 
@@ -80,7 +76,7 @@ namespace SolviFen.DataAccess
 
         // Summary: Gets an integer value.
         #region GetDbClientSettingInt
-        public static int GetDbClientSettingInt(string section, string key, AccessMode accessMode, int? defaultInt, string configFile)
+        public static int GetDbClientSettingInt(string section, string key, AccessMode accessMode, int? defaultInt = null, string configFile = null)
         {
             StringBuilder sReturnData = new StringBuilder(256);
             // A null default counts as 0.
@@ -109,7 +105,7 @@ namespace SolviFen.DataAccess
 
         // Summary: Gets a string value
         #region GetDbClientSettingString
-        public static string GetDbClientSettingString(string section, string key, AccessMode accessMode, string defaultSetting, string configFile)
+        public static string GetDbClientSettingString(string section, string key, AccessMode accessMode, string defaultSetting = "", string configFile = null)
         {
             string result = string.Empty;
             StringBuilder sReturnData = new StringBuilder(256);
@@ -128,13 +124,18 @@ namespace SolviFen.DataAccess
                 // An empty stored value is reported as the default.
                 result = (string.IsNullOrEmpty(sReturnData.ToString()) ? defaultSetting : sReturnData.ToString());
             }
+            else if (accessMode == AccessMode.READ_REGISTRY_ONLY)
+            {
+                RegistryKey subKey = SolviFenConstants.DbClientRegistryPath.OpenSubKey(section);
+                result = (subKey == null ? defaultSetting : (string)subKey.GetValue(key, defaultSetting));
+            }
             return result;
         }
         #endregion GetDbClientSettingString
 
         // Summary: Delete a setting in config
         #region DeleteDbClientSetting
-        public static bool DeleteDbClientSetting(string section, string key, AccessMode accessMode, string configFile)
+        public static bool DeleteDbClientSetting(string section, string key, AccessMode accessMode, string configFile = null)
         {
             bool result = false;
             string passClear = string.Empty;
@@ -156,7 +157,7 @@ namespace SolviFen.DataAccess
 
         // Summary: Write a new setting to config file
         #region WriteDbClientSetting
-        public static bool WriteDbClientSetting(string section, string key, AccessMode accessMode, string strSetting, string configFile)
+        public static bool WriteDbClientSetting(string section, string key, AccessMode accessMode, string strSetting = "", string configFile = null)
         {
             bool ingWriteSetting = false;
             if (accessMode == AccessMode.PublicProfile)

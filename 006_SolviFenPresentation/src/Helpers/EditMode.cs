@@ -10,6 +10,7 @@ namespace SolviFen.Presentation.Helpers
         /// </summary>
         AddNew,
         Edit,
-        Delete
+        Delete,
+        Insert = AddNew
     }
 }

@@ -47,14 +47,10 @@ namespace SolviFen.Presentation.Helpers
 
         [DllImport(_dllWinkey)]
         public static extern int CreateLicense(string licenseNo);  // Create license
-        [DllImport(_dllWinkey)]
-        public static extern int OpenLicense(string name); // Open license
-        [DllImport(_dllWinkey)]
-        public static extern int CloseLicense(int handle, string name); // Close license
-        [DllImport(_dllWinkey)]
-        public static extern int CheckActivation(int handle); // Check the license file is valid
-        [DllImport(_dllWinkey)]
-        public static extern int ReadLicenseKey(int handle, string name, StringBuilder buffer, int bufferLen); // Read license record
+        public static int OpenLicense(string name) { return WinKey.LicenseFile.OpenLicense(name); } // Open license
+        public static int CloseLicense(int handle, string name) { return WinKey.LicenseFile.CloseLicense(handle, name); } // Close license
+        public static int CheckActivation(int handle) { return WinKey.LicenseFile.CheckActivation(handle); } // Check the license file is valid
+        public static int ReadLicenseKey(int handle, string name, StringBuilder buffer, int bufferLen) { return WinKey.LicenseFile.ReadLicenseKey(handle, name, buffer, bufferLen); } // Read license record
         [DllImport(_dllWinkey)]
         public static extern int WriteLicenseKey(int handle, string keyName, string keyValue); //Write license record
         [DllImport(_dllWinkey)]

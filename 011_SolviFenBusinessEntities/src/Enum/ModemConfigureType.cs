@@ -7,6 +7,8 @@ namespace SolviFen.BusinessEntities.Enum
     {
         RunDbModemAndRestartScheduler = 0,
         RunDbModem,
-        Nothing
+        Nothing,
+        ModemAndRestart = RunDbModemAndRestartScheduler, OptionsClick = RunDbModemAndRestartScheduler,
+        Modem = RunDbModem, ViewModemClick = RunDbModem
     }
 }

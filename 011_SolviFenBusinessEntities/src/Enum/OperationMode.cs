@@ -7,6 +7,7 @@ namespace SolviFen.BusinessEntities.Enum
     {
         INVOKE_FAXADMIN = 1,
         INVOKE_FAXSENDPRDV = 2,
-        INVOKE_FAXSEND = 3
+        INVOKE_FAXSEND = 3,
+        LaunchFaxAdmin = INVOKE_FAXADMIN, LaunchFaxSend = INVOKE_FAXSENDPRDV, OperatorConsole = INVOKE_FAXSEND
     }
 }

@@ -9,6 +9,8 @@ namespace SolviFen.BusinessEntities.Enum
         NickName,       //0
         Name,           //1
         Company,        //2
-        FaxNo           //3
+        FaxNo,          //3
+        // The same values under the names other callers use.
+        BY_ALIAS = NickName, BY_NAME = Name, BY_COMPANY = Company, Business = Company, SelectAll = FaxNo
     }
 }

@@ -8,6 +8,7 @@ namespace Infragistics.Win.UltraWinGrid
     public enum SelectType { Default, None, Single, Extended, ExtendedAutoDrag, SingleAutoDrag }
     public enum ScrollStyle { Default, Immediate, Deferred }
     public enum ScrollBounds { ScrollToLastItem, ScrollToFill }
+    public enum ExcludeFromColumnChooser { Default, True, False }
     public enum HeaderClickAction { Default, Select, SortSingle, SortMulti, ExternalSortSingle, ExternalSortMulti }
     public enum ViewStyle { SingleBand, MultiBand }
     public enum ViewStyleBand { Vertical, Horizontal, OutlookGroupBy }

@@ -413,7 +413,7 @@ namespace Infragistics.Win.UltraWinGrid
         public AutoCompleteMode AutoCompleteMode { get; set; }
         public FilterOperandStyle FilterOperandStyle { get; set; }
         public FilterOperatorDefaultValue FilterOperatorDefaultValue { get; set; }
-        public bool ExcludeFromColumnChooser { get; set; }
+        public ExcludeFromColumnChooser ExcludeFromColumnChooser { get; set; }
         public ColumnAutoSizeMode AutoSizeMode { get; set; }
         public DefaultableBoolean AutoSizeEdit { get; set; }
         public DefaultableBoolean AllowGroupBy { get; set; }
