@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Infragistics.Win.UltraWinEditors;
 using DbLogin.BusinessEntities;
 using DbLogin.CommonUtils;
-using Application = DbLogin.BusinessEntities.Application;
 using DbLogin.BusinessLogic;
 using SyriRia;
 using Infragistics.Win;

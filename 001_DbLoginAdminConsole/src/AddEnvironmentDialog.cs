@@ -8,7 +8,6 @@ using ZALBEREN.Globalization;
 using DbLogin.BusinessLogic;
 using AD = ZALBEREN.Infrastructure.Common.Exceptions.ExceptionHelper;
 using MsgBox = ZALBEREN.Infrastructure.Common.MessageBoxEx.MessageBoxEx;
-using ZALBEREN.Infrastructure.Common.Helper;
 
 namespace DbLogin.AdminConsole
 {

@@ -356,7 +356,7 @@ namespace DbLogin.AdminConsole
             // 
             this.tbmMain.DesignerFlags = 1;
             this.tbmMain.DockWithinContainer = this;
-            this.tbmMain.DockWithinContainerBaseType = typeof(DbLogin.AdminConsole.Common.FormBase);
+            this.tbmMain.DockWithinContainerBaseType = typeof(DbLogin.AdminConsole.FormBase);
             this.tbmMain.LockToolbars = true;
             this.tbmMain.RuntimeCustomizationOptions = Infragistics.Win.UltraWinToolbars.RuntimeCustomizationOptions.None;
             this.tbmMain.ShowFullMenusDelay = 500;

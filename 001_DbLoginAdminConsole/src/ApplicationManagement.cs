@@ -24,7 +24,6 @@ using ZALBEREN.Globalization;
 using ZALBEREN.Infrastructure.Common.Exceptions;
 using Infragistics.Win.UltraWinEditors;
 using Infragistics.Win.Misc;
-using DbLogin.AdminConsole.Common;
 using System.ComponentModel;
 namespace DbLogin.AdminConsole
 {

@@ -8,7 +8,6 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 using ZALBEREN.Infrastructure.Common.RegistryUtils;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
-using DbLogin.CommonUtils.TreeViewConstructor;
 using DbLogin.CommonUtils;
 using System.Xml;
 using System.Text.RegularExpressions;
@@ -16,11 +15,10 @@ using System.Windows.Forms;
 using ZALBEREN.Globalization;
 using DbLogin.BusinessLogic;
 using System.Configuration;
-using DbLogin.AdminConsole.GridViewRelated;
 using Infragistics.Shared;
 using DbLoginLib;
 using System.Security.Cryptography;
-using ZALBEREN.Infrastructure.Common.Utils;
+using DbLogin.BusinessEntities;
 
 namespace DbLogin.AdminConsole
 {

@@ -13,9 +13,9 @@ using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 using ZALBEREN.Infrastructure.Common.Exceptions;
 using SyriRia; 
 using DbLoginLib;
+using ZALBEREN.Data.Enums;
 using System.Reflection;
 using System.Diagnostics;
-using WaitWindow;
 using System.Globalization;
 using System.Configuration;
 using Infragistics.Win;
@@ -276,6 +276,7 @@ namespace DbLogin.AdminConsole
             {
                 viewItem = new UltraListViewItem(name);
                 viewItem.Value = name;
+                viewItem.Key = name;
                 lvEnvironments.Items.Add(viewItem);
             }
             if (_envFilters.Count == 0)
@@ -347,6 +348,7 @@ namespace DbLogin.AdminConsole
             {
                 viewItem = new UltraListViewItem(name);
                 viewItem.Value = name;
+                viewItem.Key = name;
                 lvApplications.Items.Add(viewItem);
                 
             }

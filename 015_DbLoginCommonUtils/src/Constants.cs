@@ -20,6 +20,15 @@ namespace DbLogin.CommonUtils
         /// </summary>
         public const string SERVER_PORT = "ServerPort";
         /// <summary>
+        /// application name, the caption of its message boxes
+        /// </summary>
+        public const string ApplicationName = "DbLogin Admin Console";
+        /// <summary>
+        /// client ID and key the console gives the DbLogin server (Session.Connect)
+        /// </summary>
+        public const uint ClientMaxBufferSize = 1024;
+        public const uint ServerMaxBufferSize = 512;
+        /// <summary>
         /// dblogin admin console
         /// </summary>
         public string DBLOGIN_ADMIN_CONSOLE = MessageFactory.GetString("DBLOGIN_ADMIN_CONSOLE");

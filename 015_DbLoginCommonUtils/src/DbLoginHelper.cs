@@ -5,7 +5,7 @@ namespace DbLogin.CommonUtils
     /// <summary>
     /// Utilities for DbLogin features
     /// </summary>
-    public class DbLoginHelper
+    public static class DbLoginHelper
     {
         /// <summary>
         /// Executes the process.
@@ -30,7 +30,7 @@ namespace DbLogin.CommonUtils
         /// formed or out-of-range text all give false, e.g. IsByteValue("256") and
         /// IsShortValue("40000").
         /// </summary>
-        public static bool IsCharValue(string value)
+        public static bool IsCharValue(this string value)
         {
             try
             {
@@ -44,7 +44,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsLongValue(string value)
+        public static bool IsLongValue(this string value)
         {
             try
             {
@@ -57,7 +57,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsShortValue(string value)
+        public static bool IsShortValue(this string value)
         {
             try
             {
@@ -70,7 +70,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsByteValue(string value)
+        public static bool IsByteValue(this string value)
         {
             try
             {
@@ -83,7 +83,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsDoubleValue(string value)
+        public static bool IsDoubleValue(this string value)
         {
             try
             {
@@ -98,7 +98,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsFloatValue(string value)
+        public static bool IsFloatValue(this string value)
         {
             try
             {
@@ -111,7 +111,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsDecimalValue(string value)
+        public static bool IsDecimalValue(this string value)
         {
             try
             {
@@ -124,7 +124,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsIntValue(string value)
+        public static bool IsIntValue(this string value)
         {
             try
             {
@@ -137,7 +137,7 @@ namespace DbLogin.CommonUtils
             }
         }
 
-        public static bool IsBoolValue(string value)
+        public static bool IsBoolValue(this string value)
         {
             try
             {

@@ -79,7 +79,7 @@ namespace DbLogin.BusinessLogic
 			userObj.Password = _dac.GeneratePasswordHash(userObj.Password).ToString("X");
 			
 			// Get the default user's data to use as the basis for a new user
-			XmlNode currentUserNode = GetUserXmlNode("default_user");
+			XmlNode currentUserNode = UserExists("default_user") > 0 ? GetUserXmlNode("default_user") : null;
 			string userDataString = string.Empty;
 			if (currentUserNode != null)
 			{

@@ -4,6 +4,10 @@ namespace DbLogin.BusinessEntities
     {
         ADD,
         EDIT,
+        Add = ADD,
+        Edit = EDIT,
+        Create = ADD,
+        Modify = EDIT,
     }
 
     /// <summary>

@@ -267,6 +267,8 @@ namespace Infragistics.Win.UltraWinTree
         // Selects the node (adding it to the selection when asked) and makes it the active node.
         internal void Select(UltraTreeNode node, bool add)
         {
+            // Selecting the one node already selected changes nothing and raises no event.
+            if (SelectedNodes.Nodes.Count == 1 && SelectedNodes.Nodes[0] == node && Inner.SelectedNode == node.Inner) return;
             if (!add) { foreach (UltraTreeNode n in SelectedNodes.Nodes) n.Inner.BackColor = Color.Empty; SelectedNodes.Nodes.Clear(); }
             if (!SelectedNodes.Nodes.Contains(node)) SelectedNodes.Nodes.Add(node);
             if (add) foreach (UltraTreeNode n in SelectedNodes.Nodes) if (n != node) n.Inner.BackColor = SystemColors.ControlLight;
