@@ -2028,7 +2028,7 @@ namespace DbLogin.AdminConsole {
             if (!paramName.StartsWith("JALVERIA.", StringComparison.CurrentCultureIgnoreCase))
                 return;
 
-            paramName = paramName.Remove(0, 3);
+            paramName = paramName.Remove(0, "JALVERIA.".Length);
 
             int pos = paramName.IndexOf('.');
             // A dot at position 0, or no dot at all, leaves no extension name, so nothing is

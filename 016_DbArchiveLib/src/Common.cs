@@ -7,7 +7,7 @@ namespace DbArchiveLib
     /// Instead, there are setup calls that are made for updating data, but containers aren't created 
     /// Therefore the requests don't form part of this namespace
     /// </summary>
-    public class Common
+    public partial class Common
     {
         /// <summary>
         /// returns true if the BLOB type (int) is a container BLOB type implemented in this namespace

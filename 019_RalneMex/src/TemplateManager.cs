@@ -519,7 +519,7 @@ namespace RalneMex
                 {
                     String strsubfolder = strfolder + strbasedirectory;
                     String strendfolder = strf.Substring(strsubfolder.Length);
-                    if (strendfolder[0] == '\\') strendfolder = strendfolder.Substring(1);
+                    if (strendfolder[0] == '\\' || strendfolder[0] == '/') strendfolder = strendfolder.Substring(1);
                     if (strendfolder[0] == strsearchnumber2[0]) 
                         templist.Add(strf);
                 }
@@ -575,7 +575,7 @@ namespace RalneMex
                 nlenfilenameext = filenamenoext.Length;
                 subdirectpath = Path.GetDirectoryName(strf) + "\\";
                 strdir = subdirectpath.Substring(strfolder.Length);
-                strdir = strdir.Replace("\\", "");
+                strdir = strdir.Replace("\\", "").Replace("/", "");
                 // A file counts as a primary only when its folder path below the type folder, with
                 // separators removed, equals its own name without extension. A secondary sits one
                 // level deeper, in a folder named after its hex id, so its joined path carries the
@@ -1020,9 +1020,9 @@ namespace RalneMex
         {
             try
             {
-                String strbase = Path.GetFullPath(strbasedir);
+                String strbase = Path.GetFullPath(strbasedir).Replace('/', '\\');
                 if (!strbase.EndsWith("\\")) strbase = strbase + "\\";
-                String strfull = Path.GetFullPath(strpath);
+                String strfull = Path.GetFullPath(strpath).Replace('/', '\\');
                 if (!strfull.EndsWith("\\")) strfull = strfull + "\\";
                 return strfull.Length > strbase.Length && strfull.StartsWith(strbase, StringComparison.OrdinalIgnoreCase);
             }

@@ -16,6 +16,8 @@ namespace RalneMex
         /// </summary>
         public static bool ServerWCF(string server, int port, ref ServiceHost servicehost, ref string strerrmsg)
         {
+            // "Any address" is no target address under Mono, whose listener binds every address.
+            if (server == "0.0.0.0") server = System.Net.Dns.GetHostName();
             try
             {
                 servicehost = new ServiceHost(typeof(WCFClient), new Uri("net.tcp://" + server + ":" + port + "/DbCaptureWCF"));

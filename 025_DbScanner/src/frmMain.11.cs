@@ -362,7 +362,7 @@ namespace DbScanner
                                             DocIndex++;
                                         }
                                     }
-                                    else if (docSetDetail.Separation == SeparationType.BarcodeChange)
+                                    else if (docSetDetail.Separation == SeparationType.Barcode)
                                     {
                                         setCount++;
                                         // A set name not yet in htSeparationType also forces this

@@ -8,8 +8,6 @@ using Microsoft.Win32;
 using System.ComponentModel;
 using System.Collections.Generic;
 
-using DbQuery.BusinessEntity;
-using DbQuery.Common;
 using Infragistics.Win.UltraWinToolbars;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
@@ -21,7 +19,6 @@ using Infragistics.Win.UltraWinTabControl;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 using BusinessEntities = DbScanner.BusinessEntities;
 using DbScanner.Helpers;
-using EntireDbScanner.EntireBusinessEntities;
 using DbAcquire;
 
 namespace DbScanner
@@ -298,7 +295,7 @@ namespace DbScanner
                 batch.State = DbScannerHelper.GetPreStatus(batch);
                 // Going back to Reviewed or Initializing clears document verification and both
                 // image-OK flags, so those steps must be done again.
-                if ( batch.State == BatchState.Reviewed || batch.State == BatchState.Initializing)
+                if ( batch.State == BatchState.Reviewed || batch.State == BatchState.Unchecked)
                 {
                     foreach(BusinessEntities.Document d in batch.Documents)
                     {
@@ -607,7 +604,7 @@ namespace DbScanner
                     row.Appearance.BackColor = System.Drawing.Color.White;
                     row.Cells["Name"].Appearance.Image = global::DbScanner.Properties.Resources.New24;
                     // if row setted status  Repair set back status to new
-                    row.Cells["Status"].Value = DbScanner.Helpers.BatchState.Initializing;
+                    row.Cells["Status"].Value = DbScanner.Helpers.BatchState.Unchecked;
                 }
 
               

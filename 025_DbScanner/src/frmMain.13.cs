@@ -18,16 +18,10 @@ using Infragistics.Win.UltraWinStatusBar;
 using Infragistics.Win.UltraWinTabControl;
 using Infragistics.Win.UltraWinToolbars;
 using ContentAlignment = System.Drawing.ContentAlignment;
-using DbAcquireWS;
-using DbCap;
 using DbLoginLib;
-using DBQuery.BusinessEntity.Cap;
 using DbScanner.BusinessEntities;
-using DbScanner.Common;
 using DbScanner.Helpers;
-using DbScanner.manager;
 using Environment = System.Environment;
-using Image = DbScanner.BusinessEntities.Image;
 using Task = System.Threading.Tasks.Task;
 using System.Linq;
 
@@ -126,7 +120,7 @@ namespace DbScanner
 						tbmMainToolbar.Toolbars["tbmScanWizardToolbar"].Tools["tbiTagValidation"].SharedProps.Enabled = false;
 				}
 			}
-			if (lstBatchState[0] == BatchState.Valid || lstBatchState[0] == BatchState.Checked)
+			if (lstBatchState[0] == BatchState.Validated || lstBatchState[0] == BatchState.Checked)
 			{
 				tbmMainToolbar.Toolbars["tbmScanWizardToolbar"].Tools["tbiImageReview"].SharedProps.Enabled = true;
 				// Tag validation is blocked if any selected batch's profile requires image review,
@@ -145,7 +139,7 @@ namespace DbScanner
 			{
 				// For Available batches, undo is offered only when at least one document has a
 				// non-zero lDocVerified. Other states except Invalid always allow undo.
-				if (lstBatchState[0] == BatchState.Available)
+				if (lstBatchState[0] == BatchState.Unchecked)
 				{
 					tbmMainToolbar.Toolbars["tbmScanWizardToolbar"].Tools["tbiUndo"].SharedProps.Enabled = false;
 					foreach (Batch batch in lstBatch)
@@ -539,7 +533,7 @@ namespace DbScanner
 
 			#region IDropTarget Members
 
-			UltraControlBase DragDropManager.IDropTarget.Control
+			Control DragDropManager.IDropTarget.Control
 			{
 				get	{ return _gridView; }
 			}

@@ -14,15 +14,10 @@ using Infragistics.Win.UltraWinStatusBar;
 using Infragistics.Win.UltraWinListBar;
 using Infragistics.Win.UltraWinListBar.Resizing;
 
-using ZALBEREN.Utilities;
-using ZALBEREN.Logs;
 using ZALBEREN.Globalization;
 
-using DbScanner.Helpers.Threading;
-using DbScanner.Helpers.DragDropManager;
-using DbScanner.Helpers.SuperTooltipManager;
+using static DbScanner.Helpers.DragDropManager;
 using DbScanner.BusinessEntities;
-using DbScanner.BusinessLogic;
 
 
 using IDropTarget = DbScanner.Helpers.DragDropManager.IDropTarget;
@@ -234,7 +229,7 @@ namespace DbScanner
                 _mainForm = mainform;
             }
 
-            UltraControlBase IDropTarget.Control
+            Control IDropTarget.Control
             {
                 get
                 {

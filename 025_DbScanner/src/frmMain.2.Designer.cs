@@ -29,34 +29,22 @@ using ZALBEREN.Globalization;
 using DBQuery.BusinessLogic;
 using ZALBEREN.ProfileUtilities;
 using DBQuery;
-using DBQuery.BusinessEntity.Common;
-using ZALBEREN.DMS.DbCap.Remote.Lib;
 
 
-using DBScanner;
 
 using DbImageViewer;
 
 using DbAcquire;
 
-using DbCap.Remote.Common;
-using DbCap.Remote.Common.Log;
 using System.IO;
-using DbScanner.Localization;
 using System.Xml.Serialization;
 
 #endregion  // Using directives
 
-using IxvoZo;
-using DbImageViewer.Scan;
 using DbLoginLib;
 
 
 
-using ZALBEREN.Infrastructure.Common.Log;
-using ZALBEREN.Infrastructure.Common.Util;
-using ZALBEREN.DMS.ObjectModel.Enums;
-using ZALBEREN.DMS.DbCap.Remote.Common.Enums;
 
 namespace DbScanner
 {

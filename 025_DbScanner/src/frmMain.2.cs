@@ -12,21 +12,15 @@ using System.Text;
 using System.Windows.Forms;
 using ZALBEREN.Globalization;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
-using ZALBEREN.Infrastructure.Common.TaskbarNotifier;
 using ZALBEREN.ProfileUtilities;
 using DbAcquire;
 using DbImageViewer;
 using DbScanner.Properties;
 using DbCapCommon;
 using DbCapRemote;
-using DbCapRemote.Helpers;
 using DbScanner.BusinessEntities;
-using DbScanner.BusinessLogic.DatabaseManager;
 using DbScanner.Helpers;
-using DbScanner.Imports;
-using DbScanner.Login;
 using DBQuery.BusinessEntity;
-using DBQueryLogic = DBQuery.BusinessLogic.DBQueryLogic;
 using Infragistics.Win;
 using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinDock;
@@ -38,8 +32,6 @@ using Infragistics.Win.UltraWinStatusBar;
 using Infragistics.Win.UltraWinTabControl;
 using Infragistics.Win.UltraWinToolbars;
 using DbLoginLib;
-using DbScanner.BusinessEntities.Annotation;
-using DbScanner.Helpers.Enums;
 using SkinSoft.VisualStyler;
 using Font = System.Drawing.Font;
 using SyriRia;
@@ -124,7 +116,7 @@ namespace DbScanner
 
             // The encryption level comes from the local machine registry and defaults to 0 when
             // the value is missing.
-            int dcaEncryptionLevel = RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\Contoso Imaging\\DbArchive\\Main", "EncryptionLevel", 0);
+            int dcaEncryptionLevel = RegEdit.GetSetting("HKEY_LOCAL_MACHINE\\SOFTWARE\\ElviRa\\DbArchive\\Main", "EncryptionLevel", 0);
             string message = string.Format(MessageFactory.GetString("Secure_Batch"), selectedBatch.Name);
             bool confirmationResult = false;
             string encryptFailureMessage = string.Empty;
@@ -600,7 +592,7 @@ namespace DbScanner
                                     UpdateTreeViewLayoutDisplay();
                                     // After the rewrite, a single selected row is expanded so the
                                     // new document's pages are visible.
-                                    RowCollection selectedRows = this.gridMain.Selected.Rows;
+                                    SelectedRowsCollection selectedRows = this.gridMain.Selected.Rows;
                                     if (selectedRows.Count == 1)
                                     {
                                         UltraGridRow gridRow = selectedRows[0];

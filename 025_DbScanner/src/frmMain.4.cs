@@ -22,18 +22,9 @@ using Infragistics.Win.UltraWinTabControl;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 using DbLoginLib;
 using DbLoginLib.Util;
-using DbLoginLib.App;
 using ZALBEREN.Globalization;
-using ZALBEREN.Globalization.DbInfo;
 using DbScanner.BusinessEntities;
 using DbScanner.Helpers;
-using DbScanner.Exceptions;
-using DbScanner.DataModel.DbCapture;
-using DbScanner.DataModel.DbArchive;
-using DbCaptureSoap;
-using DbArchiveSoap;
-using DbScanner.BusinessEntities.DbArchiveWebMethodParameter;
-using DbScanner.DataModel.DbArchive.DbArchiveDataSetTableAdapters;
 using SyriRia;
 
 namespace DbScanner

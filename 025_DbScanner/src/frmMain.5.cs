@@ -20,39 +20,21 @@ using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinTabControl;
 using Infragistics.Win.UltraWinGrid;
 
-using DbQuery.Common;
-using DbQuery.Common.Helper;
-using DbQuery.Common.Helper.Debugging;
 
 using DbAcquire;
 using DbImageViewer;
-using DbImageViewer.BusinessEntities;
-using DbImageViewer.BusinessLogic;
 using ZALBEREN.ProfileUtilities;
 
 using DbLoginLib;
 
 using DbScanner.BusinessEntities;
-using DbScanner.BusinessLogic;
-using DbScanner.BusinessLogic.ABBYY;
 using DbScanner.Helpers;
-using DbScanner.Preferences;
 using DBQuery.BusinessEntity;
 
 using ZALBEREN.Globalization;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 using SkinSoft.VisualStyler;
-using IApplicationException = ZALBEREN.Infrastructure.Common.ExceptionHandling.IApplicationException;
-using ZALBEREN.GlobalResourceKeys.DbScanner;
-using DbScanner.BusinessLogic.Common;
-using DbScanner.BusinessLogic.Common.ProfileLoadMethodValidation;
-using DbScanner.Preferences.SpecialCommandExecution;
 using System.Data.OleDb;
-using ZALBEREN.Infrastructure.Common.ProfileUtilities.LoadingMethodValidations.ErrorLoggingProviders;
-using ZALBEREN.Infrastructure.Common.ProfileUtilities.LoadingMethodValidations;
-using ZALBEREN.Infrastructure.Common.ProfileUtilities.LoadingMethodValidations.Policies;
-using ZALBEREN.Infrastructure.Common.ProfileUtilities.LoadingMethodValidations.Results;
-using DbScanner.Articles;
 
 namespace DbScanner
 {

@@ -30,15 +30,7 @@ using ZALBEREN.Infrastructure.Common;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 
 using DBQuery.Common;
-using DBQuery.Common.Base;
-using DBQuery.BusinessLogic.Control.Base;
-using DBQuery.BusinessLogic.Control;
 
-using DbView.Interface;
-using DbLoginLib.Interface;
-using DbLoginLib.Common;
-using DbCapRemote.Interface;
-using DbCapRemote.Common;
 
 namespace DbScanner
 {

@@ -10,26 +10,11 @@ using Infragistics.Win.UltraWinToolbars;
 using System.Windows.Forms;
 using System.Drawing;
 using System.IO;
-using ZALBEREN.Profile;
-using ZALBEREN.Profile.Lookup;
-using ZALBEREN.Profile.Validations;
-using DbAcquire.BusinessEntities;
-using DbAcquire.Helpers;
-using DbCap.BusinessEntities;
-using DbCap.Helpers;
-using DbCapCommon.BusinessEntities;
-using DbCapCommon.Globals;
 using DbImageViewer;
-using DbImageViewer.ImageViewer;
-using DbLogin.Entities;
 using DbScanner.BusinessEntities;
-using DbScanner.Dialogs;
 using DbScanner.Helpers;
-using DbScanner.Lib.BarCode;
-using DBQuery.Helpers;
 using ZALBEREN.Globalization;
 using Thumbnail = System.Drawing.Image;
-using cGlobals = DbCapCommon.Globals.Globals;
 
 namespace DbScanner
 {
@@ -52,7 +37,7 @@ namespace DbScanner
 
             // Editing commands need exactly one selected row and a batch in the Open, Invalid or
             // Reviewed state.
-            bool enableMenu = ((gridMain.Selected.Rows.Count == 1) && (((int)(selectedBatch.State) == (int)(BatchState.Open) ||
+            bool enableMenu = ((gridMain.Selected.Rows.Count == 1) && (((int)(selectedBatch.State) == (int)(BatchState.Unchecked) ||
                (selectedBatch.State == BatchState.Invalid) || (selectedBatch.State == BatchState.Reviewed))));
             MenuItem menu;
 
@@ -214,7 +199,7 @@ namespace DbScanner
         {
             Page selectedPage = m_SelectedObject as Page;
             // A deleted page, or a page in a Checked batch, cannot be edited.
-            bool enableMenu = (selectedPage != null && selectedPage.Status != DbCapCommon.Helpers.PageStatus.Deleted);
+            bool enableMenu = (selectedPage != null && selectedPage.Status != 3);
             if (selectedPage != null && selectedPage.ParentDocument.ParentBatch.State == BatchState.Checked)
             {
                 enableMenu = false;

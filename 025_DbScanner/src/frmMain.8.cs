@@ -10,17 +10,14 @@ using System.Web;
 using System.Windows.Forms;
 using DbAcquire;
 using DbCapAdmin;
-using DbCapAdmin.BusinessEntities;
 using DbCapCommon;
 using DbCapRemote;
 using DbImageViewer;
 using DbLoginLib;
 using DbScanner.Helpers;
-using DbScanner.UI;
 using DBQuery.BusinessEntity;
 using DBQuery.BusinessLogic;
 using DBQuery.Common;
-using Infragistics.LicenseManager;
 using Infragistics.Win;
 using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinEditors;
@@ -608,7 +605,7 @@ namespace DbScanner
                             {
                                 if (!IsDFHidden(dfl, tag.FieldName))
                                 {
-                                    if (doc.DestinationType == DestinationType.DbCapture && doctype.Fields[tag.FieldName].FieldType == DbCapAdmin.Enums.ProfileFieldType.taMultiCode)
+                                    if (doc.DestinationType == DestinationType.DbCapture)
                                     {
                                         pItem = new UltraListViewItem(spc2 + GetFieldDisplayName(tag.FieldName, tag.DisplayName, profileCapture, doctype), new object[] { tag.DefaultValue });
                                     }
@@ -647,7 +644,7 @@ namespace DbScanner
                         {
                             if (!IsDFHidden(dfl, tag.FieldName))
                             {
-                                if (doc.DestinationType == DestinationType.DbCapture && doctype.Fields[tag.FieldName].FieldType == DbCapAdmin.Enums.ProfileFieldType.taMultiCode)
+                                if (doc.DestinationType == DestinationType.DbCapture)
                                 {
                                     pItem = new UltraListViewItem(spc2 + GetFieldDisplayName(tag.FieldName, tag.DisplayName, profileCapture, doctype), new object[] { tag.DefaultValue });
                                 }
@@ -693,7 +690,7 @@ namespace DbScanner
                             {
                                 if (!IsDFHidden(dfl, tag.FieldName))
                                 {
-                                    if (parentDocument.DestinationType == DestinationType.DbCapture && doctype.Fields[tag.FieldName].FieldType == DbCapAdmin.Enums.ProfileFieldType.taMultiCode)
+                                    if (parentDocument.DestinationType == DestinationType.DbCapture)
                                     {
                                         pItem = new UltraListViewItem(spc2 + GetFieldDisplayName(tag.FieldName, tag.DisplayName, profileCapture, doctype), new object[] { tag.DefaultValue });
                                     }

@@ -23,9 +23,6 @@ using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 
 using SyriRia;
 using DBQuery.BusinessEntity;
-using DBQuery.BusinessEntity.Archive;
-using DBQuery.BusinessEntity.Capture;
-using DBQuery.BusinessEntity.BusinessEntityData;
 using DBQuery.Common;
 using DbImageViewer;
 using DbAcquire;
@@ -33,7 +30,6 @@ using DbCapCommon;
 using DbLoginLib;
 using DbScanner.BusinessEntities;
 using DbScanner.Helpers;
-using DbScanner.Helpers.Validation;
 
 namespace DbScanner
 {
@@ -131,7 +127,7 @@ namespace DbScanner
 
 				WaitCursorEnabled(true);
 				DbScannerHelper.m_dblilogon.CurrLanguage = m_runningLanguage;
-				int retValue = DbScannerHelper.m_dblilogon.DbLIManualInterventionLogon("", "", out EnviCount, out Curindex, out xMessage);
+				int retValue = DbScannerHelper.m_dblilogon.DbLIManualInterventionLogon("", "", ref EnviCount, ref Curindex, ref xMessage);
 
 				if (retValue == (int)LogonRetValues.LOGON_ERROR)
 				{
@@ -396,7 +392,7 @@ namespace DbScanner
 				return false;
 			}
 
-			if (m_scanProfile.Destination != DBQuery.Common.ScanDestination.Unknown)
+			if (m_scanProfile.Destination != DestinationType.Indeterminate)
 			{
 				return true;
 			}

@@ -7,7 +7,6 @@ using System.Threading;
 using System.Drawing.Printing;
 using System.Drawing.Imaging;
 
-using ZALBEREN.Printing;
     
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinToolbars;
@@ -15,14 +14,10 @@ using Infragistics.Win.UltraWinToolbars;
 using DBQuery.BusinessEntity;
 
 using DbScanner.BusinessEntities;
-using DbScanner.BusinessLogic;
 using DbScanner.Helpers;
 
-using ZALBEREN.Security;
 using Infragistics.Win;
 
-using DBQuery.ClassUserSetting;
-using AppSecurityObj = DBQuery.Common.AppSecurityObj;
 
 namespace DbScanner
 {

@@ -19,8 +19,6 @@ using DbCapRemote;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 
 using DbImageViewer;
-using DbImageViewer.Printing;
-using DbImageViewer.Rendering;
 using ZALBEREN.ProfileUtilities;
 
 using DbScanner.BusinessEntities;
@@ -112,7 +110,7 @@ namespace DbScanner
                 // With no pages, show-all mode moves on to the next document when more remain;
                 // otherwise the form closes. The return stops the rest, which would read
                 // _scanImage.
-                if (viewImageMode == ViewImageMode.ShowAll &&
+                if (viewImageMode == ViewImageMode.Batch &&
                     (batch.Documents.Count > 1) && (documentIndex < batch.Documents.Count))
                 {
                     GotoNextPage();
@@ -178,7 +176,7 @@ namespace DbScanner
                 if (this.batch.State != BatchState.Validated) tagValidationEnable = true;
                 if ((this.batch.Profile.TagValidation == TagValidationType.Auto || this.batch.Profile.TagValidation == TagValidationType.Both))
                     lookupEnable = true;
-                else if(this.batch.Profile.TagValidation == TagValidationType.Client && this.document.DestinationType == DestinationType.Archive && DbScannerHelper.ArchiveDefExists(DbScannerHelper.m_handleServer, this.document.DestinationName) == true)
+                else if(this.batch.Profile.TagValidation == TagValidationType.Manual && this.document.DestinationType == DestinationType.DbArchive && DbScannerHelper.ArchiveDefExists(DbScannerHelper.m_handleServer, this.document.DestinationName) == true)
                 {
                     lookupEnable = true;
                 }
@@ -188,7 +186,7 @@ namespace DbScanner
             {
                 lookupEnable = true;
             }
-            else if (this.batch.Profile.TagValidation == TagValidationType.Client && this.document.DestinationType == DestinationType.Archive && DbScannerHelper.ArchiveDefExists(DbScannerHelper.m_handleServer, this.document.DestinationName) == true)
+            else if (this.batch.Profile.TagValidation == TagValidationType.Manual && this.document.DestinationType == DestinationType.DbArchive && DbScannerHelper.ArchiveDefExists(DbScannerHelper.m_handleServer, this.document.DestinationName) == true)
             {
                 lookupEnable = true;
             }
@@ -369,7 +367,7 @@ namespace DbScanner
                     // The image is closed before the thumbnail is deleted and the page rescanned.
                     // Only the front file is rescanned.
                     imvFront.CloseImage();
-                    DbScannerHelper.DeleteThumbnail(this.batch.Path + "\\" + _scanImage.FrontFileName);
+                    DeleteThumbnail(this.batch.Path + "\\" + _scanImage.FrontFileName);
                     DbScannerHelper.RescanImage(parentIA, false, page, true, batch.Path + "\\" + _scanImage.FrontFileName, imvFront);
                     break;
                 case "tbiConvertToDocument":
@@ -656,7 +654,7 @@ namespace DbScanner
             bool empty = true;
             Document d = b1.Documents.Find(delegate(Document item) { return item.Name == this.page.ParentDocument.Name; });
             DocumentType doc = null;
-            if (d.DestinationType == DestinationType.Archive)
+            if (d.DestinationType == DestinationType.DbArchive)
             {
                 doc = DbScannerHelper.BuildDocumentTypeField(d.DestinationName);
             }

@@ -22,7 +22,6 @@ using Infragistics.Win.UltraWinSchedule;
 using DBQuery.Common;
 using DBQuery.BusinessEntity;
 using DBQuery.BusinessLogic;
-using DBQuery.BusinessEntity.Exceptions;
 using DbScanner.Helpers;
 using DbScanner.BusinessEntities;
 using DbImageViewer;
@@ -111,7 +110,7 @@ namespace DbScanner
       Batch batch = GetOriginalBatch(document.ParentBatch);
 
       Document doc = batch.Documents.Find(item => item.Name == this.document.Name);
-      if (doc.DestinationType == DestinationTypes.DbQuery)
+      if (doc.DestinationType == DestinationType.DbArchive)
       {
         m_docType = DbScannerHelper.BuildDocumentTypeField(doc.DestinationName);
       }
@@ -146,7 +145,7 @@ namespace DbScanner
           }
           else
           {
-            if (doc.DestinationType == DestinationTypes.DbQuery)
+            if (doc.DestinationType == DestinationType.DbArchive)
             {
               Field field = m_docType.Fields[row.Cells["Name"].Value.ToString()];
 
@@ -268,12 +267,12 @@ namespace DbScanner
         // a minimized window saves nothing.
         if (this.WindowState == FormWindowState.Normal)
         {
-          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Fabrikam Imaging\DbScanner\ViewBatch", "Left", this.Left);
-          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Fabrikam Imaging\DbScanner\ViewBatch", "Top", this.Top);
-          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Fabrikam Imaging\DbScanner\ViewBatch", "Width", this.Width);
-          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Fabrikam Imaging\DbScanner\ViewBatch", "Height", this.Height);
+          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Left", this.Left);
+          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Top", this.Top);
+          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Width", this.Width);
+          SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Height", this.Height);
         }
-        SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Fabrikam Imaging\DbScanner\ViewBatch", "State", (int)this.WindowState);
+        SyriRia.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "State", (int)this.WindowState);
         // Dock layout is kept per user in the temp folder. The old file is removed before it is
         // saved again.
         string DockFile = System.IO.Path.GetTempPath() + DbScannerHelper.m_username + "_PanelSettingsViewBatch";

@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Windows.Forms;
 using SyriRia;
-using SyriRia.Exceptions;
 using DbAcquire;
 using DbCapAdmin;
 using DbCapCommon;
@@ -22,9 +21,6 @@ using System.Threading;
 using System.Drawing.Drawing2D;
 using System.Collections.Generic;
 using ZALBEREN.ProfileUtilities;
-using DbScanner.Presentation;
-using DBQuery.CommonWinForm;
-using V1Login;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 using ZALBEREN.Infrastructure.Common.Exceptions;
 using DBQuery.Common;
@@ -113,7 +109,7 @@ namespace DbScanner
 
         public bool IsValidated { get; set; }
 
-        public ScanMode scanMode { get; set; } = ScanMode.AddNewDocuments;
+        public ScanMode scanMode { get; set; } = ScanMode.AppendToBatch;
 
         public ScanProfiles m_ProfileList { get; set; }
 
@@ -214,11 +210,11 @@ namespace DbScanner
         {
             // Saved bounds come from the registry, with defaults 200, 100, 1178 and 788. The state
             // is stored as an int and cast back to FormWindowState.
-            Left = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\Brightleaf Imaging\DbScanner\ViewBatch", "Left", 200);
-            Top = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\Brightleaf Imaging\DbScanner\ViewBatch", "Top", 100);
-            Width = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\Brightleaf Imaging\DbScanner\ViewBatch", "Width", 1178);
-            Height = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\Brightleaf Imaging\DbScanner\ViewBatch", "Height", 788);
-            var wstate = (FormWindowState)RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\Brightleaf Imaging\DbScanner\ViewBatch", "State", (int)FormWindowState.Normal);
+            Left = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Left", 200);
+            Top = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Top", 100);
+            Width = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Width", 1178);
+            Height = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "Height", 788);
+            var wstate = (FormWindowState)RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbScanner\ViewBatch", "State", (int)FormWindowState.Normal);
             // The window state is applied after the bounds, so a maximized window still keeps the
             // saved normal bounds.
             WindowState = wstate;
@@ -699,7 +695,7 @@ namespace DbScanner
             {
                 MessageBoxEx.ShowInformationMessage(
                     string.Format(MessageFactory.GetString("Unable_Find_Image"),
-                    fileName), ConstantData.ApplicationName);
+                    fileName), Application.ProductName);
                 return;
             }
             try
@@ -738,8 +734,8 @@ namespace DbScanner
                     if (fields[3] != string.Empty)
                         backtop = int.Parse(fields[3]).ToString();
 
-                    ds.FrontFileName = GlobalUtil.GetFileName(fullpage);
-                    ds.BackFileName = GlobalUtil.GetFileName(backpage);
+                    ds.FrontFileName = Path.GetFileName(fullpage);
+                    ds.BackFileName = Path.GetFileName(backpage);
 
                     _pageList.Add(ds);
                 }
@@ -755,7 +751,7 @@ namespace DbScanner
                 {
                     MessageBoxEx.ShowErrorMessage(
                         string.Format(MessageFactory.GetString("Unable_Open"),
-                        fileName), ConstantData.ApplicationName);
+                        fileName), Application.ProductName);
                 }
             }
         }
@@ -779,7 +775,6 @@ namespace DbScanner
                 if (_filePrints.Count > 0)
                 {
                     System.Drawing.Printing.PrintDocument prdPrintDoc = new System.Drawing.Printing.PrintDocument();
-                    Print prints = new Print();
                     IntPtr hdc = System.IntPtr.Zero;
                     PrintDialog dialog = new PrintDialog();
                     dialog.Document = prdPrintDoc;

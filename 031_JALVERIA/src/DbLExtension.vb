@@ -2,7 +2,6 @@ Imports System
 Imports System.Collections.Generic
 Imports System.Text
 Imports Infragistics.Win.UltraWinToolbars
-Imports DbLIF
 Imports DbLoginLib
 
 Imports ZALBEREN.Globalization

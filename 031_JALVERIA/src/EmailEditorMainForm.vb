@@ -15,7 +15,7 @@ Public Class EmailEditorMainForm
     Public Shared doc As New System.Xml.XmlDocument
     Public Shared dbloginsession As New DbLoginLib.Session
     Public Shared loadedTables As Boolean
-    Public Shared email() As EmailLink
+    Public Shared email() As EmailMapping
     Public Shared dirty As Boolean
 
     ''' <summary>

@@ -93,9 +93,16 @@ namespace DbCapCommsConfig
                         }
                     }
                 }
+                try
+                {
                 if (loadFavIcon)
                     ConfigurationManager.AppSettings.Set("ApplicationIcon", Path.Combine(stylePath, "favicon.ico"));
                 ConfigurationManager.AppSettings.Set("BranchLogo", Path.Combine(stylePath, "masterlogo.jpg"));
+                }
+                catch (NotSupportedException)
+                {
+                    // Mono keeps AppSettings read-only: the app.config values stand.
+                }
             }
             return false;
         }

@@ -1,8 +1,7 @@
 namespace DbCapCommsConfig
 {
   using System;
-  using System.Management;
-  using System.ServiceProcess;
+  using ServiceRegistry;
   using System.Diagnostics;
   using System.Windows.Forms;
   using DbCapCommsConfig;
@@ -163,9 +162,11 @@ namespace DbCapCommsConfig
       startinfo.FileName = filename;
       startinfo.Arguments = args;
       startinfo.RedirectStandardOutput = true;
+      startinfo.RedirectStandardInput = true;
       string processOutput = "";
       using (Process p = System.Diagnostics.Process.Start(startinfo))
       {
+        p.StandardInput.Close(); // answers the program's closing "Return to continue"
         p.WaitForExit();
         processOutput = p.StandardOutput.ReadToEnd();
       }
@@ -300,9 +301,11 @@ namespace DbCapCommsConfig
       startinfo.FileName = filename;
       startinfo.Arguments = args;
       startinfo.RedirectStandardOutput = true;
+      startinfo.RedirectStandardInput = true;
       string processOutput = "";
       using (Process p = System.Diagnostics.Process.Start(startinfo))
       {
+        p.StandardInput.Close(); // answers the program's closing "Return to continue"
         p.WaitForExit();
         processOutput = p.StandardOutput.ReadToEnd();
       }

@@ -23,6 +23,9 @@ namespace DbCapCommsConfig
          // Window settings are applied after InitializeComponent so the designer sizes do not
          // overwrite them.
          InitializeComponent();
+         // Mono sizes the top tool strip panel for one row: it holds the menu and the toolbar.
+         toolStripContainer1.TopToolStripPanel.AutoSize = false;
+         toolStripContainer1.TopToolStripPanel.Height = menuStrip1.Height + toolStrip1.Height;
 
          GetWindowSettings();
 
@@ -38,6 +41,8 @@ namespace DbCapCommsConfig
          // Paths below are built by plain concatenation, so the trailing separator must be present
          // whichever source set the directory.
          Globals.AppendTrailingDirSeparators(ref m_servicesdirectory);
+         // The separator appended is '\'; the service programs started from these paths need this system's own.
+         m_servicesdirectory = m_servicesdirectory.Replace('\\', Path.DirectorySeparatorChar);
       }
 
       const string DEFAULT_PROMPT_MSG         = "ready";
@@ -1235,7 +1240,7 @@ namespace DbCapCommsConfig
             QuaneRo.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Version One\DbCapComms\MainForm", "Height", this.Height);
          }
 
-         QuaneRo.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Version One\DbCapComms\MainForm", "State", WindowState);
+         QuaneRo.RegEdit.SaveSetting(@"HKEY_CURRENT_USER\Software\Version One\DbCapComms\MainForm", "State", (int)WindowState);
       }
 
       void GetWindowSettings()

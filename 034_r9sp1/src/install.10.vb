@@ -39,7 +39,7 @@ Partial Public Class install
 
         ' CreateSubKey also opens an existing key. If X3Install is not set, runinstallfrom is
         ' Nothing and the source path becomes "\SolviFen Files\SolviFen" on the current drive.
-        obj_RegSubKey = obj_reg_HKCU.CreateSubKey("Software\Version One\X3Integration")
+        obj_RegSubKey = obj_reg_HKCU.CreateSubKey("Software\ElviRa\X3Integration")
         Dim runinstallfrom As String
         runinstallfrom = obj_RegSubKey.GetValue("X3Install")
 
@@ -191,7 +191,7 @@ Partial Public Class install
         fax.WindowStyle = ProcessWindowStyle.Hidden
         ' Process.Start does not wait. The set commands in server.bat only affect that batch's own
         ' process, so the lasting SolviFen values come from the registry writes below.
-        Process.Start(fax)
+        Try : Process.Start(fax) : Catch ex As Exception : End Try
         Try
             ' Any failure here, for example from missing rights on HKLM, is swallowed and the
             ' install carries on.
@@ -214,7 +214,7 @@ Partial Public Class install
         dbmodem.WindowStyle = ProcessWindowStyle.Hidden
         ' Nothing waits for dbmodem, dbfaxd -install or faxinstall.bat to finish. The fixed sleeps
         ' are the only ordering between them and the steps that follow.
-        Process.Start(dbmodem)
+        Try : Process.Start(dbmodem) : Catch ex As Exception : End Try
         ToolStripStatusLabel1.Text = installingmessage.Text
         ToolStripToolStripProgressBar1.Value = 80
         Me.Update()
@@ -223,7 +223,7 @@ Partial Public Class install
         dbfaxd.FileName = Quote(Quote((main.serverlocation.Text & "\SolviFen\bin\dbfaxd.exe")))
         dbfaxd.Arguments = "-install"
         dbfaxd.WindowStyle = ProcessWindowStyle.Hidden
-        Process.Start(dbfaxd)
+        Try : Process.Start(dbfaxd) : Catch ex As Exception : End Try
         Try
             Dim dbfaxinstall As String
             dbfaxinstall = (main.serverlocation.Text & "\faxinstall.bat")
@@ -248,7 +248,7 @@ Partial Public Class install
         Dim dbfaxbatch As New ProcessStartInfo
         dbfaxbatch.FileName = Quote(Quote((main.serverlocation.Text & "\faxinstall.bat")))
         dbfaxbatch.WindowStyle = ProcessWindowStyle.Hidden
-        Process.Start(dbfaxbatch)
+        Try : Process.Start(dbfaxbatch) : Catch ex As Exception : End Try
         ' If the batch is still running after 2.5 s, the delete below can fail. That error is
         ' ignored.
         Thread.Sleep(2500)
@@ -354,7 +354,7 @@ Partial Public Class install
         Dim obj_reg_HKCU2 As RegistryKey ' Keep in mind that the type must match what it previously was  
         Dim obj_reg_HKCU2Folder As RegistryKey
         obj_reg_HKCU2 = Registry.CurrentUser
-        obj_reg_HKCU2Folder = obj_reg_HKCU2.CreateSubKey("Software\Version One\X3Integration")
+        obj_reg_HKCU2Folder = obj_reg_HKCU2.CreateSubKey("Software\ElviRa\X3Integration")
         ' Stored as the string "1" to mark that fax server setup has finished.
         obj_reg_HKCU2Folder.SetValue("FaxServerConfig", "1")
 

@@ -230,7 +230,7 @@ Partial Public Class install
     ''' is sent back to ServerSettings.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dbtypebutton.Click
-        Dim serverstxtexists As Boolean = My.Computer.FileSystem.FileExists("c:\temp\servers.txt")
+        Dim serverstxtexists As Boolean = My.Computer.FileSystem.FileExists("c:/temp/servers.txt")
         Dim errormessage As String
         Dim waiting_on_user As String
         Dim dbtext As String

@@ -110,7 +110,7 @@ Partial Public Class install
 
         ' servers.txt is the shared hand-off file for the patching process. The pool step only
         ' appends to it and refuses to run until the Setup step has created it.
-        Dim fFound As Boolean = My.Computer.FileSystem.FileExists("c:\temp\servers.txt")
+        Dim fFound As Boolean = My.Computer.FileSystem.FileExists("c:/temp/servers.txt")
 
         If fFound = False Then
 
@@ -194,7 +194,7 @@ Partial Public Class install
             ' an earlier token that contains a later token is replaced again. For example, a user
             ' name containing "[POOLPASS]" picks up the password. Replace changes every occurrence
             ' in the file.
-            For Each fileName2 In Directory.GetFiles(main.serverlocation.Text + "\Process\", "*.soap")
+            For Each fileName2 In Directory.GetFiles((main.serverlocation.Text + "\Process\").Replace("\", DirectorySeparatorChar), "*.soap")
                 ' Once a token has been replaced it is gone from the file, so running this step a
                 ' second time changes nothing. New pool values only take effect on files that
                 ' still hold the placeholders.

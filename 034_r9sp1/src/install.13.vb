@@ -132,7 +132,7 @@ Partial Public Class install
                 ' This runs after all edits so the copy in the Windows folder (for example
                 ' C:\Windows) carries the filled-in values. If the copy fails, that is ignored and
                 ' the install continues.
-                My.Computer.FileSystem.CopyFile(main.serverlocation.Text + "\DbMail\DbMail.ini", envroot + "\DbMail.ini", True)
+                My.Computer.FileSystem.CopyFile(main.serverlocation.Text + "\DbMail\dbmail.ini", envroot + "\DbMail.ini", True)
             Catch ex As Exception
             End Try
             Try

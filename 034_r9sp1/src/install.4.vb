@@ -110,7 +110,7 @@ Partial Public Class install
     Public Function PermissionsAllFilesInFolder(ByVal FolderPath As String) As Boolean
 
         ' Process all files in the directory passed in.
-        Dim fileEntries As String() = Directory.GetFiles(FolderPath)
+        Dim fileEntries As String() = Directory.GetFiles(FolderPath.Replace("\", Path.DirectorySeparatorChar))
         Dim fileName As String
         For Each fileName In fileEntries
             ' Setting Normal clears every other attribute, so a file marked ReadOnly and Archive

@@ -395,7 +395,7 @@ Partial Public Class install
         System.Threading.Thread.Sleep(3000)
         ' Only the top level of Process is scanned, and every file there is rewritten once per
         ' token. There is no Try, so one unreadable file stops the rest of the handler.
-        For Each TokenConfig As String In System.IO.Directory.GetFiles(main.serverlocation.Text & "\" & "Process\", "*.*")
+        For Each TokenConfig As String In System.IO.Directory.GetFiles((main.serverlocation.Text & "\" & "Process\").Replace("\", Path.DirectorySeparatorChar), "*.*")
             System.IO.File.WriteAllText(TokenConfig, System.IO.File.ReadAllText(TokenConfig).Replace("[PROCESSPATH]", main.serverlocation.Text & "\Process"))
             System.IO.File.WriteAllText(TokenConfig, System.IO.File.ReadAllText(TokenConfig).Replace("[V1PATH]", main.serverlocation.Text.Replace("\", "\\")))
             System.IO.File.WriteAllText(TokenConfig, System.IO.File.ReadAllText(TokenConfig).Replace("[APPSERVER]", System.Environment.MachineName))
@@ -404,7 +404,7 @@ Partial Public Class install
             System.IO.File.WriteAllText(TokenConfig, System.IO.File.ReadAllText(TokenConfig).Replace("[WEBSERVERPORT]", x3webserverport.Text))
         Next
         System.Threading.Thread.Sleep(500)
-        For Each BatConfig As String In System.IO.Directory.GetFiles(main.serverlocation.Text & "\" & "Process\", "*.bat")
+        For Each BatConfig As String In System.IO.Directory.GetFiles((main.serverlocation.Text & "\" & "Process\").Replace("\", Path.DirectorySeparatorChar), "*.bat")
             System.IO.File.WriteAllText(BatConfig, System.IO.File.ReadAllText(BatConfig).Replace("\\", "\"))
         Next
         ' Licensed installs skip this whole block. Unlicensed installs are configured as DbPDF
@@ -429,7 +429,7 @@ Partial Public Class install
 
             ' [LOCATION] in the Process .def files is filled before the DBARCHIVE paths are
             ' rewritten below.
-            For Each DbPdfDefConfig0 As String In System.IO.Directory.GetFiles(main.serverlocation.Text & "\" & "Process\", "*.def")
+            For Each DbPdfDefConfig0 As String In System.IO.Directory.GetFiles((main.serverlocation.Text & "\" & "Process\").Replace("\", Path.DirectorySeparatorChar), "*.def")
                 System.IO.File.WriteAllText(DbPdfDefConfig0, System.IO.File.ReadAllText(DbPdfDefConfig0).Replace("[LOCATION]", "dbpdf"))
             Next
 
@@ -476,7 +476,7 @@ Partial Public Class install
             End Try
 
             Try
-                For Each DbPdfDefConfig3 As String In System.IO.Directory.GetFiles(main.serverlocation.Text & "\" & "Process\", "*.def")
+                For Each DbPdfDefConfig3 As String In System.IO.Directory.GetFiles((main.serverlocation.Text & "\" & "Process\").Replace("\", Path.DirectorySeparatorChar), "*.def")
                     ' In VB the literal "\\DBARCHIVE" really holds two backslashes. It matches the
                     ' doubled form written for [V1PATH], so D:\\EDM\\DBARCHIVE becomes
                     ' D:\\EDM\\dbpdf.
@@ -491,7 +491,7 @@ Partial Public Class install
             End Try
 
             Try
-                For Each DbPdfDefConfig As String In System.IO.Directory.GetFiles(main.serverlocation.Text & "\" & "dbpdf\", "*.def")
+                For Each DbPdfDefConfig As String In System.IO.Directory.GetFiles((main.serverlocation.Text & "\" & "dbpdf\").Replace("\", Path.DirectorySeparatorChar), "*.def")
                     ' Same doubled-backslash form as used for the Process files.
                     System.IO.File.WriteAllText(DbPdfDefConfig, System.IO.File.ReadAllText(DbPdfDefConfig).Replace("[V1PATH]", main.serverlocation.Text.Replace("\", "\\")))
                     System.IO.File.WriteAllText(DbPdfDefConfig, System.IO.File.ReadAllText(DbPdfDefConfig).Replace("[APPSERVER]", System.Environment.MachineName))

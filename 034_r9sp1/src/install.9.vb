@@ -147,7 +147,7 @@ Partial Public Class install
 
             'Check existing x3key
 
-            x3key = x3keys.CreateSubKey("Software\Version One\X3Integration")
+            x3key = x3keys.CreateSubKey("Software\ElviRa\X3Integration")
             ' X3Install is the source root for every MSI and copied folder below. CreateSubKey
             ' opens the key or creates it empty, so on a first run this lookup returns no value
             ' rather than throwing an exception.
@@ -163,17 +163,17 @@ Partial Public Class install
                 ' Writing under HKLM needs administrator rights; without them the Catch skips the
                 ' whole block.
                 dirkey = Registry.LocalMachine
-                x3key = dirkey.CreateSubKey("SOFTWARE\Version One\DbLogin")
+                x3key = dirkey.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
                 x3key.SetValue("ServerName", appsserver.Text)
                 dirkey = Registry.LocalMachine
-                x3key = dirkey.CreateSubKey("SOFTWARE\Version One\DbLogin")
+                x3key = dirkey.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
                 ' Ports are written as strings, so they are stored as REG_SZ, not as numbers.
                 x3key.SetValue("ServerPort", "32000")
                 dirkey = Registry.LocalMachine
-                x3key = dirkey.CreateSubKey("SOFTWARE\Wow6432Node\Version One\DbLogin")
+                x3key = dirkey.CreateSubKey("SOFTWARE\Wow6432Node\ElviRa\DbLogin")
                 x3key.SetValue("ServerName", appsserver.Text)
                 dirkey = Registry.LocalMachine
-                x3key = dirkey.CreateSubKey("SOFTWARE\Wow6432Node\Version One\DbLogin")
+                x3key = dirkey.CreateSubKey("SOFTWARE\Wow6432Node\ElviRa\DbLogin")
                 x3key.SetValue("ServerPort", "32000")
 
             Catch ex As Exception
@@ -186,10 +186,10 @@ Partial Public Class install
                 ' The console gets the same server name in the current user's hive, with its own
                 ' port.
                 dirkey = Registry.CurrentUser
-                x3key = dirkey.CreateSubKey("Software\Version One\DbConsole\Server")
+                x3key = dirkey.CreateSubKey("Software\ElviRa\DbConsole\Server")
                 x3key.SetValue("name", appsserver.Text)
                 dirkey = Registry.CurrentUser
-                x3key = dirkey.CreateSubKey("Software\Version One\DbConsole\Server")
+                x3key = dirkey.CreateSubKey("Software\ElviRa\DbConsole\Server")
                 x3key.SetValue("port", "31417")
 
 
@@ -213,7 +213,7 @@ Partial Public Class install
                     If filedocfolder = True Then
 
                         x3keys = Registry.CurrentUser
-                        x3key = x3keys.CreateSubKey("SOFTWARE\Version One\X3Integration")
+                        x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\X3Integration")
                         ' DocumentationInstalled acts as a once-only flag. "1" skips the step. A
                         ' missing value reads back through the docinstalled label as empty text
                         ' and triggers the install. Any other value does neither.
@@ -233,7 +233,7 @@ Partial Public Class install
 
                                 ' Wait is True, so the handler blocks until msiexec exits; /qn
                                 ' runs it without any UI. Its exit code is not read.
-                                Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Documentation\V1Documentation.msi") & " /qn" _
+                                Shell("msiexec /i " & Quote(dirx3install & "\Documentation\V1Documentation.msi") & " /qn" _
                                     , AppWinStyle.MinimizedFocus, True)
 
                             Catch ex As Exception
@@ -248,7 +248,7 @@ Partial Public Class install
                                 ' copy succeeds, so a failed copy leaves it unset and the next run
                                 ' repeats both the MSI and the copy.
                                 My.Computer.FileSystem.CopyDirectory(dirx3install & "\Documentation", dirdocpath, True)
-                                x3key = x3keys.CreateSubKey("SOFTWARE\Version One\X3Integration")
+                                x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\X3Integration")
                                 x3key.SetValue("DocumentationInstalled", "1")
                                 ToolStripStatusLabel1.Text = installingmessage.Text
                                 ' This is the only place the bar shows 10, so that step is skipped
@@ -271,7 +271,7 @@ Partial Public Class install
 
                 ' The viewer is installed on every run, whatever is ticked in TreeView1. Its log
                 ' line is written only if Shell itself did not throw.
-                Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\DbArchive\DbWebQ\htdocs\DbWebQViewer.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbWebQViewer") & " /qn", AppWinStyle.MinimizedFocus, True)
+                Shell("msiexec /i " & Quote(dirx3install & "\DbArchive\DbWebQ\htdocs\DbWebQViewer.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbWebQViewer") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                 'Add To Log
 
@@ -321,16 +321,16 @@ Partial Public Class install
                             ' the current user's hive. The machine-wide port was already written
                             ' above.
                             dirkey = Registry.LocalMachine
-                            x3key = dirkey.CreateSubKey("SOFTWARE\Version One\DbLogin")
+                            x3key = dirkey.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
                             x3key.SetValue("ServerName", appsserver.Text)
                             dirkey = Registry.CurrentUser
-                            x3key = dirkey.CreateSubKey("SOFTWARE\Version One\DbLogin")
+                            x3key = dirkey.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
                             x3key.SetValue("ServerPort", "32000")
 
                         Catch ex As Exception
                         End Try
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\DbLoginAdminConsole.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbLogin Admin Console") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(dirx3install & "\Clients\DbLoginAdminConsole.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbLogin Admin Console") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         'Copy plugins
 
@@ -426,7 +426,7 @@ Partial Public Class install
 
                         End Try
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\BLOBTypeManager.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\Blob Type Manager") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(dirx3install & "\Clients\BLOBTypeManager.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\Blob Type Manager") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         'Remove BLOB Type Manager from desktop if Desktop icons not selected
 
@@ -489,7 +489,7 @@ Partial Public Class install
                         'Create Registry Key for DbDeposit  to set server and port
 
                         x3keys = Registry.CurrentUser
-                        x3key = x3keys.CreateSubKey("Software\Version One\DbDeposit\Settings")
+                        x3key = x3keys.CreateSubKey("Software\ElviRa\DbDeposit\Settings")
                         x3key.SetValue("servername", appsserver.Text)
 
                         x3keys = Registry.CurrentUser
@@ -500,7 +500,7 @@ Partial Public Class install
                         x3key.SetValue("serverport", "31417")
 
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\DbDepositClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbDeposit Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(dirx3install & "\Clients\DbDepositClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbDeposit Client") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         'Remove Dbdepositclient from desktop if Desktop icons not selected
 
@@ -610,12 +610,12 @@ Partial Public Class install
                                     ' These paths must match the folders created just above, since
                                     ' these values tell the scanner client where its batch folders
                                     ' are.
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchiveServer", appsserver.Text)
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchivePort", "31417")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchScanningFolder", "C:\ProgramData\DbScanner\Batches")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchDeletedFolder", "C:\ProgramData\DbScanner\Deleted")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportToDbArchiveFolder", "C:\ProgramData\DbScanner\Export")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportedToDbArchiveFolder", "C:\ProgramData\DbScanner\Exported")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchiveServer", appsserver.Text)
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchivePort", "31417")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchScanningFolder", "C:\ProgramData\DbScanner\Batches")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchDeletedFolder", "C:\ProgramData\DbScanner\Deleted")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportToDbArchiveFolder", "C:\ProgramData\DbScanner\Export")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", "C:\ProgramData\DbScanner\Exported")
 
                                 Catch ex As Exception
 
@@ -642,12 +642,12 @@ Partial Public Class install
                                 ' These are the same settings as in the ProgramData branch,
                                 ' pointing at the folders under the client location.
                                 Try
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchiveServer", appsserver.Text)
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchivePort", "31417")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchScanningFolder", main.clientlocation.Text + "\DbScanner\Batches")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchDeletedFolder", main.clientlocation.Text + "\DbScanner\Deleted")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Export")
-                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportedToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Exported")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchiveServer", appsserver.Text)
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchivePort", "31417")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchScanningFolder", main.clientlocation.Text + "\DbScanner\Batches")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchDeletedFolder", main.clientlocation.Text + "\DbScanner\Deleted")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Export")
+                                    My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                                 Catch ex As Exception
 
@@ -699,7 +699,7 @@ Partial Public Class install
                                 ToolStripToolStripProgressBar1.Value = 35
                                 Update()
 
-                                Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\DbScannerSetup.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbScanner") & " /qn", AppWinStyle.MinimizedFocus, True)
+                                Shell("msiexec /i " & Quote(dirx3install & "\Clients\DbScannerSetup.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbScanner") & " /qn", AppWinStyle.MinimizedFocus, True)
                                 'Turn off Black Ice 1D Drivers
 
                                 Try
@@ -707,10 +707,10 @@ Partial Public Class install
                                     ' The value is written to both registry views after the MSI
                                     ' has run, so it replaces any value the package may have set.
                                     x3keys = Registry.LocalMachine
-                                    x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbAcquire\Settings")
+                                    x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbAcquire\Settings")
                                     x3key.SetValue("BlackIce1D", "1")
                                     x3keys = Registry.LocalMachine
-                                    x3key = x3keys.CreateSubKey("SOFTWARE\Wow6432Node\Version One\DbAcquire\Settings")
+                                    x3key = x3keys.CreateSubKey("SOFTWARE\Wow6432Node\ElviRa\DbAcquire\Settings")
                                     x3key.SetValue("BlackIce1D", "1")
 
                                 Catch ex As Exception
@@ -763,12 +763,12 @@ Partial Public Class install
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchiveServer", appsserver.Text)
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchivePort", "31417")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchScanningFolder", "C:\ProgramData\DbScanner\Batches")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchDeletedFolder", "C:\ProgramData\DbScanner\Deleted")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportToDbArchiveFolder", "C:\ProgramData\DbScanner\Export")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportedToDbArchiveFolder", "C:\ProgramData\DbScanner\Exported")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchiveServer", appsserver.Text)
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchivePort", "31417")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchScanningFolder", "C:\ProgramData\DbScanner\Batches")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchDeletedFolder", "C:\ProgramData\DbScanner\Deleted")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportToDbArchiveFolder", "C:\ProgramData\DbScanner\Export")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", "C:\ProgramData\DbScanner\Exported")
 
                                     Catch ex As Exception
 
@@ -793,12 +793,12 @@ Partial Public Class install
                                     Catch ex As Exception
                                     End Try
                                     Try
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchiveServer", appsserver.Text)
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbArchivePort", "31417")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchScanningFolder", main.clientlocation.Text + "\DbScanner\Batches")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchDeletedFolder", main.clientlocation.Text + "\DbScanner\Deleted")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Export")
-                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportedToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Exported")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchiveServer", appsserver.Text)
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbArchivePort", "31417")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchScanningFolder", main.clientlocation.Text + "\DbScanner\Batches")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchDeletedFolder", main.clientlocation.Text + "\DbScanner\Deleted")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Export")
+                                        My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                                     Catch ex As Exception
 
@@ -861,7 +861,7 @@ Partial Public Class install
                         x3keys = Registry.CurrentUser
                         x3key = x3keys.CreateSubKey("Software\VB and VBA Program Settings\dbclient\Default Server")
                         x3key.SetValue("Port", "31415")
-                        Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\SolviFenClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\SolviFen Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(dirx3install & "\Clients\SolviFenClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\SolviFen Client") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         'Remove SolviFenClient from desktop if Desktop icons not selected
 
@@ -964,13 +964,13 @@ Partial Public Class install
                         'Create Registry Key for DbMail to set server and port
 
                         x3keys = Registry.CurrentUser
-                        x3key = x3keys.CreateSubKey("Software\Version One\DbMailAdmin\Settings")
+                        x3key = x3keys.CreateSubKey("Software\ElviRa\DbMailAdmin\Settings")
                         ' The ini path is fixed to c:\windows, and the log path is built from the
                         ' server location, not the client location.
                         x3key.SetValue("INI File Name", "c:\windows\dbmail.ini")
 
                         x3keys = Registry.CurrentUser
-                        x3key = x3keys.CreateSubKey("Software\Version One\DbMailAdmin\Settings")
+                        x3key = x3keys.CreateSubKey("Software\ElviRa\DbMailAdmin\Settings")
                         x3key.SetValue("Log File Name", main.serverlocation.Text + "\DbMail\dbmail.log")
 
                         ' "Windows" writes DbMail Location as 1 and "UNIX" as 2, both as Integers,
@@ -979,27 +979,27 @@ Partial Public Class install
                         If mailsystemcb.Text = "Windows" Then
 
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbMailAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbMailAdmin\Settings")
                             x3key.SetValue("Win32 Server", appsserver.Text)
                             Dim DBMailsystem As Integer = CInt(1)
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbMailAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbMailAdmin\Settings")
                             x3key.SetValue("DbMail Location", DBMailsystem)
 
                         ElseIf mailsystemcb.Text = "UNIX" Then
 
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbMailAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbMailAdmin\Settings")
                             x3key.SetValue("Unix Server", appsserver.Text)
                             Dim DBMailsystem As Integer = CInt(2)
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbMailAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbMailAdmin\Settings")
                             x3key.SetValue("DbMail Location", DBMailsystem)
 
                         End If
 
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\DbMailAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbMail Admin Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(dirx3install & "\Clients\DbMailAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbMail Admin Client") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         'Remove DbMailAdmin from desktop if Desktop icons not selected
 
@@ -1061,10 +1061,10 @@ Partial Public Class install
                             ' These values share the DbScanner key with the scanner step. The
                             ' export folders always point at the client location, even when the
                             ' scanner step chose C:\ProgramData.
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbCaptureServer", appsserver.Text)
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbCapturePort", "31450")
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Export")
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportedToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Exported")
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbCaptureServer", appsserver.Text)
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbCapturePort", "31450")
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Export")
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                         Catch ex As Exception
                         End Try
@@ -1072,26 +1072,26 @@ Partial Public Class install
 
                         Try
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCaptureAdmin\Settings")
                             ' The same server, port and profile go to both the admin and the
                             ' capture client keys, in the current user's hive here and in the
                             ' machine hive below.
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("serverport", "31450")
 
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("profile", "DbCapture")
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             x3key.SetValue("serverport", "31450")
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             x3key.SetValue("profile", "DbCapture")
 
 
@@ -1102,10 +1102,10 @@ Partial Public Class install
                             ' The HKLM writes have their own Try, so an access failure here does
                             ' not stop the current-user settings above or the install below.
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
@@ -1114,10 +1114,10 @@ Partial Public Class install
                         Try
 
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCapture\Settings")
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCapture\Settings")
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
@@ -1130,7 +1130,7 @@ Partial Public Class install
                         ToolStripToolStripProgressBar1.Value = 80
                         Update()
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\DbCapture\DbCapAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbCapture Admin") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(dirx3install & "\Clients\DbCapture\DbCapAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbCapture Admin") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         'Remove DbCaptureAdmin from desktop if Desktop icons not selected
 
@@ -1188,10 +1188,10 @@ Partial Public Class install
                             ' This block writes the same settings as the admin block above, plus
                             ' display preferences for the capture client; when both run, the same
                             ' values are written twice.
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbCaptureServer", appsserver.Text)
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "DbCapturePort", "31450")
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Export")
-                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\Version One\DbScanner", "BatchExportedToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Exported")
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbCaptureServer", appsserver.Text)
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "DbCapturePort", "31450")
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Export")
+                            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                         Catch ex As Exception
                         End Try
@@ -1199,32 +1199,32 @@ Partial Public Class install
 
                         Try
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("serverport", "31450")
 
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("profile", "DbCapture")
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             x3key.SetValue("serverport", "31450")
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             x3key.SetValue("profile", "DbCapture")
 
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             ' FitPage and SelectionMode "1" are written on every install,
                             ' replacing what the user had set.
                             x3key.SetValue("ImageDisplayMode", "FitPage")
                             x3keys = Registry.CurrentUser
-                            x3key = x3keys.CreateSubKey("Software\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("Software\ElviRa\DbCapture\Settings")
                             x3key.SetValue("SelectionMode", "1")
 
 
@@ -1234,10 +1234,10 @@ Partial Public Class install
                         Try
 
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCaptureAdmin\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCaptureAdmin\Settings")
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
@@ -1245,10 +1245,10 @@ Partial Public Class install
 
                         Try
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCapture\Settings")
                             x3key.SetValue("servername", appsserver.Text)
                             x3keys = Registry.LocalMachine
-                            x3key = x3keys.CreateSubKey("SOFTWARE\Version One\DbCapture\Settings")
+                            x3key = x3keys.CreateSubKey("SOFTWARE\ElviRa\DbCapture\Settings")
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
@@ -1258,7 +1258,7 @@ Partial Public Class install
                         ToolStripToolStripProgressBar1.Value = 95
                         Update()
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(dirx3install & "\Clients\DbCapture\DbCapture.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbCapture Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(dirx3install & "\Clients\DbCapture\DbCapture.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbCapture Client") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         'Remove DbCapture Client from desktop if Desktop icons not selected
 

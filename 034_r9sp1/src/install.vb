@@ -33,14 +33,20 @@ Partial Public Class install
     ''' needed instead, and it returns 0 on failure. If 8.3 names are turned off on the volume, the
     ''' result can be the same as the long path.
     ''' </summary>
-    Declare Function GetShortPathName Lib "kernel32" Alias "GetShortPathNameA" (ByVal lpszLongPath As String, ByVal lpszShortPath As String, ByVal cchBuffer As Int32) As Int32
+    Shared Function GetShortPathName(ByVal lpszLongPath As String, ByRef lpszShortPath As String, ByVal cchBuffer As Int32) As Int32
+        Dim buffer As New System.Text.StringBuilder(cchBuffer)
+        GetShortPathName = Win32.TempFiles.GetShortPathName(lpszLongPath, buffer, cchBuffer)
+        lpszShortPath = buffer.ToString()
+    End Function
     ''' <summary>
     ''' SQLConfigDataSource returns nonzero on success and zero on failure. Passing 0 as hwndParent
     ''' suppresses the driver's setup dialog, so every attribute must already be in lpszAttributes.
     ''' That string holds key=value pairs, each ending in a null character, with an extra null at
     ''' the very end.
     ''' </summary>
-    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Int32, ByVal ByValfRequest As Int32, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Int32
+    Private Shared Function SQLConfigDataSource(ByVal hwndParent As Int32, ByVal ByValfRequest As Int32, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Int32
+        Return Win32.Odbccp32.SQLConfigDataSource(hwndParent, ByValfRequest, lpszDriver, lpszAttributes)
+    End Function
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

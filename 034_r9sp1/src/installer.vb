@@ -131,7 +131,7 @@ Partial Public Class install
                     Me.Update()
                     Thread.Sleep(1000)
                     Try
-                        Shell("c:\windows\system32\msiexec /i " & Quote(ay76string & "\DbCapture\DbCapBackground.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapBackground") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(ay76string & "\DbCapture\DbCapBackground.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapBackground") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Me.ToolStripToolStripProgressBar1.Value = 30
                     Catch ex As Exception
                     End Try
@@ -197,7 +197,7 @@ Partial Public Class install
                     Me.ToolStripToolStripProgressBar1.Value = 60
                     Me.Update()
                     Try
-                        Shell("c:\windows\system32\msiexec /i " & Quote(ay76string & "\DbCapture\DbCapComms.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Communications Server") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(ay76string & "\DbCapture\DbCapComms.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Communications Server") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Dim fileName As String = Quote(Quote(main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"))
                         Dim args As String = "-install 31450 " & Quote("DbCapture: Communication Service")
                         Dim psi As New ProcessStartInfo()
@@ -209,7 +209,7 @@ Partial Public Class install
 
                     End Try
                     Try
-                        Shell("c:\windows\system32\msiexec /i " & Quote(ay76string & "\DbCapture\DbCapUtil.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Util") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(ay76string & "\DbCapture\DbCapUtil.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Util") & " /qn", AppWinStyle.MinimizedFocus, True)
                     Catch ex As Exception
 
                     End Try

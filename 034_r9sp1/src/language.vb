@@ -106,7 +106,7 @@ Public Class language
         Dim root As RegistryKey = Registry.CurrentUser
         ' CreateSubKey creates the key on first run. An absent "language" value then yields
         ' Nothing, which leaves the hidden box empty.
-        Dim subkey As RegistryKey = root.CreateSubKey("Software\Version One\X3Integration")
+        Dim subkey As RegistryKey = root.CreateSubKey("Software\ElviRa\X3Integration")
         Dim subkey_value As String = subkey.GetValue("language")
         havewelang.Text = subkey_value
 
@@ -115,7 +115,7 @@ Public Class language
         ' of the five still locks the list, with nothing selected.
         If havewelang.Text.Trim.Length > 0 Then
             root = Registry.CurrentUser
-            subkey = root.CreateSubKey("Software\Version One\X3Integration")
+            subkey = root.CreateSubKey("Software\ElviRa\X3Integration")
             subkey_value = subkey.GetValue("language")
             havewelang.Text = subkey_value
 
@@ -235,12 +235,12 @@ Public Class language
                     ' executable's folder.
                     Dim formpath As String = System.Environment.CurrentDirectory
                     Dim root As RegistryKey = Registry.CurrentUser
-                    Dim subkey As RegistryKey = root.CreateSubKey("Software\Version One\X3Integration")
+                    Dim subkey As RegistryKey = root.CreateSubKey("Software\ElviRa\X3Integration")
                     subkey.SetValue("X3Install", formpath)
 
                     Dim langued As String = CStr(languagecb.Text)
                     root = Registry.CurrentUser
-                    subkey = root.CreateSubKey("Software\Version One\X3Integration")
+                    subkey = root.CreateSubKey("Software\ElviRa\X3Integration")
                     subkey.SetValue("language", langued)
 
                 Catch ex As Exception
@@ -260,12 +260,12 @@ Public Class language
             Try
                 Dim formpath As String = System.Environment.CurrentDirectory
                 Dim root As RegistryKey = Registry.CurrentUser
-                Dim subkey As RegistryKey = root.CreateSubKey("Software\Version One\X3Integration")
+                Dim subkey As RegistryKey = root.CreateSubKey("Software\ElviRa\X3Integration")
                 subkey.SetValue("X3Install", formpath)
 
                 Dim langued As String = CStr(languagecb.Text)
                 root = Registry.CurrentUser
-                subkey = root.CreateSubKey("Software\Version One\X3Integration")
+                subkey = root.CreateSubKey("Software\ElviRa\X3Integration")
                 subkey.SetValue("language", langued)
 
 

@@ -247,10 +247,10 @@ Public Class mail_advanced
         ToolStripStatusLabel1.Text = statuslabeltext
 
         Try
-            Dim copyfrom As String = main.serverlocation.Text & "\dbpdf\dbpdf.def"
+            Dim copyfrom As String = main.serverlocation.Text & "\dbpdf\DBPDF.def"
             ' The attributes are reset to Normal so WriteAllText can overwrite the file if it is
             ' read-only.
-            System.IO.File.SetAttributes(main.serverlocation.Text & "\dbpdf\dbpdf.def", FileAttribute.Normal)
+            System.IO.File.SetAttributes(main.serverlocation.Text & "\dbpdf\DBPDF.def", FileAttribute.Normal)
             ' This removes the leading ";" from every ";PRINT_LINE" in dbpdf.def, turning those
             ' lines on.
             System.IO.File.WriteAllText(copyfrom, System.IO.File.ReadAllText(copyfrom).Replace(";PRINT_LINE", "PRINT_LINE"))
@@ -262,8 +262,8 @@ Public Class mail_advanced
         Thread.Sleep(1000)
 
         Try
-            Dim copyto2 As String = main.serverlocation.Text & "\dbpdf\dbpdf.def"
-            System.IO.File.SetAttributes(main.serverlocation.Text & "\dbpdf\dbpdf.def", FileAttribute.Normal)
+            Dim copyto2 As String = main.serverlocation.Text & "\dbpdf\DBPDF.def"
+            System.IO.File.SetAttributes(main.serverlocation.Text & "\dbpdf\DBPDF.def", FileAttribute.Normal)
             ' The [LOGOLOCATION] token is replaced by the address as typed. Once replaced, the
             ' token is gone, so only the first apply ever sets the logo. This method leaves the
             ' logo group and Apply disabled, so the address cannot be changed again while the form

@@ -225,8 +225,8 @@ Public Class main
             AboutToolStripMenuItem.Text = "Sobre"
         End If
 
-        'Checking and knowning in which drive C the free available space is
-        Dim fSpace As Long = (My.Computer.FileSystem.GetDriveInfo("c:\").TotalFreeSpace) / (1000000000)
+        'Checking the free space available on the system drive (the one holding the user profile)
+        Dim fSpace As Long = (My.Computer.FileSystem.GetDriveInfo(Path.GetPathRoot(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile))).TotalFreeSpace) / (1000000000)
         ' TotalFreeSpace is in bytes and is divided by 10^9, so the figure is decimal gigabytes.
         ' Assigning the Double to a Long rounds to nearest, halves to even. For example,
         ' 123,456,789,012 bytes gives 123 GB and 2,500,000,000 bytes gives 2 GB. This first figure
@@ -301,7 +301,7 @@ Public Class main
 
         'Read the OS install path
         Dim reginstallpath As RegistryKey = Registry.CurrentUser
-        Dim regosintall2 As RegistryKey = reginstallpath.CreateSubKey("Software\Version One\X3Integration")
+        Dim regosintall2 As RegistryKey = reginstallpath.CreateSubKey("Software\ElviRa\X3Integration")
         installpath = CStr(regosintall2.GetValue("X3Install"))
 
 
@@ -313,14 +313,14 @@ Public Class main
             ' Registry key names are case-insensitive, so this is the same key as the
             ' "Software\..." spelling used elsewhere. CreateSubKey opens it, or creates it if
             ' absent.
-            Dim regserver2 As RegistryKey = regserverpath.CreateSubKey("SOFTWARE\Version One\X3Integration")
+            Dim regserver2 As RegistryKey = regserverpath.CreateSubKey("SOFTWARE\ElviRa\X3Integration")
             ' The paths are saved before any next step opens, so they persist even if that step is
             ' cancelled. Write errors are ignored.
             regserver2.SetValue("ClientPath", clientlocation.Text)
 
             'server location
             regserverpath = Registry.CurrentUser
-            regserver2 = regserverpath.CreateSubKey("SOFTWARE\Version One\X3Integration")
+            regserver2 = regserverpath.CreateSubKey("SOFTWARE\ElviRa\X3Integration")
             regserver2.SetValue("ServerPath", serverlocation.Text)
 
 
@@ -455,10 +455,9 @@ Public Class main
 
             'Updating free space available value based on the new server location
             Dim spacemgt As String
-            ' Takes the drive root, for example "D:\Apps\X" gives "D:\". This assumes a
-            ' drive-letter path of at least three characters; anything else makes GetDriveInfo or
-            ' Substring throw here.
-            spacemgt = serverlocation.Text.Substring(0, 3)
+            ' Takes the drive root, for example "D:\Apps\X" gives "D:\" ("/" where paths have no
+            ' drive letter).
+            spacemgt = Path.GetPathRoot(serverlocation.Text)
             Dim fSpace As Long = (My.Computer.FileSystem.GetDriveInfo(spacemgt).TotalFreeSpace) / (1000000000)
             Label8.Text = fSpace & " GB"
             Me.Update()
@@ -516,13 +515,13 @@ Public Class main
         Try
             'server location
             Dim regserverpath As RegistryKey = Registry.CurrentUser
-            Dim regserver2 As RegistryKey = regserverpath.CreateSubKey("SOFTWARE\Version One\X3Integration")
+            Dim regserver2 As RegistryKey = regserverpath.CreateSubKey("SOFTWARE\ElviRa\X3Integration")
             ' A missing value gives Nothing through CStr and leaves the box empty, so the defaults
             ' below apply. Setting the text fires TextChanged, which updates the Next button.
             serverlocation.Text = CStr(regserver2.GetValue("ServerPath"))
             'client location
             regserverpath = Registry.CurrentUser
-            regserver2 = regserverpath.CreateSubKey("SOFTWARE\Version One\X3Integration")
+            regserver2 = regserverpath.CreateSubKey("SOFTWARE\ElviRa\X3Integration")
             clientlocation.Text = CStr(regserver2.GetValue("ClientPath"))
 
         Catch ex As Exception
@@ -558,7 +557,7 @@ Public Class main
             Dim initcheckreg2 As RegistryKey = Nothing
 
             initcheckreg = Registry.CurrentUser
-            initcheckreg2 = initcheckreg.CreateSubKey("SOFTWARE\Version One\X3Integration")
+            initcheckreg2 = initcheckreg.CreateSubKey("SOFTWARE\ElviRa\X3Integration")
             ' Any non-empty OutputServerConfig locks the location fields below, but only the exact
             ' value "1" sends Next down the update branch. Any other value takes the new-install
             ' branch with the locked paths.
@@ -609,7 +608,7 @@ Public Class main
         Try
             Dim installpath As String
             Dim reginstallpath As RegistryKey = Registry.CurrentUser
-            Dim regosintall2 As RegistryKey = reginstallpath.CreateSubKey("Software\Version One\X3Integration")
+            Dim regosintall2 As RegistryKey = reginstallpath.CreateSubKey("Software\ElviRa\X3Integration")
             installpath = CStr(regosintall2.GetValue("X3Install"))
 
             ' A missing X3Install value turns this into a bare "\Documentation" path. Start

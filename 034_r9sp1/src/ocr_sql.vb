@@ -612,21 +612,21 @@ Public Class ocr_sql
                     Dim regSubKey As RegistryKey
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     ' With SQL login, the user name and password are stored inside the connection
                     ' strings themselves.
                     regSubKey.SetValue(".NETConnectionRoot", "Server=" & sql_instance_name.Text & ";User ID=" & sql_sql_user.Text & ";Password=" & sql_sql_pass.Text & "")
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     regSubKey.SetValue(".NETConnectionToDatabase", "Server=" & sql_instance_name.Text & ";Database=" & ocr_sql_database.Text & ";User ID=" & sql_sql_user.Text & ";Password=" & sql_sql_pass.Text & "")
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     regSubKey.SetValue("COMConnectionToDatabase", "Provider=SQLOLEDB;Data Source=" & sql_instance_name.Text & ";Database=" & ocr_sql_database.Text & ";User ID=" & sql_sql_user.Text & ";Password=" & sql_sql_pass.Text & "")
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     regSubKey.SetValue("DatabaseName", ocr_sql_database.Text)
 
                 ElseIf sql_auth_type.SelectedIndex = 0 Then
@@ -635,22 +635,22 @@ Public Class ocr_sql
                     Dim regSubKey As RegistryKey
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     ' Integrated Security makes whichever process later uses these strings connect
                     ' as its own Windows account. That is not the account that created the
                     ' database here, so it needs its own access to the new database.
                     regSubKey.SetValue(".NETConnectionRoot", "Server=" & sql_instance_name.Text & ";Integrated Security=SSPI")
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     regSubKey.SetValue(".NETConnectionToDatabase", "Server=" & sql_instance_name.Text & ";Database=" & ocr_sql_database.Text & ";Integrated Security=SSPI")
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     regSubKey.SetValue("COMConnectionToDatabase", "Provider=SQLOLEDB;Data Source=" & sql_instance_name.Text & ";Database=" & ocr_sql_database.Text & ";Integrated Security=SSPI")
 
                     regkey = Registry.LocalMachine
-                    regSubKey = regkey.CreateSubKey("SOFTWARE\Version One\DbCapture Server\Database")
+                    regSubKey = regkey.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Database")
                     regSubKey.SetValue("DatabaseName", ocr_sql_database.Text)
 
                 End If

@@ -60,7 +60,7 @@ Public Class updatelicences
                 ' CreateSubKey opens the key under HKEY_CURRENT_USER, or creates it if absent. If
                 ' ServerPath is not set, GetValue returns Nothing and CStr turns that into an
                 ' empty string.
-                currentkey = currentuser.CreateSubKey("Software\Version One\X3Integration")
+                currentkey = currentuser.CreateSubKey("Software\ElviRa\X3Integration")
                 Dim convertvalue1 As String
                 convertvalue1 = CStr(currentkey.GetValue("ServerPath"))
 

@@ -175,7 +175,7 @@ Public Class updatemode
         Call INSTALLBUTTONFOLDERSETTINGS()
 
         'MAIN SETTINGS
-        Const actualinstall As String = "Software\Version One\X3Integration"
+        Const actualinstall As String = "Software\ElviRa\X3Integration"
         Const actualinstall2 As String = "R10COREINSTALLED"
 
         ' The whole update runs on the UI thread. The Me.Update() calls are what repaint the
@@ -273,7 +273,7 @@ Public Class updatemode
                 Me.Update()
                 ' GET REGISTRY SETTINGS
                 Dim r1 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
-                Dim r2 As Microsoft.Win32.RegistryKey = r1.CreateSubKey("Software\Version One\X3Integration")
+                Dim r2 As Microsoft.Win32.RegistryKey = r1.CreateSubKey("Software\ElviRa\X3Integration")
                 ' Every server and client path below is built from these two values. An empty
                 ' ServerPath turns "\logs\…" into a path from the root of the current drive.
                 main.serverlocation.Text = CType(r2.GetValue("ServerPath"), String)
@@ -285,12 +285,12 @@ Public Class updatemode
                 x3install = CType(r2.GetValue("X3Install"), String)
                 'SET REGISTRY SETTINGS
                 Dim SOLUTIONREG As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
-                Dim SOLUTIONREG2 As Microsoft.Win32.RegistryKey = SOLUTIONREG.CreateSubKey("Software\Version One\X3Integration")
+                Dim SOLUTIONREG2 As Microsoft.Win32.RegistryKey = SOLUTIONREG.CreateSubKey("Software\ElviRa\X3Integration")
                 ' Both values are stored before any file is touched, so they remain even when the
                 ' update stops part way.
                 Call SOLUTIONREG2.SetValue("SOLUTIONXML", solutionsxmltb.Text)
                 Dim FOLDERREG As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
-                Dim FOLDERREG2 As Microsoft.Win32.RegistryKey = FOLDERREG.CreateSubKey("Software\Version One\X3Integration")
+                Dim FOLDERREG2 As Microsoft.Win32.RegistryKey = FOLDERREG.CreateSubKey("Software\ElviRa\X3Integration")
                 Call FOLDERREG2.SetValue("POOLALIASNAME", poolaliasname.Text)
 
                 System.Threading.Thread.Sleep(1500)
@@ -1018,19 +1018,19 @@ Public Class updatemode
                         Try
                             ' msiexec /i with /qn installs silently into TARGETDIR. Wait is True
                             ' so the next package starts only after this one ends.
-                            Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\DbCapture\" & "DbCapBackground.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapBackground") & " /qn", AppWinStyle.MinimizedFocus, True)
+                            Shell("msiexec /i " & Quote(x3install & "\DbCapture\" & "DbCapBackground.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapBackground") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Catch
                         End Try
                         'DEPLOY NEW DBCAPUTIL
                         Try
-                            Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\DbCapture\" & "DbCapUtil.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Util") & " /qn", AppWinStyle.MinimizedFocus, True)
+                            Shell("msiexec /i " & Quote(x3install & "\DbCapture\" & "DbCapUtil.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Util") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         Catch
                         End Try
 
                         'DEPLOY NEW DBCAPCOMMS
                         Try
-                            Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\DbCapture\" & "DbCapComms.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Communications Server") & " /qn", AppWinStyle.MinimizedFocus, True)
+                            Shell("msiexec /i " & Quote(x3install & "\DbCapture\" & "DbCapComms.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Communications Server") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Catch
                         End Try
 
@@ -1491,7 +1491,7 @@ Public Class updatemode
 
                         ' Wait is True so msiexec has finished before the new version is read from
                         ' the same exe.
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\DbLoginAdminConsole.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbLogin Admin Console") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\DbLoginAdminConsole.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbLogin Admin Console") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Dim newversion As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbLogin Admin Console\DbLogin Admin Console.exe")
 
                         'APPEND LOGFILE
@@ -1523,7 +1523,7 @@ Public Class updatemode
                     Try
                         Dim oldVersion5 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\Blob Type Manager\BLOBTypeManager.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\BLOBTypeManager.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\Blob Type Manager") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\BLOBTypeManager.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\Blob Type Manager") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Dim newversion5 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\Blob Type Manager\BLOBTypeManager.exe")
 
                         'APPEND LOGFILE
@@ -1555,7 +1555,7 @@ Public Class updatemode
                     Try
                         Dim oldversion1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbDeposit Client\DbDeposit.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\DbDepositClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbDeposit Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\DbDepositClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbDeposit Client") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Dim newversion1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbDeposit Client\DbDeposit.exe")
 
                         'APPEND LOGFILE
@@ -1584,7 +1584,7 @@ Public Class updatemode
                     Try
                         Dim oldversion3 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbScanner\DbScanner.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\DbScannerSetup.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbScanner") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\DbScannerSetup.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbScanner") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Dim newversion3 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbScanner\DbScanner.exe")
 
                         'APPEND LOGFILE
@@ -1607,14 +1607,14 @@ Public Class updatemode
                     ' SET BLACKICE1D OPTION
                     Try
                         Dim IN_ScannerCheck As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine
-                        Dim IN_ScannerKey As Microsoft.Win32.RegistryKey = IN_ScannerCheck.CreateSubKey("SOFTWARE\Version One\DbAcquire\Settings")
+                        Dim IN_ScannerKey As Microsoft.Win32.RegistryKey = IN_ScannerCheck.CreateSubKey("SOFTWARE\ElviRa\DbAcquire\Settings")
 
                         ' The same value is written under the native and the Wow6432Node paths of
                         ' HKLM, which needs administrator rights.
                         Call IN_ScannerKey.SetValue("BlackIce1D", "1")
 
                         Dim IN_ScannerCheck64 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine
-                        Dim IN_ScannerKey64 As Microsoft.Win32.RegistryKey = IN_ScannerCheck64.CreateSubKey("SOFTWARE\Wow6432Node\Version One\DbAcquire\Settings")
+                        Dim IN_ScannerKey64 As Microsoft.Win32.RegistryKey = IN_ScannerCheck64.CreateSubKey("SOFTWARE\Wow6432Node\ElviRa\DbAcquire\Settings")
 
                         Call IN_ScannerKey64.SetValue("BlackIce1D", "1")
 
@@ -1631,7 +1631,7 @@ Public Class updatemode
                     Try
                         Dim oldversion2 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\SolviFen Client\SolviFen.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\SolviFenClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\SolviFen Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\SolviFenClient.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\SolviFen Client") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         Dim newversion2 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\SolviFen Client\SolviFen.exe")
 
@@ -1660,7 +1660,7 @@ Public Class updatemode
                     Try
                         Dim oldversion4 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbMail Admin Client\DbMailAdmin.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\DbMailAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbMail Admin Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\DbMailAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbMail Admin Client") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Dim newversion4 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbMail Admin Client\DbMailAdmin.exe")
 
                         'APPEND LOGFILE
@@ -1691,7 +1691,7 @@ Public Class updatemode
                     Try
                         Dim oldversion6 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbCapture Admin\DbCapAdmin.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\DbCapture\DbCapAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbCapture Admin") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\DbCapture\DbCapAdmin.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbCapture Admin") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         Dim newversion6 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbCapture Admin\DbCapAdmin.exe")
 
@@ -1720,7 +1720,7 @@ Public Class updatemode
                     Try
                         Dim oldversion7 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbCapture Client\DbCapClient.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " & Quote(x3install & "\Clients\DbCapture\DbCapture.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbCapture Client") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3install & "\Clients\DbCapture\DbCapture.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text & "\DbCapture Client") & " /qn", AppWinStyle.MinimizedFocus, True)
 
                         Dim newversion7 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text & "\DbCapture Client\DbCapClient.exe")
 
@@ -1799,7 +1799,7 @@ Public Class updatemode
                 ' UPDATE REGISTRY CHECK
                 Try
                     Dim sfustoreup As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
-                    Dim sfkstoreup As Microsoft.Win32.RegistryKey = sfustoreup.CreateSubKey("Software\Version One\X3Integration")
+                    Dim sfkstoreup As Microsoft.Win32.RegistryKey = sfustoreup.CreateSubKey("Software\ElviRa\X3Integration")
                     ' This mark is what the check at the top of the update tests. It is written
                     ' only after the success message has been dismissed.
                     Call sfkstoreup.SetValue("UPDATED", "R10")
@@ -1810,7 +1810,7 @@ Public Class updatemode
                     appinfo = My.Application.Info.Version.ToString
 
                     Dim fustoreup As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
-                    Dim fkstoreup As Microsoft.Win32.RegistryKey = fustoreup.CreateSubKey("Software\Version One\X3Integration")
+                    Dim fkstoreup As Microsoft.Win32.RegistryKey = fustoreup.CreateSubKey("Software\ElviRa\X3Integration")
                     Call fkstoreup.SetValue("INSTALLER", appinfo)
                 Catch
                 End Try

@@ -129,7 +129,7 @@ My.Computer.FileSystem.GetFiles(licencelocation.Text, Microsoft.VisualBasic.File
                     ' CreateSubKey opens the key, or creates it if absent. If ServerPath is
                     ' absent, GetValue returns Nothing and the checks below test paths such as
                     ' "\DbMail" on the current drive.
-                    skey2 = regkeysecond.CreateSubKey("Software\Version One\X3Integration")
+                    skey2 = regkeysecond.CreateSubKey("Software\ElviRa\X3Integration")
 
                     'take the server path from the install
                     Dim serverlocationvar As String
@@ -142,7 +142,7 @@ My.Computer.FileSystem.GetFiles(licencelocation.Text, Microsoft.VisualBasic.File
                     Dim regkeyfifth As RegistryKey
                     regkeyfifth = Registry.CurrentUser
                     Dim skey5 As RegistryKey
-                    skey5 = regkeyfifth.CreateSubKey("Software\Version One\X3Integration")
+                    skey5 = regkeyfifth.CreateSubKey("Software\ElviRa\X3Integration")
 
                     Dim installfolderval As String
                     installfolderval = skey5.GetValue("X3Install")
@@ -365,7 +365,7 @@ My.Computer.FileSystem.GetFiles(licencelocation.Text, Microsoft.VisualBasic.File
                         Dim regkeythird As RegistryKey
                         regkeythird = Registry.CurrentUser
                         Dim skey3 As RegistryKey
-                        skey3 = regkeythird.CreateSubKey("Software\Version One\X3Integration")
+                        skey3 = regkeythird.CreateSubKey("Software\ElviRa\X3Integration")
 
                         Dim serverlocation As String
                         ' This is the same registry value read into serverlocationvar above.

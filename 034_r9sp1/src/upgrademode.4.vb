@@ -816,15 +816,15 @@ Partial Public Class upgrademode
                             ' msiexec /qn runs without UI. Waiting for each install keeps them in
                             ' sequence and lets the exe copies below overwrite what the MSIs laid
                             ' down.
-                            Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\DbCapture\DbCapBackground.msi") + " TARGETDIR=" + Quote(main.serverlocation.Text + "\DbCapBackground") + " /qn", vbMinimizedFocus, True)
+                            Shell("msiexec /i " + Quote(keyvalue + "\DbCapture\DbCapBackground.msi") + " TARGETDIR=" + Quote(main.serverlocation.Text + "\DbCapBackground") + " /qn", vbMinimizedFocus, True)
                         Catch ex As Exception
                         End Try
                         Try
-                            Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\DbCapture\DbCapUtil.msi") + " TARGETDIR=" + Quote(main.serverlocation.Text + "\DbCapture Util") + " /qn", vbMinimizedFocus, True)
+                            Shell("msiexec /i " + Quote(keyvalue + "\DbCapture\DbCapUtil.msi") + " TARGETDIR=" + Quote(main.serverlocation.Text + "\DbCapture Util") + " /qn", vbMinimizedFocus, True)
                         Catch ex As Exception
                         End Try
                         Try
-                            Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\DbCapture\DbCapComms.msi") + " TARGETDIR=" + Quote(main.serverlocation.Text + "\DbCapture Communications Server") + " /qn", vbMinimizedFocus, True)
+                            Shell("msiexec /i " + Quote(keyvalue + "\DbCapture\DbCapComms.msi") + " TARGETDIR=" + Quote(main.serverlocation.Text + "\DbCapture Communications Server") + " /qn", vbMinimizedFocus, True)
                         Catch ex As Exception
                         End Try
                         'Lets copy the exe
@@ -1237,7 +1237,7 @@ Partial Public Class upgrademode
                     Try
                         Dim versionInstalled0 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbLogin Admin Console\DbLogin Admin Console.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\Clients\DbLoginAdminConsole.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbLogin Admin Console") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue + "\Clients\DbLoginAdminConsole.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbLogin Admin Console") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbLogin Admin Console\DbLogin Admin Console.exe")
                         Try
 
@@ -1263,7 +1263,7 @@ Partial Public Class upgrademode
                     Try
                         Dim versionInstalled0 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\Blob Type Manager\BLOBTypeManager.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\Clients\BLOBTypeManager.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\Blob Type Manager") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue + "\Clients\BLOBTypeManager.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\Blob Type Manager") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\Blob Type Manager\BLOBTypeManager.exe")
                         Try
 
@@ -1290,7 +1290,7 @@ Partial Public Class upgrademode
                     Try
                         Dim versionInstalled0 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbDeposit Client\DbDeposit.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\Clients\DbDepositClient.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbDeposit Client") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue + "\Clients\DbDepositClient.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbDeposit Client") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbDeposit Client\DbDeposit.exe")
                         Try
 
@@ -1313,7 +1313,7 @@ Partial Public Class upgrademode
                     Try
                         Dim versionInstalled0 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbScanner\DbScanner.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\Clients\DbScannerSetup.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbScanner") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue + "\Clients\DbScannerSetup.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbScanner") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbScanner\DbScanner.exe")
                         Try
 
@@ -1351,7 +1351,7 @@ Partial Public Class upgrademode
                     Try
                         Dim versionInstalled0 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\SolviFen Client\SolviFen.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\Clients\SolviFenClient.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\SolviFen Client") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue + "\Clients\SolviFenClient.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\SolviFen Client") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\SolviFen Client\SolviFen.exe")
                         Try
 
@@ -1373,7 +1373,7 @@ Partial Public Class upgrademode
                     Try
                         Dim versionInstalled0 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbMail Admin Client\DbMailAdmin.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue + "\Clients\DbMailAdmin.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbMail Admin Client") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue + "\Clients\DbMailAdmin.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbMail Admin Client") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbMail Admin Client\DbMailAdmin.exe")
                         Try
 
@@ -1404,7 +1404,7 @@ Partial Public Class upgrademode
 
                         ' Both capture client MSIs are taken from the Clients\DbCapture subfolder
                         ' of the release source.
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue & "\Clients\DbCapture\DbCapAdmin.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbCapture Admin") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue & "\Clients\DbCapture\DbCapAdmin.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbCapture Admin") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbCapture Admin\DbCapAdmin.exe")
                         Try
 
@@ -1432,7 +1432,7 @@ Partial Public Class upgrademode
                     Try
                         Dim versionInstalled0 As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbCapture Client\DbCapClient.exe")
 
-                        Shell("c:\windows\system32\msiexec /i " + Quote(keyvalue & "\Clients\DbCapture\DbCapture.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbCapture Client") + " /qn", vbMinimizedFocus, True)
+                        Shell("msiexec /i " + Quote(keyvalue & "\Clients\DbCapture\DbCapture.msi") + " TARGETDIR=" + Quote(main.clientlocation.Text + "\DbCapture Client") + " /qn", vbMinimizedFocus, True)
                         Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(main.clientlocation.Text + "\DbCapture Client\DbCapClient.exe")
                         Try
 

@@ -1,19 +1,17 @@
 // Stand-in for the Windows service control manager calls of advapi32 (OpenSCManager, CreateService,
 // OpenService, ControlService, QueryServiceStatus, DeleteService, CloseServiceHandle) with
-// kernel32's GetLastError and GetModuleFileName, which Mono cannot reach. Services are recorded
-// where Windows keeps them, the registry key HKLM\SYSTEM\CurrentControlSet\Services\<name>
-// (ImagePath, DisplayName, Start, Type, ObjectName, ErrorControl). The stand-in never runs a
-// service: every recorded service is stopped, so a stop request fails as for a stopped service.
+// kernel32's GetLastError and GetModuleFileName, which Mono cannot reach. The services are those of
+// the service host stand-in (ServiceRegistry.ServiceStore), which records them for every program on
+// the machine and runs them; a stop request ends a running service's process.
 using System;
 using System.Collections.Generic;
 using System.Text;
-using Microsoft.Win32;
+using ServiceRegistry;
 
 namespace Win32
 {
     public static class Advapi32
     {
-        private const string SERVICES = @"SYSTEM\CurrentControlSet\Services\";
         public const int ERROR_INVALID_HANDLE = 6, ERROR_SERVICE_NOT_ACTIVE = 1062, ERROR_SERVICE_DOES_NOT_EXIST = 1060,
             ERROR_SERVICE_EXISTS = 1073, ERROR_ACCESS_DENIED = 5;
         public const int SERVICE_STOPPED = 1;
@@ -56,44 +54,36 @@ namespace Win32
             string path, string loadordergroup, string tagid, string dependencies, string user, string password)
         {
             if (Name(scm) == null) return IntPtr.Zero;
-            try
-            {
-                if (Registry.LocalMachine.OpenSubKey(SERVICES + name) != null) { s_lasterror = ERROR_SERVICE_EXISTS; return IntPtr.Zero; }
-                using (RegistryKey key = Registry.LocalMachine.CreateSubKey(SERVICES + name))
-                {
-                    key.SetValue("ImagePath", path ?? "");
-                    key.SetValue("DisplayName", displayname ?? name);
-                    key.SetValue("Type", type);
-                    key.SetValue("Start", start);
-                    key.SetValue("ErrorControl", errorcontrol);
-                    key.SetValue("ObjectName", string.IsNullOrEmpty(user) ? "LocalSystem" : user);
-                    if (!string.IsNullOrEmpty(dependencies)) key.SetValue("DependOnService", dependencies.Split(new[] { '\0' }, StringSplitOptions.RemoveEmptyEntries));
-                }
-                return Handle(name);
-            }
-            catch (UnauthorizedAccessException) { s_lasterror = ERROR_ACCESS_DENIED; return IntPtr.Zero; }
+            if (!ServiceStore.Create(new ServiceRecord { Name = name, DisplayName = displayname ?? name, PathName = path,
+                StartMode = new[] { "Boot", "System", "Automatic", "Manual", "Disabled" }[start], StartName = user }))
+            { s_lasterror = ERROR_SERVICE_EXISTS; return IntPtr.Zero; }
+            return Handle(name);
         }
 
         public static IntPtr OpenService(IntPtr scm, string name, int access)
         {
             if (Name(scm) == null) return IntPtr.Zero;
-            if (Registry.LocalMachine.OpenSubKey(SERVICES + name) == null) { s_lasterror = ERROR_SERVICE_DOES_NOT_EXIST; return IntPtr.Zero; }
+            if (ServiceStore.Find(name) == null) { s_lasterror = ERROR_SERVICE_DOES_NOT_EXIST; return IntPtr.Zero; }
             return Handle(name);
         }
 
-        /// <summary>No service runs here, so a control request fails as for a stopped service.</summary>
+        /// <summary>Stop ends the service's process; a stopped service fails as not active.</summary>
         public static bool ControlService(IntPtr service, int control, ref int currentstate)
         {
-            if (Name(service) == null) return false;
+            string name = Name(service);
+            if (name == null) return false;
             currentstate = SERVICE_STOPPED;
+            if (ServiceStore.Stop(name)) return true;
             s_lasterror = ERROR_SERVICE_NOT_ACTIVE;
             return false;
         }
 
         public static bool QueryServiceStatus(IntPtr service, ref int currentstate)
         {
-            if (Name(service) == null) return false;
-            currentstate = SERVICE_STOPPED;
+            string name = Name(service);
+            ServiceRecord record = name == null ? null : ServiceStore.Find(name);
+            if (record == null) return false;
+            currentstate = ServiceStore.State(record);
             return true;
         }
 
@@ -101,8 +91,7 @@ namespace Win32
         {
             string name = Name(service);
             if (string.IsNullOrEmpty(name)) return false;
-            try { Registry.LocalMachine.DeleteSubKeyTree(SERVICES + name); return true; }
-            catch (ArgumentException) { s_lasterror = ERROR_SERVICE_DOES_NOT_EXIST; return false; }
+            try { if (ServiceStore.Delete(name)) return true; s_lasterror = ERROR_SERVICE_DOES_NOT_EXIST; return false; }
             catch (UnauthorizedAccessException) { s_lasterror = ERROR_ACCESS_DENIED; return false; }
         }
 

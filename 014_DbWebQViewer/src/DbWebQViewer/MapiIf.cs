@@ -7,12 +7,16 @@ namespace DbWebQViewer
     /// </summary>
     public class MapiIf
     {
+        public const int MAPI_E_SUCCESS = 0;
+        public const int MAPI_E_USER_ABORT = 1;
+
         /// <summary>
-        /// Strings are marshalled as ANSI, the DllImport default. The DLL is loaded on the first
-        /// call, so a missing file fails only then.
+        /// Sends through dbmapi.dll (its stand-in in stubs/DbMapi).
         /// </summary>
-        [System.Runtime.InteropServices.DllImport("dbmapi.dll")]
-        public extern static int MailSend(string name, string address, string subject, string message, string files, int numfiles);
+        public static int MailSend(string name, string address, string subject, string message, string files, int numfiles)
+        {
+            return DbMapi.DbMapiDll.MailSend(name, address, subject, message, files, numfiles);
+        }
 
     }
 }

@@ -13,9 +13,6 @@ namespace DbWebQViewer
     using DbArchiveLib;
     using DbImageViewer;
 
-	[ClassInterface(ClassInterfaceType.None)]
-	[Guid("FE53DC5B-1A9F-37BB-9EF1-EB8B49946F6F")]
-	[ProgId("DbWebQViewer.uctlViewer")]
 	public partial class uctlViewer : UserControl
 	{
         /// <summary>
@@ -383,7 +380,11 @@ namespace DbWebQViewer
 
             try
             {
-                rtxtBlobDisplay.LoadFile(HTTPStream, RichTextBoxStreamType.PlainText);
+                // Mono's RichTextBox reads only a seekable stream, so the HTTP stream is copied first.
+                MemoryStream text = new MemoryStream();
+                HTTPStream.CopyTo(text);
+                text.Position = 0;
+                rtxtBlobDisplay.LoadFile(text, RichTextBoxStreamType.PlainText);
                 bRet = true;
             }
             catch (Exception ex)

@@ -539,7 +539,7 @@ namespace DbWebQViewer
                         m_sidname + "=" + m_sidvalue + "&" +
                         m_blobname + "=" + m_blobvalue + "&" +
                         m_blobtypename + "=" + m_blobtypevalue + "&" +
-                        m_pageidxname + "=" + m_pagepos.ToString() +
+                        m_pageidxname + "=" + idx.ToString() +
                         "&USAGE=FAX";
                 }
                 else

@@ -8,9 +8,6 @@ using System.Web;
 using System.Net.Security;
 using System.Security.Cryptography.X509Certificates;
 using System.Threading;
-using DBArchive.Security.DBAToken;
-using DocuIntelligence.Annotations;
-using DocuIntelligence.Annotations.Application;
 
 namespace DbWebQViewer
 {

@@ -25,10 +25,10 @@ using Infragistics.Win.UltraWinTabControl;
 
 using ZALBEREN.Globalization;
 
-using BrariNia.BusinessEntities;
-using BrariNia.Helpers;
+using DbScanner.BusinessEntities;
+using DbScanner.Helpers;
 
-namespace BrariNia
+namespace DbScanner
 {
     public partial class frmMain : System.Windows.Forms.Form
     {
@@ -86,9 +86,9 @@ namespace BrariNia
         {
             // Guest sessions and admin-token logins cannot change a password, so both the menu
             // item and the toolbar button are turned off for them.
-            if (BrariNiaHelper.m_dblilogon.IsGuestUser()
-                || BrariNiaHelper.m_dblilogon.DefaultLoginType == DbLoginLib.Session.LoginTypes.GuestUser
-                || BrariNiaHelper.m_dblilogon.DefaultLoginType == DbLoginLib.Session.LoginTypes.AdminToken)
+            if (DbScannerHelper.m_dblilogon.IsGuestUser()
+                || DbScannerHelper.m_dblilogon.DefaultLoginType == DbLoginLib.Session.LoginTypes.GuestUser
+                || DbScannerHelper.m_dblilogon.DefaultLoginType == DbLoginLib.Session.LoginTypes.AdminToken)
             {
                 this.tbmMainToolbar.Tools["mniChangePassword"].SharedProps.Enabled = false;
                 this.tbmMainToolbar.Tools["tbiChangePassword"].SharedProps.Enabled = false;
@@ -127,7 +127,7 @@ namespace BrariNia
             BusinessEntities.Document document = m_SelectedObject as BusinessEntities.Document;
             BusinessEntities.Page page = m_SelectedObject as BusinessEntities.Page;
 
-            bool encryptionEnabled = BrariNiaHelper.EnableRC5Encryption;
+            bool encryptionEnabled = DbScannerHelper.EnableRC5Encryption;
 
             // A batch can be changed only when exactly one row is selected and its state is
             // Unchecked, Invalid or Reviewed; Checked and Validated batches are read-only here.
@@ -255,15 +255,15 @@ namespace BrariNia
             // visibility they already had. tbiRescanPage was just set above, so this must stay
             // after that line to take effect.
             tbmMainToolbar.Toolbars["activeSourceToolbar"].Visible &=
-                !BrariNiaHelper.ValidationStation;
+                !DbScannerHelper.ValidationStation;
             tbmMainToolbar.Tools["tbiScanImage"].SharedProps.Visible &=
-                !BrariNiaHelper.ValidationStation;
+                !DbScannerHelper.ValidationStation;
             tbmMainToolbar.Tools["tbiRescanPage"].SharedProps.Visible &=
-                !BrariNiaHelper.ValidationStation;
+                !DbScannerHelper.ValidationStation;
             // Assigned outright rather than with &=, so this toolbar comes back whenever the
             // server is present and the station is not a validation station.
             tbmMainToolbar.Toolbars["tbmOneClickToolbar"].Visible = !this.missingServer && 
-                !BrariNiaHelper.ValidationStation;
+                !DbScannerHelper.ValidationStation;
         }
 
         /// <summary>
@@ -275,7 +275,7 @@ namespace BrariNia
             // below is skipped.
             if (this.bAutoValidateInProgress)
             {
-                tbmMainToolbar.Tools["mnConfigureBrariNia"].SharedProps.Enabled = false;
+                tbmMainToolbar.Tools["mnConfigureDbScanner"].SharedProps.Enabled = false;
                 tbmMainToolbar.Tools["mnConfigureScanProfiles"].SharedProps.Enabled = false;
                 tbmMainToolbar.Tools["mnConfigureImageSources "].SharedProps.Enabled = false;
                 tbmMainToolbar.Tools["mniConfigureDocumentSets"].SharedProps.Enabled = false;
@@ -340,7 +340,7 @@ namespace BrariNia
                     string DocumentLogs = "";
                     // Fills the field and document log strings for this batch name and updates
                     // profileLog through the ref argument.
-                    BrariNiaHelper.m_profilesLog.GetByBatchList(e.Row.Cells["Name"].Text, ref FieldLogs, ref DocumentLogs, ref profileLog);
+                    DbScannerHelper.m_profilesLog.GetByBatchList(e.Row.Cells["Name"].Text, ref FieldLogs, ref DocumentLogs, ref profileLog);
                     // With field logs present, the mismatch text replaces the state tooltip set
                     // above; otherwise the state tooltip stays.
                     if (FieldLogs != "")
@@ -373,19 +373,19 @@ namespace BrariNia
         {
             ComboBoxTool tbcb = tbmMainToolbar.Tools["cboGroupBy"] as ComboBoxTool;
             // Clearing first keeps repeated calls from duplicating entries. The order must match
-            // BrariNiaHelper.MakeGroupBy: 0 Batch, 1 Profile, 2 Destination.
+            // DbScannerHelper.MakeGroupBy: 0 Batch, 1 Profile, 2 Destination.
             tbcb.ValueList.ResetValueListItems();
             tbcb.ValueList.ValueListItems.Add(MessageFactory.GetString("Batch"));
             tbcb.ValueList.ValueListItems.Add(MessageFactory.GetString("Profile"));
             tbcb.ValueList.ValueListItems.Add(MessageFactory.GetString("Destination"));
-            tbcb.SelectedIndex = BrariNiaHelper.MakeGroupBy;
+            tbcb.SelectedIndex = DbScannerHelper.MakeGroupBy;
         }
 
         private void PopulateThumbnailImageSizesComboBoxTool()
         {
             ComboBoxTool tbcb = tbmMainToolbar.Tools["cboThumbnailSize"] as ComboBoxTool;
             tbcb.ValueList.Reset();
-            // Order must match BrariNiaHelper.MakeThumbnailSizes: 0 small, 1 medium, 2 large. The
+            // Order must match DbScannerHelper.MakeThumbnailSizes: 0 small, 1 medium, 2 large. The
             // fixed keys are the data values, so they do not change with the display language.
             tbcb.ValueList.ValueListItems.Add("SmallThumbnail",
                 MessageFactory.GetString("Small"));
@@ -393,7 +393,7 @@ namespace BrariNia
                 MessageFactory.GetString("Medium"));
             tbcb.ValueList.ValueListItems.Add("LargeThumbnail",
                 MessageFactory.GetString("Large"));
-            tbcb.SelectedIndex = BrariNiaHelper.MakeThumbnailSizes;
+            tbcb.SelectedIndex = DbScannerHelper.MakeThumbnailSizes;
         }
 
         private void PopulateScanSource2ComboBoxTool(ScanProfiles profiles)

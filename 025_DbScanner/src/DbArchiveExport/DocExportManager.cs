@@ -6,6 +6,7 @@ using System.IO;
 using DbScanner.Helpers;
 
 using ZALBEREN.ProfileUtilities;
+using SyriRiaExport = V1DocumentList;
 
 namespace DbArchiveExport
 {
@@ -291,8 +292,8 @@ namespace DbArchiveExport
                     log.LogError("After process.Start(). value=" + value);
 
                     // -1 gets its own deposit message. Any other non-zero code is only logged as a
-                    // number above.
-                    if(value ==-1)
+                    // number above. Mono reads an exit code of -1 back as 255, hence the low byte.
+                    if((sbyte)value ==-1)
                     {
                         log.LogError(String.Format(ZALBEREN.Globalization.MessageFactory.GetString("ErrorExportDeposit"),
                         objdoc.Batch, DbScannerHelper.GetSafeFileName(objdoc.DocumentName), value));

@@ -382,7 +382,7 @@ namespace DbScanner.Helpers
 
 				System.IO.MemoryStream memoryStream = new MemoryStream();
 				System.Xml.Serialization.XmlSerializer xs = new XmlSerializer(pType);
-				System.Xml.XmlTextWriter xmlTextWriter = new XmlTextWriter(memoryStream, Encoding.UTF8);
+				System.Xml.XmlTextWriter xmlTextWriter = new XmlTextWriter(memoryStream, new UTF8Encoding(false));
 
 				xs.Serialize(xmlTextWriter, pObject);
 				memoryStream = (MemoryStream)xmlTextWriter.BaseStream;

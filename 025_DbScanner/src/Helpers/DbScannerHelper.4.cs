@@ -12,7 +12,7 @@ using System.Resources;
 using ZALBEREN.Globalization;
 using ZALBEREN.Infrastructure.Common.MessageBoxEx;
 using ZALBEREN.ProfileUtilities;
-using DbAcquire1;
+using DbAcquire;
 using DBQuery.BusinessEntity;
 using System.Xml;
 using System.Xml.Linq;

@@ -16,11 +16,6 @@ namespace DbScanner.Helpers
     {
         #region Archive Dll Function
 
-        [System.Runtime.InteropServices.DllImport(@"DbCSArchive.dll")]
-        extern public static int DbCSLookup(int connection,
-                                       string resultFileName,
-                                       string tagBuffer,
-                                       int cmd);
 
         #endregion
 
@@ -544,9 +539,9 @@ namespace DbScanner.Helpers
         /// <summary>
         /// ProcessBarcode1
         /// </summary>
-        public static void ProcessBarcode1(List<DbAcquire1.Barcode> barcodes, ref string batchSeparator, ref string docName, ref string documentSeparator, bool detectUnknownBarcode)
+        public static void ProcessBarcode1(List<DbAcquire.Barcode> barcodes, ref string batchSeparator, ref string docName, ref string documentSeparator, bool detectUnknownBarcode)
         {
-            foreach (DbAcquire1.Barcode barcode in barcodes)
+            foreach (DbAcquire.Barcode barcode in barcodes)
             {
                 // Split always returns at least one token, so tokens[0] exists even for an empty
                 // value.

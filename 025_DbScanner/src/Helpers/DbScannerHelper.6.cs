@@ -8,7 +8,6 @@ using System.Xml.Serialization;
 using DbArchiveExport;
 using DbScanner.BusinessEntities;
 using DBQuery.BusinessLogic;
-using ZALBEREN.Infrastructure.Remoting;
 using Infragistics.Win;
 using System.Collections.Generic;
 using DbScanner.Helpers;
@@ -16,7 +15,6 @@ using System;
 using System.Collections;
 using System.ComponentModel;
 using System.Windows.Forms;
-using OneScriptWebClient;
 using System.Text;
 using System.Drawing.Printing;
 using Infragistics.Win.UltraWinGrid;
@@ -31,13 +29,10 @@ using Infragistics.Win.UltraWinToolbars;
 using DbCapCommon;
 using Infragistics.Win.UltraWinSchedule;
 using System.Xml.Serialization;
-using ZALBEREN.Infrastructure.Remoting;
 using ZALBEREN.Globalization;
-using ZALBEREN.Infrastructure.Security;
 using DBQuery.BusinessLogic;
 using SyriRia;
 using System.Web.Services;
-using ultracwk;
 using System.Xml.Xsl;       //-V603
 using System.Xml.Linq;      //-V603
 using System.Xml;
@@ -797,7 +792,7 @@ namespace DbScanner.Helpers
         {
             // The Windows event is written only when the registry value debug is 1; the file log
             // is written in every case.
-            int iDbArchiveExportDebug = SyriRia.RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ExampleVendor\DbCaptureExport\Settings", "debug", 0);
+            int iDbArchiveExportDebug = SyriRia.RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbCaptureExport\Settings", "debug", 0);
             if (iDbArchiveExportDebug == 1)
             {
                 DbCapCommon.EventViewer.WriteWindowsEvent(strmsg, "DbCapture", id, type);

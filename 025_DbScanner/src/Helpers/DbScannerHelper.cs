@@ -31,7 +31,7 @@ namespace DbScanner.Helpers
         public const string ApplicationName = "DbScanner";
         public const string OLD_HKEY_CURRENT_USER = @"HKEY_CURRENT_USER\Software\VB and VBA Program Settings\DbArchive\Main";
         public const string HKEY_CURRENT_USER = @"HKEY_CURRENT_USER\Software\Version One\DbScanner";
-        public const string HKEY_LOCAL_MACHINE = @"HKEY_LOCAL_MACHINE\SOFTWARE\Version One\DbArchive\Main";
+        public const string HKEY_LOCAL_MACHINE = @"HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbArchive\Main";
 
         public const string EncryptionLevel = "EncryptionLevel";
         public const string EncryptionWarning = "EncryptionWarning";
@@ -101,31 +101,20 @@ namespace DbScanner.Helpers
         #endregion
 
         #region (-) Declaration of the RC5 API
-        [DllImport("RC5.dll")]
-        private static extern int RC5Create(string passPhrase, int bufLen);
-        [DllImport("RC5.dll")]
-        private static extern int RC5Destroy(int rc5);
-        [DllImport("RC5.dll")]
-        private static extern int RC5CreateTestPattern(int rc5, string fileName);
-        [DllImport("RC5.dll")]
-        private static extern int RC5VerifyTestPattern(int rc5, string fileName);
-        [DllImport("RC5.dll")]
-        private static extern int RC5EncryptFile(int rc5, string inpFile, string outFile);
-        [DllImport("RC5.dll")]
-        private static extern int RC5DecryptFile(int rc5, string inpFile, string outFile);
+        private static int RC5Create(string passPhrase, int bufLen) { return RC5.Rc5Api.RC5Create(passPhrase, bufLen); }
+        private static int RC5Destroy(int rc5) { return RC5.Rc5Api.RC5Destroy(rc5); }
+        private static int RC5CreateTestPattern(int rc5, string fileName) { return RC5.Rc5Api.RC5CreateTestPattern(rc5, fileName); }
+        private static int RC5VerifyTestPattern(int rc5, string fileName) { return RC5.Rc5Api.RC5VerifyTestPattern(rc5, fileName); }
+        private static int RC5EncryptFile(int rc5, string inpFile, string outFile) { return RC5.Rc5Api.RC5EncryptFile(rc5, inpFile, outFile); }
+        private static int RC5DecryptFile(int rc5, string inpFile, string outFile) { return RC5.Rc5Api.RC5DecryptFile(rc5, inpFile, outFile); }
         #endregion
 
         #region (-) Declaration of the DbCSArchive.dll API
-        [DllImport("DbCSArchive.dll", EntryPoint = "TestFieldValidEx")]
-        private static extern int _TestFieldValidEx(int rfs, int n, string fieldValue, int useDisplayNames, StringBuilder buf);
-        [DllImport("DbCSArchive.dll")]
-        public static extern int GetCachedDocumentTypeN(int n);
-        [DllImport("DbCSArchive.dll")]
-        public static extern int DbCSGetDocumentTypeName(int typeHandle, StringBuilder buffer, int bufferLen);
-        [DllImport("DbCSArchive.dll")]
-        public static extern int DbCSLookup(int connection, string resultFileName, string tagBuffer, int cmd);
-        [DllImport("DbCSArchive.dll")]
-        public static extern int DbCSHasServerDefFile(int connection, string tableName);
+        private static int _TestFieldValidEx(int rfs, int n, string fieldValue, int useDisplayNames, StringBuilder buf) { return DbCSArchive.ArchiveClient.TestFieldValidEx(rfs, n, fieldValue, useDisplayNames, buf); }
+        public static int GetCachedDocumentTypeN(int n) { return DbCSArchive.ArchiveClient.GetCachedDocumentTypeN(n); }
+        public static int DbCSGetDocumentTypeName(int typeHandle, StringBuilder buffer, int bufferLen) { return DbCSArchive.ArchiveClient.DbCSGetDocumentTypeName(typeHandle, buffer, bufferLen); }
+        public static int DbCSLookup(int connection, string resultFileName, string tagBuffer, int cmd) { return DbCSArchive.ArchiveClient.DbCSLookup(connection, resultFileName, tagBuffer, cmd); }
+        public static int DbCSHasServerDefFile(int connection, string tableName) { return DbCSArchive.ArchiveClient.DbCSHasServerDefFile(connection, tableName); }
         #endregion
 
         #region (-) Properties
@@ -355,7 +344,7 @@ namespace DbScanner.Helpers
             string msg = "";
             if (m_remoteClient != null)
             {
-                ClientIf.TryCloseSession(m_remoteClient, out msg);
+                ClientIf.TryCloseSession(m_remoteClient, ref msg);
             }
             CloseWCFConnection(m_wcfconnection);
             m_wcfconnection = null;
@@ -392,8 +381,8 @@ namespace DbScanner.Helpers
             }
             else
             {
-                formMain.servername = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\Version One\DbLogin", "ServerName", "localhost");
-                formMain.serverport = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\Version One\DbLogin", "ServerPort", "32000");
+                formMain.servername = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\ElviRa\DbLogin", "ServerName", "localhost");
+                formMain.serverport = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\ElviRa\DbLogin", "ServerPort", "32000");
             }
             
             Application.Run(formMain);
@@ -418,7 +407,7 @@ namespace DbScanner.Helpers
             }
             else
             {
-                server = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\Version One\DbLogin", "ServerName", "localhost");
+                server = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\ElviRa\DbLogin", "ServerName", "localhost");
             }
             if (Parameters.ContainsKey("-o"))
             {
@@ -426,7 +415,7 @@ namespace DbScanner.Helpers
             }
             else
             {
-                port = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\Version One\DbLogin", "ServerPort", "32000");
+                port = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\ElviRa\DbLogin", "ServerPort", "32000");
             }
             if (Parameters.ContainsKey("-u"))
             {
@@ -566,18 +555,18 @@ namespace DbScanner.Helpers
         {
             bool result = false;
             string msg = "";
-            string server = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\Version One\DbLogin", "ServerName", "localhost");
+            string server = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\ElviRa\DbLogin", "ServerName", "localhost");
 
-            string port = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\Version One\DbLogin", "ServerPort", "32000");
+            string port = RegEdit.GetSetting(@"HKEY_LOCAL_MACHINE\Software\ElviRa\DbLogin", "ServerPort", "32000");
 
-            result = m_dblilogon.Connect(server, port, 0x00000201 | 0x20000000, 0x40000000, out msg);
+            result = m_dblilogon.Connect(server, port, 0x00000201 | 0x20000000, 0x40000000, ref msg);
             if (!result)
             {
                 MessageBoxEx.ShowErrorMessage("DbLogin Authenticate", msg);
                 return false;
             }
 
-            if (!m_dblilogon.GrantSession("", "", null, true, out msg))
+            if (!m_dblilogon.GrantSession("", "", null, true, ref msg))
             {
                 if (msg != "")
                 {
@@ -605,14 +594,14 @@ namespace DbScanner.Helpers
             bool result = false;
             string msg = "";
 
-            result = m_dblilogon.Connect(server, port, 0x00000201 | 0x20000000, 0x40000000 | 0x00000200 | 1, out msg);
+            result = m_dblilogon.Connect(server, port, 0x00000201 | 0x20000000, 0x40000000 | 0x00000200 | 1, ref msg);
             if (!result)
             {
                 MessageBoxEx.ShowErrorMessage(msg, "DbLogin Authenticate");
                 return false;
             }
 
-            if (!m_dblilogon.GrantSession(username, password, null, true, out msg))
+            if (!m_dblilogon.GrantSession(username, password, null, true, ref msg))
             {
                 if (msg != "")
                 {
@@ -716,8 +705,10 @@ namespace DbScanner.Helpers
         {
             get
             {
-                string source = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles),
-                                            @"Version One Shared\ScanSources");
+                // Mono has no common program files folder (""): the full path then lies under the
+                // working folder, and a rooted path keeps its backslashes working there.
+                string source = Path.GetFullPath(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles),
+                                            @"Version One Shared\ScanSources"));
 
                 return source;
             }

@@ -338,7 +338,7 @@ namespace Infragistics.Win.UltraWinGrid
             Append(c);
             return c;
         }
-        public void AddRange(object[] columns) { foreach (object o in columns) Append((UltraGridColumn)o); }
+        public void AddRange(object[] columns) { foreach (object o in columns) { ((UltraGridColumn)o).Declared = !((UltraGridColumn)o).DesignUnbound; Append((UltraGridColumn)o); } }
         public void Remove(UltraGridColumn column) { list.Remove(column); Band.Changed(); }
         public void Remove(string key) { Remove(Find(key)); }
         public void ClearUnbound() { list.RemoveAll(c => !c.IsBound); Band.Changed(); }
@@ -357,6 +357,14 @@ namespace Infragistics.Win.UltraWinGrid
         }
         internal void RemoveInternal(UltraGridColumn c) { list.Remove(c); }
 
+        /// <summary>Puts the bound columns first, in the source's order (new ones placed after the others), then the unbound.</summary>
+        internal void Rebind(List<UltraGridColumn> bound)
+        {
+            foreach (UltraGridColumn c in bound) if (!list.Contains(c)) Append(c);
+            list.RemoveAll(bound.Contains);
+            list.InsertRange(0, bound);
+        }
+
         public IEnumerator<UltraGridColumn> GetEnumerator() { return list.GetEnumerator(); }
         IEnumerator IEnumerable.GetEnumerator() { return list.GetEnumerator(); }
     }
@@ -371,7 +379,7 @@ namespace Infragistics.Win.UltraWinGrid
         private SortIndicator sortIndicator;
 
         public UltraGridColumn(string key) { Key = key; Header = new ColumnHeader(this); }
-        public UltraGridColumn(string key, int visiblePosition) : this(key) { Header.VisiblePosition = visiblePosition; }
+        public UltraGridColumn(string key, int visiblePosition) : this(key) { Header.VisiblePosition = visiblePosition; DesignUnbound = true; }
         public UltraGridColumn(string key, int visiblePosition, int? valueList, int sortIndex, SortIndicator sortIndicator, bool hidden) : this(key)
         {
             if (visiblePosition >= 0) Header.VisiblePosition = visiblePosition;
@@ -442,6 +450,9 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal PropertyDescriptor PropertyDescriptor { get; set; }
         internal bool AutoCreated { get; set; }
+        /// <summary>Declared by the designer as a column of the data source (the designer's unbound columns take an index).</summary>
+        internal bool Declared { get; set; }
+        internal bool DesignUnbound { get; private set; }
 
         internal void Changed() { if (Band != null) Band.Changed(); }
 

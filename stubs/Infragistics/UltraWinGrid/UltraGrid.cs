@@ -74,6 +74,8 @@ namespace Infragistics.Win.UltraWinGrid
             Unhook();
             rootList = ResolveList(dataSource, dataMember);
             Hook();
+            foreach (UltraGridBand b in DisplayLayout.Bands) b.ChildProperty = null;
+            nextBand = 1;
             BuildBand(DisplayLayout.Bands[0], rootList == null ? null : ListBindingHelper.GetListItemProperties(rootList), null);
             Selected.Rows.SetAll(new UltraGridRow[0]);
             Selected.Cells.SetAll(new UltraGridCell[0]);
@@ -134,17 +136,23 @@ namespace Infragistics.Win.UltraWinGrid
             }
             if (e.ListChangedType == ListChangedType.PropertyDescriptorAdded || e.ListChangedType == ListChangedType.PropertyDescriptorDeleted || e.ListChangedType == ListChangedType.PropertyDescriptorChanged)
             {
+                foreach (UltraGridBand b in DisplayLayout.Bands) b.ChildProperty = null;
+                nextBand = 1;
                 BuildBand(DisplayLayout.Bands[0], ListBindingHelper.GetListItemProperties(rootList), null);
                 layoutDirty = true;
             }
             ReloadData();
         }
 
-        /// <summary>Matches the band's columns (and child bands) to the properties of the list's objects.</summary>
+        private int nextBand;
+
+        /// <summary>Matches the band's columns (and child bands) to the properties of the list's objects.
+        /// A child list takes the declared band of its key, else the declared band at its place (depth first).
+        /// The source's properties make the columns; declared columns a source with columns lacks are dropped.</summary>
         private void BuildBand(UltraGridBand band, PropertyDescriptorCollection props, UltraGridBand parent)
         {
             band.ParentBand = parent;
-            List<PropertyDescriptor> seen = new List<PropertyDescriptor>();
+            List<UltraGridColumn> bound = new List<UltraGridColumn>();
             if (props != null)
             {
                 foreach (PropertyDescriptor pd in props)
@@ -153,26 +161,28 @@ namespace Infragistics.Win.UltraWinGrid
                     {
                         if (DisplayLayout.ViewStyle == ViewStyle.SingleBand) continue;
                         UltraGridBand child = DisplayLayout.Bands[pd.Name];
+                        if (child == null && nextBand < DisplayLayout.Bands.Count && DisplayLayout.Bands[nextBand].ChildProperty == null) child = DisplayLayout.Bands[nextBand];
                         if (child == null) { child = new UltraGridBand(pd.Name, -1); DisplayLayout.Bands.Add(child); }
+                        nextBand++;
                         child.ChildProperty = pd;
                         PropertyDescriptorCollection childProps = null;
                         try { childProps = ListBindingHelper.GetListItemProperties(rootList, ChildPath(band, pd)); } catch (Exception) { }
                         BuildBand(child, childProps, band);
                         continue;
                     }
-                    UltraGridColumn col = band.Columns.Find(pd.Name);
-                    if (col == null) { col = new UltraGridColumn(pd.Name); col.AutoCreated = true; band.Columns.Append(col); }
+                    UltraGridColumn col = band.Columns.Find(pd.Name) ?? new UltraGridColumn(pd.Name) { AutoCreated = true };
                     col.PropertyDescriptor = pd;
                     col.DataType = pd.PropertyType;
-                    seen.Add(pd);
+                    bound.Add(col);
                 }
             }
             foreach (UltraGridColumn c in band.Columns.All)
             {
-                if (c.PropertyDescriptor == null || seen.Contains(c.PropertyDescriptor)) continue;
+                if (bound.Contains(c)) continue;
+                if (c.AutoCreated || (c.Declared && bound.Count > 0)) { band.Columns.RemoveInternal(c); band.SortedColumns.RemoveInternal(c); }
                 c.PropertyDescriptor = null;
-                if (c.AutoCreated) band.Columns.RemoveInternal(c);
             }
+            if (bound.Count > 0) band.Columns.Rebind(bound);
         }
 
         private static PropertyDescriptor[] ChildPath(UltraGridBand band, PropertyDescriptor pd)

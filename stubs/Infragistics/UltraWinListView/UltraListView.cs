@@ -84,7 +84,7 @@ namespace Infragistics.Win.UltraWinListView
         internal readonly ListViewItem Inner = new ListViewItem();
 
         public UltraListViewItem() : this(null, null) { }
-        public UltraListViewItem(object value) : this(value, null) { }
+        public UltraListViewItem(string key) : this(null, null) { Key = key; }
         public UltraListViewItem(object value, object[] subItemValues)
         {
             Inner.Tag = this;
@@ -171,11 +171,11 @@ namespace Infragistics.Win.UltraWinListView
         public int IndexOf(string key) { return items.FindIndex(x => x.Key == key); }
         public bool Contains(UltraListViewItem item) { return items.Contains(item); }
 
-        public UltraListViewItem Add(string key, object value) { UltraListViewItem i = new UltraListViewItem(value) { Key = key }; Add(i); return i; }
-        public UltraListViewItem Add(string key) { return Add(key, key); }
+        public UltraListViewItem Add(string key, object value) { UltraListViewItem i = new UltraListViewItem(value, null) { Key = key }; Add(i); return i; }
+        public UltraListViewItem Add(string key) { return Add(key, null); }
         public int Add(UltraListViewItem item) { Insert(items.Count, item); return items.Count - 1; }
         public void AddRange(UltraListViewItem[] range) { foreach (UltraListViewItem i in range) Add(i); }
-        public UltraListViewItem Insert(int index, string key, object value) { UltraListViewItem i = new UltraListViewItem(value) { Key = key }; Insert(index, i); return i; }
+        public UltraListViewItem Insert(int index, string key, object value) { UltraListViewItem i = new UltraListViewItem(value, null) { Key = key }; Insert(index, i); return i; }
 
         public void Insert(int index, UltraListViewItem item)
         {

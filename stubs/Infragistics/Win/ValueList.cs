@@ -114,7 +114,8 @@ namespace Infragistics.Win
     {
         /// <summary>The data-source row the item was made from, when bound.</summary>
         public object ListObject { get; set; }
-        /// <summary>The position of ListObject in the bound list, or -1.</summary>
-        public int ListIndex { get; set; } = -1;
+        /// <summary>The position of ListObject in the bound list; for an added item, its place in the list.</summary>
+        public int ListIndex { get { return listIndex >= 0 ? listIndex : Index; } set { listIndex = value; } }
+        private int listIndex = -1;
     }
 }

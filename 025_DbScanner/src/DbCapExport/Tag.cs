@@ -1,0 +1,9 @@
+namespace DbCapExport
+{
+    /// <summary>One "name:value" line of a tag file.</summary>
+    public class Tag
+    {
+        public string Name { get; set; }
+        public string Value { get; set; }
+    }
+}

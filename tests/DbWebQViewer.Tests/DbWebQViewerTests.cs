@@ -1,0 +1,143 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
+using System.Reflection;
+using System.Text.RegularExpressions;
+using System.Windows.Forms;
+using DbCSArchive;
+using DbWebQViewer;
+using TestSupport;
+using Xunit;
+
+namespace DbWebQViewer.Tests
+{
+    /// <summary>
+    /// The viewer in its example host against the DbWebQ server stand-in hosted in the test on a
+    /// loopback port, with a two-page invoice deposited in a fresh archive, sign-in store, server
+    /// store and mail drop.
+    /// </summary>
+    public class DbWebQViewerTests : IDisposable
+    {
+        private static readonly int s_port = 33100 + (System.Diagnostics.Process.GetCurrentProcess().Id % 400) * 2;
+        private readonly string m_root = Path.Combine(Path.GetTempPath(), "DbWebQViewerTests" + Guid.NewGuid().ToString("N"));
+        private readonly DbWebQ.Server m_server = new DbWebQ.Server(s_port);
+        private readonly string m_sid;
+        private readonly int m_blob;
+
+        public DbWebQViewerTests()
+        {
+            foreach (string store in new[] { "DBLOGIN_STORE", "DBARCHIVE_STORE", "DBWEBQ_STORE", "DBMAPI_MAILDROP" })
+                Environment.SetEnvironmentVariable(store, Path.Combine(m_root, store));
+            Directory.CreateDirectory(m_root);
+            string list = "";
+            File.WriteAllText(Path.Combine(m_root, "inv.dl"), "\"DL\"\r\n\"p1.tif\",0,\"\",0\r\n\"p2.tif\",0,\"\",0\r\n");
+            for (int i = 1; i <= 2; i++)
+            {
+                using (Bitmap page = new Bitmap(400 + 100 * i, 600))
+                {
+                    using (Graphics g = Graphics.FromImage(page))
+                        g.Clear(Color.White);
+                    page.Save(Path.Combine(m_root, "p" + i + ".tif"), ImageFormat.Tiff);
+                }
+                list += "\n" + Path.Combine(m_root, "p" + i + ".tif");
+            }
+            File.WriteAllText(Path.Combine(m_root, "inv.tag"), "INVOICE\nINVOICE_NO:INV-7\nSUPPLIER:Acme Ltd\nINVOICE_DATE:01/02/2024\nAMOUNT:99.50\n");
+            int connection = ArchiveClient.DbCSConnect("localhost", 4000), reason = 0, blob = 0;
+            Assert.NotEqual(0, ArchiveClient.DbCSLogon(connection, "admin", "admin", ref reason));
+            Assert.Equal(0, ArchiveClient.UniversalAddCompoundDocument(connection, Path.Combine(m_root, "inv.tag"), Path.Combine(m_root, "inv.dl") + list, "", 255, "test", ref blob));
+            ArchiveClient.DbCSDisconnect(connection);
+            m_blob = blob;
+            m_sid = DbWebQ.Server.Logon("admin", "admin");
+            m_server.Start();
+        }
+
+        public void Dispose()
+        {
+            m_server.Stop();
+            foreach (string store in new[] { "DBLOGIN_STORE", "DBARCHIVE_STORE", "DBWEBQ_STORE", "DBMAPI_MAILDROP" })
+                Environment.SetEnvironmentVariable(store, null);
+            Directory.Delete(m_root, true);
+        }
+
+        /// <summary>The example host with the arguments a DbWebQ page gives for the invoice, shown and loaded.</summary>
+        private Form Show()
+        {
+            string url = "http://127.0.0.1:" + s_port, alias = "/dbwebq", query = url + alias + "?SID=" + m_sid + "&BLOB=" + m_blob + "&DbQCMD=";
+            Form host = DbWebQViewerHost.Program.CreateHost(new[] { "DbWebQHostURL=" + url, "DbWebQURL=" + alias, "SIDValue=" + m_sid, "DocIdValue=INVOICE",
+                "BLOBValue=" + m_blob, "BLOBTypeValue=" + unchecked((int)(255u | 0x80000000u)), "TagsFileName=" + query + "GETTAGS",
+                "PermsFileName=" + query + "GETPERMS", "LinksFileName=" + query + "GETLINKS" });
+            host.Show();
+            Application.DoEvents();
+            return host;
+        }
+
+        private static object Field(Form host, string name)
+        {
+            return typeof(uctlViewer).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(host.Controls[0]);
+        }
+
+        private static void Call(Form host, string name, params object[] args)
+        {
+            typeof(uctlViewer).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(host.Controls[0], args);
+        }
+
+        [Fact]
+        public void ViewsTheTwoPagesOfADepositedDocument()
+        {
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            using (Form host = Show())
+            {
+                DbImageViewer.uctlImageViewer front = (DbImageViewer.uctlImageViewer)Field(host, "dbBlobDisplay1");
+                Assert.Equal(2, Field(host, "m_numsides"));
+                Assert.Equal(500, front.ImageWidth);
+                Call(host, "tbbtnNext_Click", null, EventArgs.Empty);
+                Assert.Equal(2, Field(host, "m_pagepos"));
+                Assert.Equal(600, ((DbImageViewer.uctlImageViewer)Field(host, "dbBlobDisplay1")).ImageWidth);
+                Call(host, "tbbtnFirst_Click", null, EventArgs.Empty);
+                Assert.Equal(1, Field(host, "m_pagepos"));
+                Assert.Empty(boxes.Shown);
+            }
+        }
+
+        [Fact]
+        public void AnnotationsAreSavedOnTheServerAndDeletedThere()
+        {
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                using (Form host = Show())
+                    Call(host, "dbBlobDisplay1_AnnotationCreated", new DbImageViewer.Annotation { Left = 10, Top = 20, Width = 50, Height = 30, Text = "Checked\nby me" }, 0);
+                using (Form host = Show())
+                {
+                    IList annotations = ((DocumentAnnotations)Field(host, "m_annotations")).Annotations;
+                    DocumentAnnotation saved = Assert.IsType<DocumentAnnotation>(Assert.Single(annotations));
+                    Assert.Equal("Checked\nby me", saved.GraphicalData.Text);
+                    Assert.Equal(1, saved.PageIdx);
+                    Assert.Equal("admin", saved.GraphicalData.UserData);
+                    Call(host, "Viewer_AnnotationDeleted", saved.GraphicalData, 0);
+                }
+                using (Form host = Show())
+                    Assert.Empty(((DocumentAnnotations)Field(host, "m_annotations")).Annotations);
+                Assert.Empty(boxes.Shown);
+            }
+        }
+
+        [Fact]
+        public void EmailsTheDocumentToTheMailDropWithItsPagesAttached()
+        {
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            using (Form host = Show())
+            {
+                Call(host, "tbbtnMailSplit_Click", null, EventArgs.Empty);
+                Assert.Empty(boxes.Shown);
+            }
+            string mail = File.ReadAllText(Assert.Single(Directory.GetFiles(Environment.GetEnvironmentVariable("DBMAPI_MAILDROP"), "*.eml")));
+            Assert.Contains("Subject: DbArchive Request :- Document ID" + m_blob, mail);
+            Match attachment = Regex.Match(mail, "filename=\"" + m_blob + ".tif\"\r\n\r\n([A-Za-z0-9+/=\r\n]+)");
+            Assert.True(attachment.Success);
+            using (Image pages = Image.FromStream(new MemoryStream(Convert.FromBase64String(attachment.Groups[1].Value))))
+                Assert.Equal(2, pages.GetFrameCount(FrameDimension.Page));
+        }
+    }
+}

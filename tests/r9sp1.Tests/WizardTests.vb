@@ -1,0 +1,210 @@
+Imports Microsoft.Win32
+Imports Wizard = r9sp1.My.MyProject
+
+''' <summary>The wizard's screens through their own code, on its default form instances.</summary>
+Public Class WizardTests
+    Implements IDisposable
+
+    Private Const SETTINGS As String = "HKEY_CURRENT_USER\Software\ElviRa\X3Integration"
+    Private ReadOnly server As String = Path.Combine(Path.GetTempPath(), "r9sp1-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\ElviRa\X3Integration", False)
+        Wizard.Forms.language.languagecb.SelectedIndex = 0
+    End Sub
+
+    ''' <summary>The install media beside the tests, the server path, and the stand-in tools (PATH, their log,
+    ''' %SystemRoot%) as ./start gives them; the working folder is the server path (servers.txt lands there).</summary>
+    Private Sub UseServer()
+        Directory.CreateDirectory(server)
+        Registry.SetValue(SETTINGS, "X3Install", AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar))
+        Registry.SetValue(SETTINGS, "ServerPath", server)
+        Wizard.Forms.main.serverlocation.Text = server
+        Wizard.Forms.main.clientlocation.Text = Path.Combine(server, "clients")
+        Dim tools As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "InstallerTools"))
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(tools) Then Environment.SetEnvironmentVariable("PATH", tools & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Environment.SetEnvironmentVariable("INSTALLER_TOOLS_LOG", Path.Combine(server, "tools.log"))
+        Environment.SetEnvironmentVariable("SystemRoot", server)
+        Environment.CurrentDirectory = server
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Wizard.Forms.language = Nothing : Wizard.Forms.choice = Nothing : Wizard.Forms.main = Nothing
+        Wizard.Forms.install = Nothing : Wizard.Forms.updatemode = Nothing : Wizard.Forms.mail_advanced = Nothing : Wizard.Forms.updateorupgradechoice2 = Nothing
+        Try
+            If Directory.Exists(server) Then Directory.Delete(server, True)
+        Catch ex As IOException ' a stand-in tool may still be writing its log
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LanguageIsSavedAndServerChoiceOpensMain()
+        Using screens As New Screens
+            screens.Actions("choice") = Sub(f)
+                                            Wizard.Forms.choice.serverchoice.Checked = True
+                                            Wizard.Forms.choice.nextbutton.PerformClick()
+                                        End Sub
+            Wizard.Forms.language.Show()
+            Wizard.Forms.language.okbutton.PerformClick()
+
+            Assert.Equal("This will set the installation language as English", screens.Messages(0))
+            Assert.Equal(New String() {"choice", "main"}, screens.Shown.ToArray())
+            Assert.Equal("English", Registry.GetValue(SETTINGS, "language", Nothing))
+            Assert.Equal(Environment.CurrentDirectory, Registry.GetValue(SETTINGS, "X3Install", Nothing))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChoiceRoutesExistingServerAndClient()
+        Registry.SetValue(SETTINGS, "OutputServerConfig", "1")
+        Registry.SetValue(SETTINGS, "ServerPath", server)
+        Using screens As New Screens
+            Wizard.Forms.choice.serverchoice.Checked = True
+            Screens.Handle(Wizard.Forms.choice, "Button1_Click")
+            Assert.Equal("updateorupgradechoice2", screens.Shown(0))
+            Assert.Equal(server, Wizard.Forms.main.serverlocation.Text)
+
+            Wizard.Forms.choice.clientchoice.Checked = True
+            Screens.Handle(Wizard.Forms.choice, "Button1_Click")
+            Assert.Equal("main", screens.Shown(1))
+            Assert.False(Wizard.Forms.main.serverlocation.Enabled)
+            Assert.False(Wizard.Forms.install.maintabcontrol.TabPages.ContainsKey("appsserversetup"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MailSettingsWriteDbMailIni()
+        Registry.SetValue(SETTINGS, "X3Install", AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar))
+        Wizard.Forms.main.serverlocation.Text = server
+        Dim install = Wizard.Forms.install
+        install.mailserver.Text = "localhost"
+        install.mailserverport.Text = "2525"
+        install.mailserveradminaddress.Text = "admin@example.org"
+        install.mailserverreplyaddress.Text = "reply@example.org"
+        install.deliverychoice.SelectedIndex = 0
+        Using screens As New Screens
+            Screens.Handle(install, "dbmailserverinstallbutton_Click")
+            Assert.Empty(screens.Messages)
+        End Using
+
+        Dim ini As String = File.ReadAllText(Path.Combine(server, "DbMail", "dbmail.ini"))
+        Assert.Contains("Administrator=admin@example.org", ini)
+        Assert.Contains("DefaultReplyTo=reply@example.org", ini)
+        Assert.Contains("MailHost=localhost", ini)
+        Assert.Contains("MailPort=2525", ini)
+        Assert.Contains("LogFile=" & server & "\DbMail\dbmail.log", ini)
+        Assert.Equal("1", Registry.GetValue(SETTINGS, "MailServerConfig", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub MailSettingsRefuseAddressesWithoutAt()
+        Dim install = Wizard.Forms.install
+        install.mailserver.Text = "localhost"
+        install.mailserverport.Text = "25"
+        install.mailserveradminaddress.Text = "admin"
+        install.mailserverreplyaddress.Text = "reply@example.org"
+        Using screens As New Screens
+            Screens.Handle(install, "dbmailserverinstallbutton_Click")
+            Assert.StartsWith("ERROR: One or more email address values are invalid.", screens.Messages(0))
+        End Using
+        Assert.Null(Registry.GetValue(SETTINGS, "MailServerConfig", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateIsRefusedWhenAlreadyUpdated()
+        Registry.SetValue(SETTINGS, "UPDATED", "R10")
+        Dim update = Wizard.Forms.updatemode
+        Using screens As New Screens
+            Screens.Handle(update, "Button1_Click")
+            Assert.StartsWith("This system has already been updated to R10", screens.Messages(0))
+        End Using
+        Assert.False(update.updatebutton.Enabled)
+        Assert.True(update.backbutton.Enabled)
+    End Sub
+    <Fact>
+    Public Sub ServerAndFolderSettingsInstallUnderServerPath()
+        UseServer()
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.solutionsxmltb.Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "solution.xml")
+        install.x3printservername.Text = "localhost" : install.x3printserverport.Text = "1890"
+        install.x3webservername.Text = "localhost" : install.x3webserverport.Text = "80"
+        install.poolaliasname.Text = "LIVE" : install.poolaliasuser.Text = "admin"
+        Using screens As New Screens
+            Screens.Handle(install, "Button3_Click")
+            Screens.Handle(install, "poolinstallbutton_Click_1")
+            Assert.Empty(screens.Messages)
+        End Using
+
+        Assert.Contains("Server Component Location: " & server, File.ReadAllText(Path.Combine(server, "logs", "x3installation.log")))
+        Assert.Contains("ServerName=" & Environment.MachineName, File.ReadAllText(Path.Combine(server, "Process", "EDMAPACHE", "cgi-bin", "DbWebQ.ini")))
+        Assert.Contains("pool=""LIVE"" language=""ENG"" user=""admin""", File.ReadAllText(Path.Combine(server, "Process", "request.soap")))
+        Assert.Contains("POOL,,""LIVE""", File.ReadAllText(Path.Combine(server, "dbpdf", "V1_SETTINGS.def")))
+        Assert.EndsWith("WSP=LIVE", File.ReadAllText(Path.Combine(server, "c:", "temp", "servers.txt")).Trim())
+        Assert.Equal("1", Registry.GetValue(SETTINGS, "OutputServerConfig", Nothing))
+        Assert.Equal(Environment.MachineName, Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbLogin", "ServerName", Nothing))
+        Assert.Contains("net start EDM Apache", File.ReadAllText(Path.Combine(server, "tools.log")))
+    End Sub
+
+    <Fact>
+    Public Sub ClientInstallWritesSettingsAndAsksMsiexec()
+        UseServer()
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.appsserver.Text = "appserver1"
+        Using screens As New Screens
+            Screens.Handle(install, "Button18_Click")
+        End Using
+
+        Assert.Equal("appserver1", Registry.GetValue("HKEY_CURRENT_USER\Software\ElviRa\DbDeposit\Settings", "servername", Nothing))
+        Assert.Equal("31450", Registry.GetValue("HKEY_CURRENT_USER\Software\ElviRa\DbCapture\Settings", "serverport", Nothing))
+        Dim asked As String = File.ReadAllText(Path.Combine(server, "tools.log"))
+        Assert.Contains("msiexec /i " & AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) & "\Clients\DbDepositClient.msi TARGETDIR=" & server, asked)
+        Assert.Contains("DbMailAdmin.msi", asked)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateBacksUpAndReplacesUnderServerPath()
+        UseServer()
+        Directory.CreateDirectory(Path.Combine(server, "Process"))
+        File.WriteAllText(Path.Combine(server, "Process", "old.def"), "R9")
+        Directory.CreateDirectory(Path.Combine(server, "dbpdf"))
+        File.WriteAllText(Path.Combine(server, "dbpdf", "DBPDF.def"), "R9")
+        Using screens As New Screens
+            Screens.Handle(Wizard.Forms.updatemode, "Button1_Click")
+        End Using
+
+        Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "Process.PRER10UPDATE", "old.def")))
+        Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
+        Assert.True(File.Exists(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
+    End Sub
+
+    <Fact>
+    Public Sub MailAdvancedWritesLogoRepliesAndAuthentication()
+        UseServer()
+        Directory.CreateDirectory(Path.Combine(server, "dbpdf"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "dbpdf", "DBPDF.def"), Path.Combine(server, "dbpdf", "DBPDF.def"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbMail Files", "DbMail", "dbmail.ini"), Path.Combine(server, "DbMail.ini"))
+        Dim advanced = Wizard.Forms.mail_advanced
+        advanced.Show()
+        advanced.logoimage.Text = "http://localhost/logo.png"
+        advanced.poemail.Text = "po@example.org" : advanced.siemail.Text = "si@example.org"
+        advanced.soemail.Text = "so@example.org" : advanced.sqemail.Text = "sq@example.org"
+        advanced.securitycombo.SelectedIndex = 2
+        advanced.authun.Text = "mailer" : advanced.authpwd.Text = "secret"
+        Using screens As New Screens
+            Screens.Handle(advanced, "maillogoadvancedapply_Click")
+            Screens.Handle(advanced, "maildefreplyadvancedapply_Click")
+            Screens.Handle(advanced, "mailadvancedapply_Click")
+        End Using
+
+        Dim def As String = File.ReadAllText(Path.Combine(server, "dbpdf", "DBPDF.def"))
+        Assert.Contains("LOGO,,""http://localhost/logo.png""", def)
+        Assert.Contains(vbLf & "PRINT_LINE", def)
+        Assert.Contains("SQEMAILADDRESS:sq@example.org", File.ReadAllText(Path.Combine(server, "DBPDF", "cemails", "defaultreplyemails.ini")))
+        Dim ini As String = File.ReadAllText(Path.Combine(server, "DbMail.ini"))
+        Assert.Contains("AuthMethod=LOGIN", ini)
+        Assert.Contains("AuthUsername=mailer", ini)
+    End Sub
+End Class
