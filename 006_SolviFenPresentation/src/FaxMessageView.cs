@@ -408,7 +408,7 @@ namespace SolviFen.Presentation
 
                 // Clears the undo buffer before the text is replaced, so Undo cannot bring back
                 // the text as it was before the import.
-                Win32Helper.SendMessage(rtxtTextDisplay.Handle, EM_EMPTYUNDOBUFFER, 0, 0);
+                rtxtTextDisplay.ClearUndo();
 
                 #region Display Texts
                 
@@ -587,9 +587,7 @@ namespace SolviFen.Presentation
 
         private bool CanUndo()
         {
-            // A non-zero result from EM_CANUNDO means the control has something to undo.
-            const int EM_CANUNDO = 0xC6;
-            if (Win32Helper.SendMessage(rtxtTextDisplay.Handle, EM_CANUNDO, 0, 0) != 0)
+            if (rtxtTextDisplay.CanUndo)
                 return true;
             else
                 return false;
@@ -626,7 +624,7 @@ namespace SolviFen.Presentation
         {
             if (Clipboard.GetDataObject().GetDataPresent(DataFormats.Text))
             {
-                Win32Helper.SendMessage(rtxtTextDisplay.Handle, 0X300, 0, 0);
+                rtxtTextDisplay.Cut();
             }
             else
             {
@@ -635,13 +633,13 @@ namespace SolviFen.Presentation
         }
         private void Copy()
         {
-            Win32Helper.SendMessage(rtxtTextDisplay.Handle, 0X301, 0, 0);
+            rtxtTextDisplay.Copy();
         }
         private void Paste()
         {
             if (Clipboard.GetDataObject().GetDataPresent(DataFormats.Text))
             {
-                Win32Helper.SendMessage(rtxtTextDisplay.Handle, 0X302, 0, 0);
+                rtxtTextDisplay.Paste();
             }
             else
             {
@@ -650,15 +648,15 @@ namespace SolviFen.Presentation
         }
         private void Undo()
         {
-            Win32Helper.SendMessage(rtxtTextDisplay.Handle, 0x00C7, 0, 0);
+            rtxtTextDisplay.Undo();
         }
         private void Delete()
         {
-            Win32Helper.SendMessage(rtxtTextDisplay.Handle, 0X303, 0, 0);
+            rtxtTextDisplay.SelectedText = "";
         }
         private void EmptyUndoBuffer()
         {
-            Win32Helper.SendMessage(rtxtTextDisplay.Handle, EM_EMPTYUNDOBUFFER, 0, 0);
+            rtxtTextDisplay.ClearUndo();
         }
         private void SelectAll()
         {

@@ -380,15 +380,8 @@ namespace SolviFen.Presentation
 	        p.StartInfo = pi;
 	        p.Start();
 
-	        int dExitCode = 0;
-
-	        // Blocks the UI thread until the editor exits, polling every 200 ms.
-	        // GetExitCodeProcess reports 259 (STILL_ACTIVE) while the process runs.
-	        do
-	        {
-		        Win32Helper.WaitForSingleObject(p.Handle, 200);
-		        Win32Helper.GetExitCodeProcess(p.Handle, ref dExitCode);
-	        } while(dExitCode == 259);
+	        // Blocks the UI thread until the editor exits.
+	        p.WaitForExit();
 
 	        DateTime newTime = System.IO.File.GetLastWriteTimeUtc(overlay.LocalFileName);
 

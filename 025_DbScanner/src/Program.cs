@@ -63,6 +63,7 @@ namespace DbScanner
                     }
                 }
                 DbLoginLib.Session tsession = new DbLoginLib.Session();
+                DbScannerHelper.LoadCurUserRegistrySettings();
                 // A failed login ends the run. Each server connection is tried only when its
                 // authentication check passes, and a failed connect is logged and also ends the
                 // run.
@@ -107,7 +108,7 @@ namespace DbScanner
                         }
                     }
                 }
-                string DestinationDir = DbScannerHelper.BatchExportToDbArchiveFolder;
+                string DestinationDir = DbScannerHelper.SilentModeExportDir;
                 // With no exported batch, nothing is sent to the server.
                 if (expBatches.Count > 0)
                 {

@@ -303,6 +303,7 @@ namespace DbScanner
         /// </summary>
         private Thumbnail GetThumbnail(string fileName)
         {
+            fileName = fileName.Replace('\\', Path.DirectorySeparatorChar); // Image.FromFile takes no backslash paths under Mono
             string thmFileName = Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileNameWithoutExtension(fileName)) + ".thm";
             // write thumbnail file, return a 278px - by - 278px fixed size image
             Image tempImg;

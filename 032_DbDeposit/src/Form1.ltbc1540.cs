@@ -2073,7 +2073,7 @@ namespace DbDeposit
             {
                 /* Explorer initiated drop */
 
-                Array filenames = e.Data.GetData("FileName") as Array;
+                Array filenames = e.Data.GetData("FileName") as Array ?? e.Data.GetData(DataFormats.FileDrop) as Array;   // Mono's drops carry FileDrop only
 
                 if (filenames != null)
                 {
@@ -2953,7 +2953,7 @@ namespace DbDeposit
                 }
                 if (tag.StatusMessage != "")
                 {
-                    strfdbk = strfdbk + MessageFactory.GetString("ValidationReported") + ": " + MessageFactory.GetString("RequiredPresent") + "\r\n";
+                    strfdbk = strfdbk + MessageFactory.GetString("ValidationReported") + ": " + tag.StatusMessage + "\r\n";
                 }
                 if (strfdbk.Contains("dd/mm/yyyy"))
                 {

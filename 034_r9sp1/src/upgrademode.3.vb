@@ -32,10 +32,10 @@ Partial Public Class upgrademode
 My.Computer.FileSystem.GetFiles(licencelocation.Text, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.cal")
             If mylicence.Count > 0 Then
 
-                ' A path without a backslash is treated as no folder selected. The dialog opens
+                ' A path without a directory separator is treated as no folder selected. The dialog opens
                 ' again, but it only refills the text box, and analysis waits for the next Browse
                 ' click.
-                If licencelocation.Text.Contains("\") Then
+                If licencelocation.Text.Contains(IO.Path.DirectorySeparatorChar) Then
 
                     'write out info on the status bar
 

@@ -201,7 +201,7 @@ namespace DbCSArchive
                 return -2;
             string first = null;
             string lines = Failures(type, values, false, false, true, ref first);
-            return Answer(resultfile, lines + (first == null ? "VALID:1:Tag values are valid" : "VALID:0:" + first));
+            return Answer(resultfile, lines + (first == null ? "VALID:1" : "VALID:0:" + first));
         }
         #endregion
 
@@ -263,7 +263,7 @@ namespace DbCSArchive
                 }
                 return matches.Count;
             });
-            answer.Append("\n\f").Append(first != null ? "VALID:0:" + first : "VALID:1:" + found + " matching documents");
+            answer.Append("\n\f").Append(first != null ? "VALID:0:" + first : "VALID:1");
             return Answer(resultfile, answer.ToString());
         }
 

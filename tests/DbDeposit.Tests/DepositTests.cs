@@ -55,7 +55,7 @@ namespace DbDeposit.Tests
             using (Process p = Process.Start(psi))
             {
                 for (string line; (line = p.StandardOutput.ReadLine()) != null; )
-                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window="))
+                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window=") || line.StartsWith("status="))
                         lines.Add(line);
                 p.WaitForExit();
             }
@@ -103,6 +103,17 @@ namespace DbDeposit.Tests
             args[0] = "-i2";    // batch: the lookup's refusal ends the silent run, and the window opens
             Assert.Equal(new[] { "window=DbArchive Deposit", "box=Documents have not been deposited.", "exit=-100" }, Run(args));
             Assert.Empty(Archive());
+        }
+
+        [Fact]
+        public void WindowDeposit_RefusesABadValue_ThenArchivesTheDroppedFileWithTheValuesTyped()
+        {
+            // The server is asked for (and the reconnect confirmed) only while no earlier run has stored it.
+            Assert.Equal(new[] { "window=DbArchive Deposit", "status=The document failed. Validation reported: One or more fields have failed validation",
+                "box=The document has been archived.", "status=The tags are valid.", "exit=0" },
+                Run("--drop=" + Write("contract.txt", "signed contract"), "--fill=CONTRACT_NO=9|PARTY=Acme Ltd|START_DATE=31/31/2024;START_DATE=05/05/2024", "-dCONTRACT")
+                .FindAll(line => !line.EndsWith("reconnect?")));
+            Assert.Equal(new[] { "CONTRACT CONTRACT_NO=9 PARTY=Acme Ltd START_DATE=5/5/2024 CONTRACT_VALUE=0 pages=1" }, Archive());
         }
 
         [Fact]

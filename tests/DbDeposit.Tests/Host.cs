@@ -1,6 +1,9 @@
 using System;
+using System.Collections.Generic;
 using System.Reflection;
 using System.Windows.Forms;
+using Infragistics.Win.UltraWinGrid;
+using Infragistics.Win.UltraWinToolbars;
 
 // The name the login library grants through the user's DbArchive application, as DbDeposit's own.
 [assembly: AssemblyProduct("DbDeposit Client")]
@@ -10,13 +13,21 @@ namespace DbDeposit.Tests
     /// <summary>
     /// Test host: starts DbDeposit's Program.Main with the switches given and prints "exit=" with the exit
     /// code it leaves. Message boxes are printed ("box=") and answered Yes (or OK); a main window that opens is
-    /// printed ("window=") and closed.
+    /// printed ("window=") and closed. With first switches "--drop=FILE --fill=NAME=value|...;NAME=value|...", the
+    /// file is dropped on the window (the server asked for is localhost), and for each ';' part the values are typed
+    /// into the grid and Archive is clicked, printing the status text ("status=") after each click.
     /// </summary>
     public static class Host
     {
         [STAThread]
         public static int Main(string[] args)
         {
+            if (args.Length > 1 && args[0].StartsWith("--drop="))
+            {
+                drop = args[0].Substring(7);
+                fills = args[1].Substring(7).Split(';');
+                args = new List<string>(args).GetRange(2, args.Length - 2).ToArray();
+            }
             Application.Idle += Drive;
             typeof(Form1).Assembly.GetType("DbDeposit.Program").GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, new object[] { args });
             Console.WriteLine("exit=" + Environment.ExitCode);
@@ -29,6 +40,32 @@ namespace DbDeposit.Tests
         }
 
         private static bool seen;
+        private static string drop;
+        private static string[] fills;
+
+        private static void Call(Form form, string name, params object[] args)
+        {
+            form.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, args);
+        }
+
+        /// <summary>Drops the file, then types each part's values into the grid as a user does and clicks Archive.</summary>
+        private static void Deposit(Form1 main)
+        {
+            Call(main, "txtFile_DragDrop", main, new DragEventArgs(new DataObject(DataFormats.FileDrop, new[] { drop }), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
+            UltraGrid grid = Field<UltraGrid>(main, "dataGridFields");
+            UltraToolbarsManager toolbar = Field<UltraToolbarsManager>(main, "tbMgr");
+            foreach (string fill in fills)
+            {
+                foreach (string pair in fill.Split('|'))
+                {
+                    grid.ActiveRow = grid.Rows[Field<List<string>>(main, "m_tagnames").IndexOf(pair.Substring(0, pair.IndexOf('=')))];
+                    grid.ActiveRow.Cells[1].Value = pair.Substring(pair.IndexOf('=') + 1);
+                    Call(main, "dataGridFields_AfterExitEditMode", grid, EventArgs.Empty);
+                }
+                Call(main, "tbMgr_ToolClick", toolbar, new ToolClickEventArgs(toolbar.Tools["tbbtnSave"], null));
+                Console.WriteLine("status=" + Field<Control>(main, "txtStatus").Text.Replace("\r\n", " ").Trim());
+            }
+        }
 
         private static void Drive(object sender, EventArgs e)
         {
@@ -50,13 +87,23 @@ namespace DbDeposit.Tests
                     Field<Button>(form, "btnOK").PerformClick();
                     return;
                 }
+                if (form is frmInput)
+                {
+                    ((frmInput)form).Value1 = "localhost";    // the server settings asked at the first start
+                    Field<Button>(form, "btnOK").PerformClick();
+                    return;
+                }
                 if (form is Form1)
                     main = (Form1)form;
             }
             if (main != null && !seen)
             {
+                if (drop != null && (Field<UltraGrid>(main, "dataGridFields").Rows.Count == 0 || Field<bool>(main, "m_bformshownexecuted")))
+                    return;
                 seen = true;
                 Console.WriteLine("window=" + main.Text);
+                if (drop != null)
+                    Deposit(main);
                 main.BeginInvoke(new MethodInvoker(main.Close));
             }
         }

@@ -54,6 +54,7 @@ namespace SolviFen.Tests
             psi.WorkingDirectory = folder;
             psi.EnvironmentVariables["DBCSFAX_STORE"] = Path.Combine(folder, "server");
             psi.EnvironmentVariables["WINDIR"] = folder;
+            psi.EnvironmentVariables["DBLOGIN_STORE"] = Path.Combine(folder, "login");
             psi.EnvironmentVariables["SOLVIFEN_TEST_KEY"] = key;
             List<string> lines = new List<string>();
             using (Process p = Process.Start(psi))

@@ -3,7 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' Plays the user of the wizard from the modal loops' idle time (Mono raises Application.Idle
 ''' inside them): answers each message box (Yes where offered, else OK) and records
-''' its text; a screen shown as a dialog runs the action given for it, else it is recorded and hidden.
+''' its text; a screen shown as a dialog runs the action given for it, else it is recorded and hidden (a system dialog cancelled).
 ''' </summary>
 Public NotInheritable Class Screens
     Implements IDisposable
@@ -42,7 +42,12 @@ Public NotInheritable Class Screens
                     Actions.Remove(name)
                     act(f)
                 End If
-                If f.Visible Then f.Hide()
+                ' A system dialog (folder browser) is cancelled, as hiding it would leave its owner disabled under Mono.
+                If f.Visible AndAlso f.GetType().Assembly Is GetType(Form).Assembly Then
+                    f.DialogResult = DialogResult.Cancel
+                ElseIf f.Visible Then
+                    f.Hide()
+                End If
                 Return
             End If
         Next

@@ -171,13 +171,43 @@ Public Class WizardTests
         File.WriteAllText(Path.Combine(server, "Process", "old.def"), "R9")
         Directory.CreateDirectory(Path.Combine(server, "dbpdf"))
         File.WriteAllText(Path.Combine(server, "dbpdf", "DBPDF.def"), "R9")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchive", "Defs", "V1_SETTINGS.def"), Path.Combine(server, "dbpdf", "V1_SETTINGS.def"))
         Using screens As New Screens
             Screens.Handle(Wizard.Forms.updatemode, "Button1_Click")
         End Using
+        Assert.Equal("R10", Registry.GetValue(SETTINGS, "UPDATED", Nothing))
 
         Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "Process.PRER10UPDATE", "old.def")))
         Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
         Assert.True(File.Exists(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
+    End Sub
+
+    <Fact>
+    Public Sub UpgradeComparesInstalledWithNewLicencesAndAppliesCals()
+        UseServer()
+        Directory.CreateDirectory(Path.Combine(server, "DbMail"))
+        Directory.CreateDirectory(Path.Combine(server, "DbLogin", "CALS"))
+        Dim licences As String = Path.Combine(server, "licences")
+        Directory.CreateDirectory(licences)
+        File.WriteAllText(Path.Combine(licences, "site.cal"), "cal")
+        File.WriteAllText(Path.Combine(licences, "dbarchive.key"), "key")
+        Using upgrade As New r9sp1.upgrademode, screens As New Screens
+            upgrade.Show()
+            upgrade.FolderBrowserDialog1.SelectedPath = licences
+            Screens.Handle(upgrade, "newlicencebrowse_Click")
+            Assert.Empty(screens.Messages)
+            Assert.Equal("Installed", upgrade.mailfoundtb.Text)
+            Assert.Equal("Not Found", upgrade.maillicencefoundtb.Text)
+            Assert.Equal("Found", upgrade.dbarchivelicencefoundtb.Text)
+            Assert.Equal("Analysis complete. Click Next > to continue.", upgrade.ToolStripStatusLabel1.Text)
+            Assert.True(upgrade.upgradenextbutton.Enabled)
+            Assert.True(File.Exists(Path.Combine(server, "templic", "site.cal")))
+
+            Screens.Handle(upgrade, "upgradeclosebutton_Click")
+            Assert.StartsWith("This will close the ", screens.Messages(0))
+        End Using
+        Assert.False(Directory.Exists(Path.Combine(server, "templic")))
+        Assert.True(File.Exists(Path.Combine(server, "DbLogin", "CALS", "site.cal")))
     End Sub
 
     <Fact>

@@ -251,6 +251,8 @@ namespace DbWebQViewer
 			// accepted only when there are no SSL policy errors.
 			System.Net.ServicePointManager.ServerCertificateValidationCallback += new RemoteCertificateValidationCallback(delegate(object sender, X509Certificate certificate, X509Chain chain, SslPolicyErrors sslPolicyErrors) { return sslPolicyErrors == SslPolicyErrors.None; });
 			tbDisplay.Visible = false;
+			// Mono leaves an auto-sized ToolStrip in a ToolStripPanel at its first width, so buttons shown later overflow.
+			tbDisplay.LayoutCompleted += delegate { tbDisplay.Size = tbDisplay.PreferredSize; };
 			lvAnnotations.Visible = false;
 			this.Disposed += new EventHandler(uctlViewer_Disposed);
 			// Keeps the left panel at least 160 pixels wide.

@@ -49,9 +49,10 @@ namespace DbScanner.BusinessEntities
         }
 
         [XmlIgnore]
-        public string ScanDateTime
+        public DateTime ScanDateTime
         {
-            get { return (ScanDate + " " + ScanTime).Trim(); }
+            // ScanDate and ScanTime are kept in the UK form (dd/MM/yyyy HH:mm:ss).
+            get { DateTime d; DateTime.TryParseExact((ScanDate + " " + ScanTime).Trim(), new[] { "dd/MM/yyyy HH:mm:ss", "dd/MM/yyyy" }, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, out d); return d; }
         }
 
         [XmlIgnore]

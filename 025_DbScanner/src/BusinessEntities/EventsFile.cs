@@ -14,7 +14,8 @@ namespace DbScanner.BusinessEntities
 
         public void LoadEventsFile(string settingsKey)
         {
-            string folder = RegEdit.GetSetting(settingsKey, "BatchScanningFolder", "");
+            // The silent export works on the batch folder of its command line.
+            string folder = Helpers.DbScannerHelper.isSilentMode ? Helpers.DbScannerHelper.silentModeBatchDir : RegEdit.GetSetting(settingsKey, "BatchScanningFolder", "");
             FileName = string.IsNullOrEmpty(folder) || !Directory.Exists(folder) ? "" : Path.Combine(folder, "events.log");
         }
 

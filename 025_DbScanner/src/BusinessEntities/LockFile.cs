@@ -21,7 +21,8 @@ namespace DbScanner.BusinessEntities
         /// <summary>Names the lock file of the batch in the scanning folder of the settings key.</summary>
         public bool SetLockBatchId(string settingsKey, string batchName)
         {
-            string folder = RegEdit.GetSetting(settingsKey, "BatchScanningFolder", "");
+            // The silent export works on the batch folder of its command line.
+            string folder = Helpers.DbScannerHelper.isSilentMode ? Helpers.DbScannerHelper.silentModeBatchDir : RegEdit.GetSetting(settingsKey, "BatchScanningFolder", "");
             batchId = batchName;
             FileName = "";
             if (string.IsNullOrEmpty(folder) || !Directory.Exists(Path.Combine(folder, batchName)))

@@ -49,8 +49,8 @@ namespace DbScanner.BusinessEntities
         }
     }
 
-    /// <summary>The page count logs, kept as XML in the batch folder.</summary>
-    [Serializable]
+    /// <summary>The page count logs, kept as XML (root Profiles) in the batch folder.</summary>
+    [Serializable, System.Xml.Serialization.XmlRoot("Profiles")]
     public class ProfilesLog : List<ProfileLog>
     {
         /// <summary>The first log that lists one of the batches as invalid, or null.</summary>

@@ -7,7 +7,8 @@ namespace DBQuery.BusinessEntity
     public class Server
     {
         public string ServerName { get; set; }
-        public int ServerPort { get; set; }
+        /// <summary>-1 until set: the connection then takes the configured archive port.</summary>
+        public int ServerPort { get; set; } = -1;
         public string UserName { get; set; }
         public int Connected { get; set; }
     }
@@ -46,7 +47,7 @@ namespace DBQuery.BusinessEntity
         public int Position { get; set; }
         public string DocumentTypeName { get; set; }
         public string DocumentTypeDisplay { get; set; }
-        public FieldList Fields { get; set; }
+        public FieldList Fields { get; set; } = new FieldList();
     }
 
     /// <summary>The fields of a document type, also found by name.</summary>

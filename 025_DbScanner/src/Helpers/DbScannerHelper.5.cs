@@ -52,7 +52,7 @@ namespace DbScanner.Helpers
                 if (pfileName != "")
                     filename = pfileName;
                 else
-                    filename = Path.Combine(folder.FullName, String.Format("{0:MMddyyyyhhmmss}", UIFactory.GetCorrectValue("date", profileLog.ScanDateTime)) + scanProfile.ProfileName) + ".log";
+                    filename = Path.Combine(folder.FullName, String.Format("{0:MMddyyyyhhmmss}", DateTime.Parse(profileLog.ScanDateTime)) + scanProfile.ProfileName) + ".log";
 
                 string tab5 = "     ";
                 // An existing log file is never overwritten or appended to, so only the first

@@ -146,7 +146,7 @@ namespace DbScanner.Helpers
 
             if (!String.IsNullOrEmpty(BatchExportToDbArchiveFolder))
             {
-                list = docExportManager.ScanExportDirectory(list, batches, BatchExportToDbArchiveFolder, log, false);
+                list = docExportManager.ScanExportDirectory(list, batches, isSilentMode ? exportFrom : BatchExportToDbArchiveFolder, log, false);
             }
             if (!String.IsNullOrEmpty(BatchExportToDbCaptureFolder))
             {

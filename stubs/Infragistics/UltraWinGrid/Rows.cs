@@ -206,8 +206,8 @@ namespace Infragistics.Win.UltraWinGrid
         }
         internal List<UltraGridRow> Visible() { return list.FindAll(r => !r.Hidden && !r.IsFilteredOut); }
 
-        public void ExpandAll(bool recursive) { foreach (UltraGridRow r in list) { if (recursive) r.ExpandAll(); else r.Expanded = true; } }
-        public void CollapseAll(bool recursive) { foreach (UltraGridRow r in list) { if (recursive) r.CollapseAll(); else r.Expanded = false; } }
+        public void ExpandAll(bool recursive) { foreach (UltraGridRow r in list.ToArray()) { if (recursive) r.ExpandAll(); else r.Expanded = true; } }
+        public void CollapseAll(bool recursive) { foreach (UltraGridRow r in list.ToArray()) { if (recursive) r.CollapseAll(); else r.Expanded = false; } }
 
         public void Refresh(RefreshRow action)
         {

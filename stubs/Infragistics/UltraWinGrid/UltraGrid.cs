@@ -148,7 +148,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         /// <summary>Matches the band's columns (and child bands) to the properties of the list's objects.
         /// A child list takes the declared band of its key, else the declared band at its place (depth first).
-        /// The source's properties make the columns; declared columns a source with columns lacks are dropped.</summary>
+        /// The source's properties make the columns; declared or earlier bound columns a source with columns lacks are dropped.</summary>
         private void BuildBand(UltraGridBand band, PropertyDescriptorCollection props, UltraGridBand parent)
         {
             band.ParentBand = parent;
@@ -179,7 +179,7 @@ namespace Infragistics.Win.UltraWinGrid
             foreach (UltraGridColumn c in band.Columns.All)
             {
                 if (bound.Contains(c)) continue;
-                if (c.AutoCreated || (c.Declared && bound.Count > 0)) { band.Columns.RemoveInternal(c); band.SortedColumns.RemoveInternal(c); }
+                if (c.AutoCreated || ((c.Declared || c.IsBound) && bound.Count > 0)) { band.Columns.RemoveInternal(c); band.SortedColumns.RemoveInternal(c); }
                 c.PropertyDescriptor = null;
             }
             if (bound.Count > 0) band.Columns.Rebind(bound);
@@ -726,6 +726,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         public override bool AllowDrop { get { return base.AllowDrop; } set { base.AllowDrop = value; view.AllowDrop = value; } }
         protected override void OnContextMenuStripChanged(EventArgs e) { base.OnContextMenuStripChanged(e); view.ContextMenuStrip = ContextMenuStrip; }
+        protected override void OnContextMenuChanged(EventArgs e) { base.OnContextMenuChanged(e); view.ContextMenu = ContextMenu; }
 
         /// <summary>The key mapping for the key in the grid's state, performed; true when one applied.</summary>
         internal bool ProcessMappedKey(Keys keyData)
