@@ -56,6 +56,7 @@ namespace DbScanner
 
             ToggleImage();
             UpdateButtonState();
+            tbmMain.EventManager.SetEnabled(ToolbarEventIds.ToolClick, true);
         }
 
         #region Methods

@@ -187,7 +187,7 @@ Partial Public Class install
         windowsdrive = Environment.GetEnvironmentVariable("SystemRoot")
         My.Computer.FileSystem.CopyFile(windowsdrivefaxini, (windowsdrive & "\solvifen.ini"), True)
         Dim fax As New ProcessStartInfo
-        fax.FileName = Quote(Quote((main.serverlocation.Text & "\SolviFen\server.bat")))
+        fax.FileName = "cmd" : fax.Arguments = "/c " & Quote(main.serverlocation.Text & "\SolviFen\server.bat")
         fax.WindowStyle = ProcessWindowStyle.Hidden
         ' Process.Start does not wait. The set commands in server.bat only affect that batch's own
         ' process, so the lasting SolviFen values come from the registry writes below.
@@ -246,7 +246,7 @@ Partial Public Class install
         End Try
 
         Dim dbfaxbatch As New ProcessStartInfo
-        dbfaxbatch.FileName = Quote(Quote((main.serverlocation.Text & "\faxinstall.bat")))
+        dbfaxbatch.FileName = "cmd" : dbfaxbatch.Arguments = "/c " & Quote(main.serverlocation.Text & "\faxinstall.bat")
         dbfaxbatch.WindowStyle = ProcessWindowStyle.Hidden
         Try : Process.Start(dbfaxbatch) : Catch ex As Exception : End Try
         ' If the batch is still running after 2.5 s, the delete below can fail. That error is

@@ -302,7 +302,7 @@ Partial Public Class install
 
         Try
             ' Wait is True, so the batch runs to completion before it is deleted below.
-            Shell(Quote(main.serverlocation.Text & "\dbgreen.bat"), AppWinStyle.Hide, True)
+            Shell("cmd /c " & Quote(main.serverlocation.Text & "\dbgreen.bat"), AppWinStyle.Hide, True)
         Catch ex As Exception
         End Try
         System.Threading.Thread.Sleep(2000)
@@ -375,7 +375,7 @@ Partial Public Class install
         Try
             ' Waits for the batch so that the EDM Apache service exists before the net start
             ' below.
-            Shell(Quote(main.serverlocation.Text & "\EDMAPACHE.bat"), AppWinStyle.Hide, True)
+            Shell("cmd /c " & Quote(main.serverlocation.Text & "\EDMAPACHE.bat"), AppWinStyle.Hide, True)
         Catch ex As Exception
         End Try
         ToolStripToolStripProgressBar1.Value = 50

@@ -129,8 +129,8 @@ Partial Public Class install
         End Try
         Try
             ' Wait is True, so this blocks until the batch exits. It uses Shell's default timeout,
-            ' which waits without limit.
-            Shell(Quote(strAppDataPath & "\DBLU.bat"), AppWinStyle.Hide, True)
+            ' which waits without limit. The batch runs through cmd /c, as only Windows starts a .bat by itself.
+            Shell("cmd /c " & Quote(strAppDataPath & "\DBLU.bat"), AppWinStyle.Hide, True)
         Catch ex As Exception
         End Try
         ToolStripToolStripProgressBar1.Value = 30

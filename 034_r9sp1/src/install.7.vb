@@ -524,7 +524,7 @@ Partial Public Class install
                     InitBatchWriteLoc.WriteLine(Lnes(index))
                 Next
                 InitBatchWriteLoc.Close()
-                Shell(Quote(main.serverlocation.Text + "\initdba.bat"), AppWinStyle.Hide, False)
+                Shell("cmd /c " & Quote(main.serverlocation.Text + "\initdba.bat"), AppWinStyle.Hide, False)
             Catch ex As Exception
             End Try
         ElseIf dbtype.SelectedIndex = 1 Then
@@ -540,7 +540,7 @@ Partial Public Class install
                     InitBatchWriteLoc.WriteLine(Lnes(index))
                 Next
                 InitBatchWriteLoc.Close()
-                Shell(Quote(main.serverlocation.Text + "\initdba.bat"), AppWinStyle.Hide, False)
+                Shell("cmd /c " & Quote(main.serverlocation.Text + "\initdba.bat"), AppWinStyle.Hide, False)
             Catch ex As Exception
             End Try
         End If
@@ -828,7 +828,7 @@ Partial Public Class install
                     CatchCleanBatchWriteLoc.WriteLine(Lnes(index))
                 Next
                 CatchCleanBatchWriteLoc.Close()
-                Shell(Quote(main.serverlocation.Text + "\installcc.bat"), AppWinStyle.Hide, False)
+                Shell("cmd /c " & Quote(main.serverlocation.Text + "\installcc.bat"), AppWinStyle.Hide, False)
             Catch ex As Exception
             End Try
             ' The install batch file was started without waiting, so this pause comes before the
@@ -1058,7 +1058,7 @@ Partial Public Class install
                 CatchCleanBatchWriteLoc.Close()
                 ' Shell returns without waiting, so the batch file may still be in use when it is
                 ' deleted next. Any error from that delete is ignored.
-                Shell(Quote(main.serverlocation.Text + "\uninstallcc.bat"), AppWinStyle.Hide, False)
+                Shell("cmd /c " & Quote(main.serverlocation.Text + "\uninstallcc.bat"), AppWinStyle.Hide, False)
             Catch ex As Exception
             End Try
             Try
@@ -1084,7 +1084,7 @@ Partial Public Class install
                         removeSQLW1.WriteLine(Lnes(index))
                     Next
                     removeSQLW1.Close()
-                    Shell(Quote(main.serverlocation.Text + "\removesqlwrite.bat"), AppWinStyle.Hide, False)
+                    Shell("cmd /c " & Quote(main.serverlocation.Text + "\removesqlwrite.bat"), AppWinStyle.Hide, False)
                     System.Threading.Thread.Sleep(2000)
                     Dim removeSQLR As String = main.serverlocation.Text + "\removesqlread.bat"
                     Dim Lnes1(2) As String
@@ -1096,7 +1096,7 @@ Partial Public Class install
                         removeSQLR1.WriteLine(Lnes1(index1))
                     Next
                     removeSQLR1.Close()
-                    Shell(Quote(main.serverlocation.Text + "\removesqlread.bat"), AppWinStyle.Hide, False)
+                    Shell("cmd /c " & Quote(main.serverlocation.Text + "\removesqlread.bat"), AppWinStyle.Hide, False)
                     System.Threading.Thread.Sleep(2000)
                     Try
                         My.Computer.FileSystem.DeleteFile(main.serverlocation.Text + "\removesqlwrite.bat")
@@ -1114,7 +1114,7 @@ Partial Public Class install
                         WSDBARORA1.WriteLine(Lnes(index))
                     Next
                     WSDBARORA1.Close()
-                    Shell(Quote(main.serverlocation.Text + "\removeorawrite.bat"), AppWinStyle.Hide, False)
+                    Shell("cmd /c " & Quote(main.serverlocation.Text + "\removeorawrite.bat"), AppWinStyle.Hide, False)
                     System.Threading.Thread.Sleep(2000)
                     Dim RSDBARORA As String = main.serverlocation.Text + "\removeoraread.bat"
                     Dim Lnes1(2) As String
@@ -1126,7 +1126,7 @@ Partial Public Class install
                         RSDBARORA1.WriteLine(Lnes1(index1))
                     Next
                     RSDBARORA1.Close()
-                    Shell(Quote(main.serverlocation.Text + "\removeoraread.bat"), AppWinStyle.Hide, False)
+                    Shell("cmd /c " & Quote(main.serverlocation.Text + "\removeoraread.bat"), AppWinStyle.Hide, False)
                     System.Threading.Thread.Sleep(2000)
                     Try
                         My.Computer.FileSystem.DeleteFile(main.serverlocation.Text + "\removeorawrite.bat")

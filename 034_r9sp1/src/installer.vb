@@ -170,7 +170,7 @@ Partial Public Class install
                     Me.ToolStripToolStripProgressBar1.Value = 40
                     mywriter59.Close()
                     Try
-                        Shell(Quote(main.serverlocation.Text & "\DbCapture\dbcapinstall.bat"), AppWinStyle.MinimizedFocus, True)
+                        Shell("cmd /c " & Quote(main.serverlocation.Text & "\DbCapture\dbcapinstall.bat"), AppWinStyle.MinimizedFocus, True)
                     Catch ex As Exception
                     End Try
                     Me.Update()
@@ -725,7 +725,7 @@ Partial Public Class install
                         mywriter05.Close()
 
                         Try
-                            Shell(Quote(main.serverlocation.Text & "\DbCapture\dbcapinstallpdfwatcher.bat"), AppWinStyle.MinimizedNoFocus, True)
+                            Shell("cmd /c " & Quote(main.serverlocation.Text & "\DbCapture\dbcapinstallpdfwatcher.bat"), AppWinStyle.MinimizedNoFocus, True)
                         Catch ex As Exception
 
                         End Try

@@ -37,6 +37,8 @@ namespace SolviFen.DataAccess
             faxSetting.DefaultModem = SystemSettingHelper.GetDbClientSettingString("faxopt", "default_modem", AccessMode.PublicProfile, "default");
             faxSetting.LastFaxedCover = SystemSettingHelper.GetDbClientSettingString("faxopt", "last_faxed_cover", AccessMode.PublicProfile, String.Empty);
             faxSetting.LastFaxedModem = SystemSettingHelper.GetDbClientSettingString("faxopt", "last_faxed_modem", AccessMode.PublicProfile, String.Empty);
+            faxSetting.ManualEnableFax = GetManualEnableFax();
+            faxSetting.ManualEnableArchive = GetManualEnableArchive();
             return faxSetting;
         }
 

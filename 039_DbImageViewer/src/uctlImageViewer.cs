@@ -436,7 +436,8 @@ namespace DbImageViewer
             Graphics g = e.Graphics;
             if (m_displayheader)
             {
-                string header = string.Format("{0}  Page {1} of {2}  {3}%", Path.GetFileName(m_filename), m_pageidx + 1, m_pagescount, (int)Math.Round(m_zoom * 100));
+                // Without MultiPage the caller loads its document one page at a time: the image's own count is no page number.
+                string header = string.Format(m_multipage ? "{0}  Page {1} of {2}  {3}%" : "{0}  {3}%", Path.GetFileName(m_filename), m_pageidx + 1, m_pagescount, (int)Math.Round(m_zoom * 100));
                 using (Brush b = new SolidBrush(ForeColor))
                     g.DrawString(header, Font, b, AutoScrollPosition.X + 2, AutoScrollPosition.Y + 2);
             }

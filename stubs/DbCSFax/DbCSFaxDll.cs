@@ -101,7 +101,7 @@ namespace DbCSFax
         }
 
         /// <summary>The modems are the sections of dbmodem.ini.</summary>
-        static List<string> Modems()
+        internal static List<string> Modems()
         {
             List<string> names = new List<string>();
             foreach (var section in Spool.ReadIni(Spool.IniFile(3))) names.Add(section.Key);
@@ -362,6 +362,8 @@ namespace DbCSFax
                         case 'e': fax.Message += (fax.Message.Length > 0 ? Environment.NewLine : "") + data; break;
                         case 'C': fax["hardcopy"] = data; break;
                         case '+': fax.Attachments.Add(data); break;
+                        case 'o': fax.Overlay = data; break;
+                        case 'm': fax.Modem = data; break;
                     }
                 }
                 foreach (QueuedFax queued in faxes)

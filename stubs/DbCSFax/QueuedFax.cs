@@ -1,8 +1,9 @@
 // Stand-in for the fax server's queue entries and its scheduler. A fax is queue/<id>/fax.txt (the
 // 25 fields the queue report gives, one name=value a line), log.txt and docs/. With no modem, the
 // scheduler takes one step for each fax whenever a client reads the queue: queued (C) when due ->
-// converting (p) -> sending (P) -> sent (-); a missing document or cover fails the conversion (f); a
-// number the modem cannot dial (letters, or fewer than 3 digits) is retried (1, 2) and then failed (+).
+// converting (p) -> sending (P) -> sent (-); a missing document, cover or overlay fails the conversion (f);
+// a modem that dbmodem.ini does not define fails the fax (+); a number the modem cannot dial (letters, or
+// fewer than 3 digits) is retried (1, 2) and then failed (+).
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -23,7 +24,7 @@ namespace DbCSFax
         public readonly int Id;
         public readonly Dictionary<string, string> Values = new Dictionary<string, string>();
         public readonly List<string> Attachments = new List<string>();
-        public string Message = "";
+        public string Message = "", Overlay = "", Modem = "";
 
         public QueuedFax(int id)
         {
@@ -48,6 +49,8 @@ namespace DbCSFax
                 string name = line.Substring(0, eq), value = line.Substring(eq + 1);
                 if (name == "attach") fax.Attachments.Add(value);
                 else if (name == "message") fax.Message = value.Replace("^m^", Environment.NewLine);
+                else if (name == "overlay") fax.Overlay = value;
+                else if (name == "modem") fax.Modem = value;
                 else fax.Values[name] = value;
             }
             return fax;
@@ -80,6 +83,7 @@ namespace DbCSFax
             StringBuilder text = new StringBuilder();
             foreach (string field in Fields) text.Append(field).Append('=').Append(Values[field].Replace("\r", "").Replace("\n", " ")).AppendLine();
             foreach (string attachment in Attachments) text.Append("attach=").Append(attachment).AppendLine();
+            text.Append("overlay=").Append(Overlay).AppendLine().Append("modem=").Append(Modem).AppendLine();
             text.Append("message=").Append(Message.Replace("\r\n", "^m^").Replace("\n", "^m^")).AppendLine();
             File.WriteAllText(Path.Combine(Folder, "fax.txt"), text.ToString());
         }
@@ -161,15 +165,20 @@ namespace DbCSFax
                     if (!File.Exists(source)) { SetStatus("f", "Document " + Attachments[i] + " not found"); return; }
                     File.Copy(source, Path.Combine(Docs, (i + 2) + "_" + Path.GetFileName(source)), true);
                 }
+                if (Overlay.Length > 0 && !File.Exists(Spool.Entry("overlays", Overlay))) { SetStatus("f", "Overlay " + Overlay + " not found"); return; }
                 Attachments.Clear();
                 int pages = 0;
                 foreach (string doc in Documents()) pages += PageCount(doc);
                 this["pages"] = pages.ToString();
-                SetStatus("P", "Dialling " + this["phone"]);
+                if (Overlay.Length > 0) Log("Overlay " + Overlay + " laid over " + pages + " page(s)");
+                SetStatus("P", "Dialling " + this["phone"] + (Modem.Length > 0 ? " on modem " + Modem : ""));
             }
             else if (status == "P" || (int.TryParse(status, out tries) && tries >= 0))
             {
-                if (Dialable(this["phone"]))
+                // "default (G)" (or none) lets the server take any modem.
+                if (Modem.Length > 0 && !Modem.StartsWith("default") && !DbCSFaxDll.Modems().Contains(Modem))
+                    SetStatus("+", "Modem " + Modem + " not defined");
+                else if (Dialable(this["phone"]))
                 {
                     long bytes = 0;
                     foreach (string doc in Documents()) bytes += new FileInfo(doc).Length;

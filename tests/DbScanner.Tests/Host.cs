@@ -19,12 +19,16 @@ namespace DbScanner.Tests
     public static class Host
     {
         private static string[] logon;
+        private static string mode;
         private static Form acted;
         private static bool described;
+        /// <summary>A job's own answers to the windows it opens (message boxes too): true when it answered.</summary>
+        internal static Func<Form, bool> Answer;
 
         [STAThread]
         public static int Main(string[] args)
         {
+            mode = args[0];
             logon = args[1].Split(',');
             Session session = new Session();
             string err = "";
@@ -42,17 +46,17 @@ namespace DbScanner.Tests
             return 0;
         }
 
-        private static void Print(string name, object value)
+        internal static void Print(string name, object value)
         {
             Console.WriteLine(name + "=" + value);
         }
 
-        private static T Get<T>(Form form, string field)
+        internal static T Get<T>(Form form, string field)
         {
             return (T)form.GetType().GetField(field, BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Public).GetValue(form);
         }
 
-        private static void Click(Form form, string button)
+        internal static void Click(Form form, string button)
         {
             foreach (Control c in form.Controls)
                 if (c is Button && c.Text == button)
@@ -74,6 +78,8 @@ namespace DbScanner.Tests
             acted = form;
             form.FormClosed -= Closed;
             form.FormClosed += Closed;
+            if (Answer != null && Answer(form))
+                return;
             switch (form.GetType().Name)
             {
                 case "MessageBoxForm":
@@ -89,7 +95,7 @@ namespace DbScanner.Tests
                     // Described once its start (sign-in, settings, batches) has run.
                     Timer timer = new Timer();
                     timer.Interval = 3000;
-                    timer.Tick += delegate { timer.Stop(); if (!described) Describe(form); described = true; };
+                    timer.Tick += delegate { timer.Stop(); if (!described) Job(form); described = true; };
                     timer.Start();
                     break;
                 default:
@@ -97,6 +103,18 @@ namespace DbScanner.Tests
                     form.DialogResult = DialogResult.Cancel;
                     form.Close();
                     break;
+            }
+        }
+
+        /// <summary>The main window described, or the job of MainWindowJobsTests named instead of "start" run on it, then closed.</summary>
+        private static void Job(Form form)
+        {
+            if (mode == "start")
+                Describe(form);
+            else
+            {
+                typeof(Host).Assembly.GetType("DbScanner.Tests.MainWindowJobsTests").GetMethod(mode).Invoke(null, new object[] { form });
+                form.Close();
             }
         }
 

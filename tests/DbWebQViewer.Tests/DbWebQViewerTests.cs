@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Drawing;
 using System.Drawing.Imaging;
+using System.Drawing.Printing;
 using System.IO;
 using System.Reflection;
 using System.Text.RegularExpressions;
@@ -138,6 +139,65 @@ namespace DbWebQViewer.Tests
             Assert.True(attachment.Success);
             using (Image pages = Image.FromStream(new MemoryStream(Convert.FromBase64String(attachment.Groups[1].Value))))
                 Assert.Equal(2, pages.GetFrameCount(FrameDimension.Page));
+        }
+
+        [Fact]
+        public void FaxesTheDocumentOnTheClientThroughARequestFileForTheFaxClient()
+        {
+            const string general = @"HKEY_CURRENT_USER\SOFTWARE\VB and VBA Program Settings\dbclient\general";
+            Microsoft.Win32.Registry.SetValue(general, "fax_executable_path", "/bin/true");
+            try
+            {
+                using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+                using (Form host = Show())
+                {
+                    Call(host, "tbbtnFaxSplit_Click", null, EventArgs.Empty);
+                    Assert.Empty(boxes.Shown);
+                }
+            }
+            finally
+            {
+                Microsoft.Win32.Registry.SetValue(general, "fax_executable_path", "");
+            }
+            string[] request = File.ReadAllLines(Path.Combine(Path.GetTempPath(), "DbWebQ", m_blob.ToString(), "req.tmp"));
+            Assert.Equal("aDbArchive Request :- Document ID" + m_blob, request[2]);
+            string attachment = Assert.Single(request, line => line.StartsWith("+")).Substring(1).Replace('\\', '/');
+            using (Image pages = Image.FromFile(attachment))
+                Assert.Equal(2, pages.GetFrameCount(FrameDimension.Page));
+        }
+
+        [Fact]
+        public void PrintsThePagesOfTheDocumentOnTheClient()
+        {
+            DbPrint.DbPrintHandler printer = new DbPrint.DbPrintHandler();
+            for (int page = 1; page <= 2; page++)
+                printer.AddPrintRef("http://127.0.0.1:" + s_port + "/dbwebq?DbQCMD=GETBLOBCACHE&SID=" + m_sid + "&BLOB=" + m_blob + "&BLOBTYPE=255&PAGEIDX=" + page, 1);
+            // Mono prints only to an installed printer: the page loop of its print engine runs here onto
+            // A4 sheets (in hundredths of an inch) whose visible clip is empty, as its printer graphics report it.
+            MethodInfo printPage = typeof(PrintDocument).GetMethod("OnPrintPage", BindingFlags.NonPublic | BindingFlags.Instance);
+            System.Collections.Generic.List<Bitmap> sheets = new System.Collections.Generic.List<Bitmap>();
+            PrintPageEventArgs e;
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                do
+                {
+                    sheets.Add(new Bitmap(827, 1169));
+                    using (Graphics g = Graphics.FromImage(sheets[sheets.Count - 1]))
+                    {
+                        g.SetClip(Rectangle.Empty);
+                        e = new PrintPageEventArgs(g, new Rectangle(100, 100, 627, 969), new Rectangle(0, 0, 827, 1169), null);
+                        printPage.Invoke(printer, new object[] { e });
+                    }
+                } while (e.HasMorePages && sheets.Count < 3);
+                Assert.Empty(boxes.Shown);
+            }
+            Assert.Equal(2, sheets.Count);
+            // Each white page is stretched over the whole sheet, which is left clear where nothing is drawn.
+            foreach (Bitmap sheet in sheets)
+            {
+                Assert.Equal(Color.White.ToArgb(), sheet.GetPixel(1, 1).ToArgb());
+                Assert.Equal(Color.White.ToArgb(), sheet.GetPixel(sheet.Width - 2, sheet.Height - 2).ToArgb());
+            }
         }
     }
 }

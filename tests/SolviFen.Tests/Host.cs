@@ -7,6 +7,9 @@ using SolviFen.BusinessEntities;
 using SolviFen.BusinessLogic;
 using ZALBEREN.Globalization;
 
+// The name the sign-in checks against the applications of the user's environment, as SolviFen.exe's.
+[assembly: System.Reflection.AssemblyProduct("SolviFen")]
+
 namespace SolviFen.Tests
 {
     /// <summary>
@@ -26,6 +29,11 @@ namespace SolviFen.Tests
                 string key = Environment.GetEnvironmentVariable("SOLVIFEN_TEST_KEY");
                 SolviFenConstants.DbClientRegistryPath = Registry.CurrentUser.CreateSubKey(key + @"\dbclient");
                 SolviFenConstants.DbArchiveRegistryPath = Registry.CurrentUser.CreateSubKey(key + @"\dbarchive");
+                // As Main goes on when neither fax nor archive is licensed: fax on; then the client's folders.
+                SolviFenConstants.GlobalFaxImage = SolviFenConstants.GlobalManualEnableFax = true;
+                new FaxSettingBC().UpdateRegistryWithClientPathAndNode(Environment.CurrentDirectory);
+                new FaxSettingBC().SetClientDirectoryStructureGlobals(Environment.CurrentDirectory);
+                SolviFenConstants.DllVersionNo = new FaxSettingBC().DllVersionIdentify();
                 string[] job = args[0].Split('.');
                 string[] rest = new string[args.Length - 1];
                 Array.Copy(args, 1, rest, 0, rest.Length);
@@ -73,13 +81,26 @@ namespace SolviFen.Tests
             Console.WriteLine(name + "=" + value);
         }
 
-        /// <summary>As the client's start does: its folders from the settings, then the server on this machine.</summary>
+        /// <summary>As the client's start does: the server on this machine, kept as the default server.</summary>
         public static void Connect()
         {
-            new FaxSettingBC().SetClientDirectoryStructureGlobals(Environment.CurrentDirectory);
             Server server = new Server("localhost", SolviFenConstants.DEFAULT_PORT);
             if (!new ServerBC().Connect(server)) throw new InvalidOperationException("no fax server");
             new ServerBC().UpdateDefaultServer(server.Handle);
+            new ServerBC().UpdateRegistyWithServerConnect(server);
+            SolviFenConstants.DefaultServer = new ServerBC().GetDefaultServer();
+        }
+
+        /// <summary>Gives admin (password admin) the client's application in environment Live, which the sign-in asks for.</summary>
+        public static void AddApplication()
+        {
+            string err = "";
+            DbLoginLib.Session session = new DbLoginLib.Session();
+            session.Connect("localhost", "32000", 1024, 512, ref err);
+            session.GrantSession("admin", "admin", null, false, ref err);
+            SyriRia.DbLoginIf.DbCSAddApplicationToEnvironment("Live", "SolviFen");
+            SyriRia.DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Live", "SolviFen", "<SolviFen />");
+            session.EndSession();
         }
     }
 }

@@ -53,6 +53,12 @@ namespace SolviFen.Tests
 
         static void Click(Form form, string name) { Field<Button>(form, name).PerformClick(); }
 
+        /// <summary>A button's click handler, for buttons that take no focus (PerformClick passes them by).</summary>
+        static void Press(Form form, string handler)
+        {
+            form.GetType().GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+        }
+
         static void Call(object owner, string method)
         {
             owner.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(owner, null);
@@ -168,6 +174,100 @@ namespace SolviFen.Tests
         {
             Assert.Equal(new[] { "added=True", "taken refused=True", "system=bob:Bob Smith:555 0002", "box=A contact with the nickname bob already exists." },
                 Host.Run("ViewTests.PhoneBookJob"));
+        }
+    
+
+        /// <summary>
+        /// The command line as Main reads it: RQ:, FE: and TI: send the request file as the print
+        /// driver's job (service mode); RQ: alone with a missing file reports it and opens the console.
+        /// </summary>
+        public static void CommandLineJob(string[] args)
+        {
+            Host.Connect();
+            FaxSetting setting = new FaxSettingBC().Get();
+            setting.PdrvRaiseAdmin = false;
+            new FaxSettingBC().Update(setting);
+            File.WriteAllText("in.req", "REQ:1.1\r\ncCarol\r\nn555 0003\r\naInvoice\r\n");
+            MethodInfo parse = typeof(SolviFenViewHelper).GetMethod("SetEnvironmentFromCMDLine", BindingFlags.NonPublic | BindingFlags.Static);
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                On<FaxSendView>(f => { Click(f, "btnSend"); Host.Print("service", f.Text + "/" + (f.FaxSendMode == FaxSendMode.Service) + "/" + f.FaxOK); });
+                parse.Invoke(null, new object[] { new[] { "RQ:in.req", "FE:0000042F", "TI:Prices" } });
+                SolviFenViewHelper.LoadFaxSend();
+                On<FaxSendView>(f => { Host.Print("console", f.FaxSendMode == FaxSendMode.OperatorConsole); f.Close(); });
+                parse.Invoke(null, new object[] { new[] { "RQ:gone.req" } });
+                SolviFenViewHelper.LoadFaxSend();
+                Boxes(boxes);
+            }
+            PrintQueue();
+        }
+
+        [Fact]
+        public void CommandLine_RequestFileWithIdAndTitleIsSent_AMissingOneIsReported()
+        {
+            Assert.Equal(new[] { "service=Prices/True/True", "console=True", "box=The request file gone.req was not found.",
+                "0000042F0001=Carol/555 0003/Invoice/" }, Host.Run("ViewTests.CommandLineJob"));
+        }
+
+        /// <summary>
+        /// The admin window as Main opens it after the licence check: sign-in, the first-run server
+        /// and options dialogs, then a queued fax under each filter, cancelled and resent from the grid
+        /// with the scheduler stopped, and on its way once the scheduler starts again; then a modem added
+        /// to the server's modem file, which runs the modem set-up and shows the modems' status.
+        /// </summary>
+        public static void AdminJob(string[] args)
+        {
+            Host.AddApplication();
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                // The sign-in dialog (DbLoginLib's own form) takes admin/admin.
+                Application.Idle += delegate
+                {
+                    foreach (Form f in Application.OpenForms)
+                        if (f.GetType().Name == "LoginForm" && f.Visible && done.Add(f))
+                        {
+                            Form login = f;
+                            f.BeginInvoke((Action)(() => { Set(login, "txtUsername", "admin"); Set(login, "txtPassword", "admin"); Click(login, "btnOK"); }));
+                            return;
+                        }
+                };
+                On<ConfigurationView>(f => { Set(f, "cbServerName", "localhost"); Click(f, "btnOK"); });
+                On<OptionsView>(f => { Click(f, "btnOK"); Host.Print("options closed", !f.Visible); });
+                FaxAdminView view = SolviFenViewHelper.mainView;
+                Infragistics.Win.UltraWinGrid.UltraGrid grid = Field<Infragistics.Win.UltraWinGrid.UltraGrid>(view, "gv_FaxQueue");
+                Action<string> show = step => { foreach (Infragistics.Win.UltraWinGrid.UltraGridRow row in grid.Rows) Host.Print(step, ((Fax)row.ListObject).ToName + "/" + ((Fax)row.ListObject).FaxStatus); };
+                view.Shown += delegate
+                {
+                    Host.Print("node", SolviFenConstants.NodeIdentify + "/" + SolviFenConstants.DefaultServer.ServerName + "/" + SolviFenConstants.AdministrationMode);
+                    Call(view, "StopSchedulerMaintenance");
+                    File.WriteAllText(Path.Combine(SolviFenConstants.WorkDir, "00000001.REQ"), "REQ:1.1\r\n:Report\r\ncAlice\r\nn555 0001\r\n");
+                    new FaxBC().FaxSendRequest(SolviFenConstants.hServer, SolviFenConstants.WorkDir, "00000001");
+                    foreach (string filter in new[] { "ViewMyFax", "ViewOtherClientFax", "ViewAllFaxes" }) { Call(view, filter); show(filter); }
+                    grid.Selected.Rows.Add(grid.Rows[0]);
+                    Call(view, "CancelFax"); show("cancelled");
+                    grid.Selected.Rows.Add(grid.Rows[0]);
+                    Call(view, "RetryFax"); show("resent");
+                    Call(view, "StartSchedulerMaintenance"); show("started");
+                    On<FaxConfigurationView>(f => { Field<ComboBox>(f, "cbList").SelectedIndex = 2; Press(f, "btnOK_Click"); });
+                    On<FaxMessageView>(f => { Field<RichTextBox>(f, "rtxtTextDisplay").Text += "\n[fax1]\nport=/dev/ttyS0\n"; Press(f, "btnOK_Click"); });
+                    On<OptionMessageBoxView>(f => { Field<CheckBox>(f, "chkViewModemStatus").Checked = true; Press(f, "btnOK_Click"); });
+                    Call(view, "EditFaxConfigurationMaintenance");
+                    Host.Print("modems", string.Join(",", new FaxSettingBC().GetAvailableModemNames()));
+                    foreach (Form f in Application.OpenForms)
+                        if (f is FaxLogView) Host.Print("log", Field<RichTextBox>(f, "rtxtFaxLog").Text.Trim());
+                    view.Close();
+                };
+                SolviFenViewHelper.LoadFaxAdmin();
+                Boxes(boxes);
+            }
+        }
+
+        [Fact]
+        public void AdminView_SignsIn_ListsAQueuedFaxByFilter_CancelsResendsRunsTheSchedulerAndSetsUpAModem()
+        {
+            Assert.Equal(new[] { "options closed=True", "node=000/localhost/True", "ViewMyFax=Alice/Queued", "ViewAllFaxes=Alice/Queued",
+                "cancelled=Alice/Cancelled", "resent=Alice/Queued", "started=Alice/Converting",
+                "modems=fax1", "log=fax1: idle" }, Host.Run("ViewTests.AdminJob"));
         }
     }
 }

@@ -2,7 +2,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Plays the user of the wizard from the modal loops' idle time (Mono raises Application.Idle
-''' inside them): answers each message box (Yes where offered, else OK) and records
+''' inside them): answers each message box (Answer, Yes unless set, where Yes/No is offered, else OK) and records
 ''' its text; a screen shown as a dialog runs the action given for it, else it is recorded and hidden (a system dialog cancelled).
 ''' </summary>
 Public NotInheritable Class Screens
@@ -11,6 +11,7 @@ Public NotInheritable Class Screens
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Shown As New List(Of String)
     Public ReadOnly Actions As New Dictionary(Of String, Action(Of Form))
+    Public Answer As DialogResult = DialogResult.Yes
     Private last As Form
 
     Public Sub New()
@@ -27,7 +28,7 @@ Public NotInheritable Class Screens
                 Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Messages.Add(CStr(text.GetValue(f)))
                 Dim buttons As Object = f.GetType().GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
-                f.DialogResult = If(buttons.ToString().StartsWith("YesNo"), DialogResult.Yes, DialogResult.OK)
+                f.DialogResult = If(buttons.ToString().StartsWith("YesNo"), Answer, DialogResult.OK)
                 Return
             End If
         Next

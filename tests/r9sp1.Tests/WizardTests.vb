@@ -237,4 +237,85 @@ Public Class WizardTests
         Assert.Contains("AuthMethod=LOGIN", ini)
         Assert.Contains("AuthUsername=mailer", ini)
     End Sub
+
+    <Fact>
+    Public Sub ClientCheckAsksTheSignInServerForItsLicences()
+        UseServer()
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData))
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.appsserver.Text = "localhost"
+        Using screens As New Screens
+            Screens.Handle(install, "Button20_Click")
+            Assert.Empty(screens.Messages)
+            Assert.Contains("DbLUQuery -s " & Environment.MachineName & " -c cal -n ", File.ReadAllText(Path.Combine(server, "tools.log")))
+            ' The sign-in stand-in holds no client licence: every client leaves the tree.
+            Assert.Equal(0, install.TreeView1.Nodes.Count)
+            Assert.Equal("Check complete. Please select client(s) required and click Install.", install.ToolStripStatusLabel1.Text)
+            Assert.True(install.clientconfiginstallbutton.Enabled)
+
+            install.appsserver.Text = "elsewhere"
+            Screens.Handle(install, "Button20_Click")
+            Assert.Equal("The check has failed to find an installation on elsewhere,please check the address and try again.", screens.Messages(0))
+            Assert.False(install.clientconfiginstallbutton.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OcrInstallNeedsNet35Sp1AndRunsThroughItsDatabaseScreen()
+        Const NDP As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\NET Framework Setup\NDP\v3.5"
+        UseServer()
+        Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Microsoft\NET Framework Setup\NDP\v3.5", False)
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.ocrappsservertb.Text = "localhost" : install.importfolder.Text = Path.Combine(server, "import") : install.pdfpollingtb.Text = "30"
+        Using screens As New Screens
+            Screens.Handle(install, "Button15_Click")
+            Assert.StartsWith("ERROR: Microsoft.NET Framework 3.5 SP1 has not been detected", screens.Messages(0))
+        End Using
+        Assert.False(File.Exists(Path.Combine(server, "dbcapturepdffilewatcher.ini")))
+
+        Registry.SetValue(NDP, "SP", 1)
+        Using screens As New Screens
+            screens.Actions("ocr_sql") = Sub(f)
+                                             DirectCast(f, r9sp1.ocr_sql).sql_instance_name.Text = "localhost,1"
+                                             Screens.Handle(f, "Button1_Click")
+                                             f.Close()
+                                         End Sub
+            Screens.Handle(install, "Button15_Click")
+            Assert.StartsWith("ERROR: ABBYY has not been found on this distribution.", screens.Messages(0))
+            Assert.Contains("ocr_sql", screens.Shown)
+            Assert.Contains(screens.Messages, Function(m) m.StartsWith("You have not completed the SQL setup."))
+        End Using
+        Dim log As String = File.ReadAllText(Path.Combine(server, "tools.log"))
+        Assert.Contains("DbCapUtil.msi", log)
+        ' Its batch files ask the service control stand-in for the capture services and the PDF watcher.
+        Assert.Contains("sc create DbCSCaptureServerUnpack binPath= ", log)
+        Assert.Contains("sc create DbCapturePDFFileWatcher binPath= ", log)
+        Assert.Equal(server & "\DbCapture\Profile", Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "ProfileDir", Nothing))
+        Assert.Contains("cmd1-wait-time=30", File.ReadAllText(Path.Combine(server, "dbcapturepdffilewatcher.ini")))
+        Assert.True(File.Exists(Path.Combine(server, "import", "PDF", "POP_INVOICE", "INVOICEPDF.tag")))
+        Assert.Equal("1", Registry.GetValue(SETTINGS, "OCRServerConfig", Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub MainExitPromptKeepsTemplicOnNoAndDeletesItOnYes()
+        Directory.CreateDirectory(Path.Combine(server, "templic"))
+        Dim main = Wizard.Forms.main
+        Using screens As New Screens
+            main.Show()
+            main.serverlocation.Text = server
+            screens.Messages.Clear()
+            screens.Answer = DialogResult.No
+            Screens.Handle(main, "ExitToolStripMenuItem_Click")
+            Assert.StartsWith("This will close the ", screens.Messages(0))
+            Assert.True(Directory.Exists(Path.Combine(server, "templic")))
+            Assert.False(main.IsDisposed)
+
+            screens.Answer = DialogResult.Yes
+            Screens.Handle(main, "ExitToolStripMenuItem_Click")
+        End Using
+        Assert.False(Directory.Exists(Path.Combine(server, "templic")))
+        Assert.True(main.IsDisposed)
+    End Sub
 End Class

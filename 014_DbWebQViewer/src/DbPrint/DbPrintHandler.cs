@@ -665,7 +665,10 @@ namespace DbPrint
 
                 // Both flags are true when width exceeds height. Only whether they differ is used,
                 // to decide on rotation.
-                if (e.Graphics.VisibleClipBounds.Size.Width > e.Graphics.VisibleClipBounds.Size.Height)
+                // Mono's printer graphics report empty visible clip bounds: the page, as the clip, stands in.
+                bool bnovisible = e.Graphics.VisibleClipBounds.IsEmpty;
+                if (bnovisible) e.Graphics.SetClip(e.PageBounds);
+                if ((bnovisible ? e.Graphics.ClipBounds : e.Graphics.VisibleClipBounds).Width > (bnovisible ? e.Graphics.ClipBounds : e.Graphics.VisibleClipBounds).Height)
                     bPortraitPageUnit = true;
 
                 if (bitmap.Size.Width > bitmap.Size.Height)
@@ -688,7 +691,7 @@ namespace DbPrint
 
                     // The bitmap is stretched to fill the visible clip bounds. Its aspect ratio is
                     // not kept.
-                    e.Graphics.DrawImage((Image)bitmap, e.Graphics.VisibleClipBounds);
+                    e.Graphics.DrawImage((Image)bitmap, bnovisible ? e.Graphics.ClipBounds : e.Graphics.VisibleClipBounds);
 
                     if (gstate != null) e.Graphics.Restore(gstate);
                 }

@@ -6,7 +6,7 @@ namespace DbScanner
 {
     /// <summary>
     /// Shows the page thumbnails of the list view as squares of one size: the list view draws
-    /// its item images at that size.
+    /// its items as icons, their images at that size.
     /// </summary>
     public class UltraListViewThumbnailDrawFilter : IUIElementDrawFilter
     {
@@ -20,6 +20,7 @@ namespace DbScanner
             ThumbnailSize = thumbnailSize;
             listView.ViewSettingsIcons.ImageSize = thumbnailSize;
             listView.ViewSettingsDetails.ImageSize = thumbnailSize;
+            listView.View = UltraListViewStyle.Icons;
         }
     }
 }

@@ -261,7 +261,7 @@ namespace Infragistics.Win.UltraWinGrid
 
         internal bool PassesFilters(UltraGridRow row) { return row.Band.ColumnFilters.MeetsCriteria(row); }
 
-        internal bool ShowsFilterRow(UltraGridBand band) { return band.Resolve(o => o.FilterUIType) == FilterUIType.FilterRow; }
+        internal bool ShowsFilterRow(UltraGridBand band) { return band.Resolve(o => o.FilterUIType) == FilterUIType.FilterRow && band.Resolve(o => o.AllowRowFiltering) == DefaultableBoolean.True; }
 
         internal static bool IsCheckColumn(UltraGridColumn c)
         {
@@ -464,7 +464,8 @@ namespace Infragistics.Win.UltraWinGrid
             if (act != Activation.AllowEdit) return false;
             if (cell.Band.Resolve(o => o.AllowUpdate) == DefaultableBoolean.False) return false;
             CellClickAction click = cell.Column.CellClickAction != CellClickAction.Default ? cell.Column.CellClickAction : cell.Band.Resolve(o => o.CellClickAction);
-            if (click == CellClickAction.RowSelect || click == CellClickAction.CellSelect) return false;
+            // A cell that a click only selects is still edited from the keyboard (F2, typing, EnterEditMode).
+            if (click == CellClickAction.RowSelect) return false;
             PropertyDescriptor pd = cell.Column.PropertyDescriptor;
             return pd == null || !pd.IsReadOnly;
         }

@@ -1,0 +1,221 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using DbScanner.BusinessEntities;
+using DbScanner.Helpers;
+using Infragistics.Win.UltraWinGrid;
+using Infragistics.Win.UltraWinToolbars;
+using Xunit;
+
+namespace DbScanner.Tests
+{
+    /// <summary>
+    /// The review window and the page count check, driven as a user does on a batch written as
+    /// the scan writes it, on a fresh sign-in store and archive store.
+    /// </summary>
+    public class ReviewJobsTests : IDisposable
+    {
+        private readonly string folder = Path.Combine(Path.GetTempPath(), "DbScannerReview" + Guid.NewGuid().ToString("N"));
+        private readonly string batchFolder = DbScannerHelper.BatchScanningFolder;
+
+        public ReviewJobsTests()
+        {
+            Directory.CreateDirectory(Path.Combine(folder, "Batches"));
+            Environment.SetEnvironmentVariable("DBLOGIN_STORE", Path.Combine(folder, "login"));
+            Environment.SetEnvironmentVariable("DBARCHIVE_STORE", Path.Combine(folder, "archive"));
+            SyriRia.DbLoginIf.ConnectToDbLoginServer("localhost", "32000");
+            SyriRia.DbLoginIf.DbCSInternalLogon("admin", "admin");
+            SyriRia.DbLoginIf.DbCSAddApplicationToEnvironment("Live", "DbScanner");
+            SyriRia.DbLoginIf.DbCSAddApplicationToEnvironment("Live", "DbArchive");
+            DbScannerHelper.BatchScanningFolder = Path.Combine(folder, "Batches");
+            // Connected to the archive, as the main window is after sign-in, with its document types.
+            int reason = 0;
+            DbScannerHelper._hServer = DbCSArchive.ArchiveClient.DbCSConnect("localhost", 31417);
+            Assert.NotEqual(0, DbCSArchive.ArchiveClient.DbCSLogon(DbScannerHelper._hServer, "admin", "admin", ref reason));
+            DbScannerHelper._session = new DBQuery.BusinessEntity.Session { DocumentTypes = new DBQuery.BusinessEntity.DocumentTypes() };
+            DbScannerHelper.GetServerDocumentTypes(DbScannerHelper._hServer);
+            DbScannerHelper.isConnectDbArchive = true;
+        }
+
+        static ReviewJobsTests()
+        {
+            // The texts lie beside this assembly; the factories look for them beside the runner.
+            Assembly texts = Assembly.LoadFile(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "en-GB", "ZALBEREN.Languages.dll"));
+            typeof(ZALBEREN.Globalization.UIFactory).GetField("resourceManager", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, new System.Resources.ResourceManager("ZALBEREN.Languages.String.en-GB", texts));
+            typeof(ZALBEREN.Globalization.MessageFactory).GetField("resourceManager", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, new System.Resources.ResourceManager("ZALBEREN.Languages.Message.en-GB", texts));
+        }
+
+        public void Dispose()
+        {
+            DbScannerHelper.BatchScanningFolder = batchFolder;
+            Environment.SetEnvironmentVariable("DBLOGIN_STORE", null);
+            Environment.SetEnvironmentVariable("DBARCHIVE_STORE", null);
+            Directory.Delete(folder, true);
+        }
+
+        private static T Field<T>(object form, string name)
+        {
+            return (T)form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Public).GetValue(form);
+        }
+
+        private static void Call(object form, string method, params object[] args)
+        {
+            form.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, args);
+        }
+
+        /// <summary>Types the text into the grid's editor of the cell in edit mode.</summary>
+        private static void Type(Control grid, string text)
+        {
+            foreach (Control c in grid.Controls)
+            {
+                if (c is TextBox && c.Visible) { c.Text = text; return; }
+                Type(c, text);
+            }
+        }
+
+        /// <summary>Writes batch B1 of profile Invoices: one invoice of two pages, as the scan does.</summary>
+        private Batch WriteBatch()
+        {
+            ScanProfile profile = new ScanProfile { ProfileId = "P1", PageCountChecking = true, ProfileName = "Invoices", Destination = DestinationType.DbArchive, TagValidation = TagValidationType.Manual, SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "Invoice" } } };
+            Batch batch = new Batch { Name = "B1", Id = "B1", ProfileName = "Invoices", Profile = profile, State = BatchState.Checked, ScanUser = "admin" };
+            batch.Path = Path.Combine(Path.Combine(folder, "Batches"), batch.Name);
+            Directory.CreateDirectory(batch.Path);
+            Document doc = new Document(batch) { Name = "D1", DestinationType = DestinationType.DbArchive, DestinationName = "INVOICE" };
+            foreach (string[] tag in new[] { new[] { "INVOICE_NO", "A-100" }, new[] { "SUPPLIER", "Acme Ltd" }, new[] { "INVOICE_DATE", "05/03/2024" }, new[] { "AMOUNT", "125.50" } })
+                doc.DestinationFields.Add(new DestinationField { FieldName = tag[0], DefaultValue = tag[1] });
+            for (int n = 1; n <= 2; n++)
+            {
+                Page page = new Page(doc) { Name = "P" + n };
+                page.ScanImage.FrontFileName = "P" + n + ".TIF";
+                using (Bitmap image = new Bitmap(200, 100))
+                {
+                    using (Graphics g = Graphics.FromImage(image))
+                        g.DrawString("Page " + n, SystemFonts.DefaultFont, Brushes.Black, 10, 10);
+                    image.Save(Path.Combine(batch.Path, page.ScanImage.FrontFileName), ImageFormat.Tiff);
+                }
+                doc.Pages.Add(page);
+            }
+            batch.Documents.Add(doc);
+            string err = "";
+            Assert.True(batch.Write(Path.Combine(batch.Path, batch.Name), ref err), err);
+            // Read back as the main window reads the batch folder, with the user's profiles.
+            DbScannerHelper.UserScanProfiles = new ScanProfiles { profile };
+            Assert.True(DbScannerHelper.ReadBatches(false, false));
+            // The grid gives each batch its profile.
+            DbScannerHelper.Batches.ForEach(b => b.Profile = DbScannerHelper.FindProfile(b.ProfileName));
+            return DbScannerHelper.CopyList(DbScannerHelper.Batches).Find(b => b.Name == "B1");
+        }
+
+        [Fact]
+        public void Review_StepsThroughBothPages_AndSavesAnEditedTag()
+        {
+            Batch batch = WriteBatch();
+            // Opened for tag validation as the scan wizard opens it.
+            frmViewBatch review = new frmViewBatch { batches = new List<Batch> { batch }, m_ProfileList = new ScanProfiles { batch.Profile }, IsValidated = true, viewImageMode = ViewImageMode.Document, ToolbarName = "tbiTagValidation" };
+            List<string> captions = new List<string>();
+            string typed = null;
+            EventHandler idle = null;
+            idle = delegate
+            {
+                if (!review.Visible) return;
+                Application.Idle -= idle;
+                UltraToolbarsManager tools = Field<UltraToolbarsManager>(review, "tbmMain");
+                Action<string> click = key => typeof(UltraToolbarsManager).GetMethod("OnToolClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tools, new object[] { tools.Tools[key] });
+                captions.Add(review.Text);
+                click("tbiFront");
+                click("tbiNext");
+                captions.Add(review.Text);
+                // The amount typed into its cell; "." and "n" go into the cell, not to the next page.
+                UltraGrid grid = Field<UltraGrid>(review, "gvwTableDetail");
+                grid.ActiveCell = grid.Rows[3].Cells["DefaultValue"];
+                grid.PerformAction(UltraGridAction.EnterEditMode);
+                Type(grid, "99.00");
+                Call(review, "frmViewBatch_KeyPress", review, new KeyPressEventArgs('n'));
+                typed = grid.ActiveCell.Text;
+                click("tbiFirst");
+                captions.Add(review.Text);
+                review.Close();
+            };
+            Application.Idle += idle;
+            using (new TestSupport.MessageBoxWatcher())
+                review.ShowDialog();
+
+            Assert.Equal(new[] { "B1 - D1 - Page 1 of 2 - Tag Validation", "B1 - D1 - Page 2 of 2 - Tag Validation", "B1 - D1 - Page 1 of 2 - Tag Validation" }, captions);
+            Assert.Equal("99.00", typed);
+            Batch saved = new Batch { Name = "B1", Path = batch.Path };
+            string err = "";
+            Assert.True(saved.Get(Path.Combine(batch.Path, "B1"), false, ref err), err);
+            Assert.Equal("99.00", saved.Documents[0].DestinationFields.Find(f => f.FieldName == "AMOUNT").DefaultValue);
+            // The date, shown in the user's format, is kept in the batch file day first.
+            Assert.Equal(new DateTime(2024, 3, 5), DateTime.Parse(saved.Documents[0].DestinationFields.Find(f => f.FieldName == "INVOICE_DATE").DefaultValue, new System.Globalization.CultureInfo("en-GB")));
+        }
+    
+        /// <summary>Shows the dialog modally, runs act once it is up, and closes it if act left it open.</summary>
+        private static void Show(Form form, Action act)
+        {
+            EventHandler idle = null;
+            idle = delegate
+            {
+                if (!form.Visible) return;
+                Application.Idle -= idle;
+                act();
+                if (form.Visible) form.Close();
+            };
+            Application.Idle += idle;
+            using (new TestSupport.MessageBoxWatcher())
+                form.ShowDialog();
+        }
+
+        /// <summary>The page count check of the batch: the user reads the counts (actual ones, then the
+        /// expected pages entered last), enters the expected pages and clicks OK.</summary>
+        private string CheckPageCount(Batch batch, string expectedPages, out string actual)
+        {
+            frmPageCountChecking check = new frmPageCountChecking(new System.Collections.Hashtable { { "ViewEnteredValues", "1" } }) { lstSelectedBatch = new List<Batch> { batch } };
+            string shown = null;
+            Show(check, delegate
+            {
+                shown = Field<Control>(check, "txtActBatch").Text + "," + Field<Control>(check, "txtActDocument").Text + "," + Field<Control>(check, "txtActPage").Text + " expected " + Field<Control>(check, "txtExpPage").Text;
+                Field<Control>(check, "txtExpPage").Text = expectedPages;
+                Field<Infragistics.Win.Misc.UltraButton>(check, "btnOK").PerformClick();
+            });
+            actual = shown;
+            return (string)check.Tag;
+        }
+
+        [Fact]
+        public void PageCountCheck_MarksTheBatchInvalidOrChecked_AndTheReportShowsTheEnteredCounts()
+        {
+            Batch batch = WriteBatch();
+            // The scan logs the new batch with the counts it found.
+            DbScannerHelper.UpdateLogBatch("B1");
+            string actual;
+
+            Assert.Equal("FAILED", CheckPageCount(batch, "3", out actual));
+            Assert.Equal("1,1,2 expected 2", actual);
+            Assert.Equal(BatchState.Invalid, DbScannerHelper.Batches.Find(b => b.Name == "B1").State);
+
+            // The entered values are shown again; two pages expected pass the check.
+            Assert.Equal("OK", CheckPageCount(batch, "2", out actual));
+            Assert.Equal("1,1,2 expected 3", actual);
+            Batch saved = new Batch { Name = "B1", Path = batch.Path };
+            string err = "";
+            Assert.True(saved.Get(Path.Combine(batch.Path, "B1"), false, ref err), err);
+            Assert.Equal(BatchState.Checked, saved.State);
+
+            frmViewBatchReport report = new frmViewBatchReport(new List<string> { "B1" });
+            string expected = null, rows = null;
+            Show(report, delegate
+            {
+                expected = Field<Control>(report, "lblExpected").Text + " | " + Field<Control>(report, "lblActual").Text;
+                System.Data.DataTable table = (System.Data.DataTable)Field<UltraGrid>(report, "gvReport").DataSource;
+                rows = table.Rows.Count + ":" + string.Join(",", table.Rows[0].ItemArray);
+            });
+            Assert.Equal("Expected: 1 batch(es), 1 document(s), 2 page(s) | Actual: 1 batch(es), 1 document(s), 2 page(s)", expected);
+            Assert.Equal("1:B1,D1,INVOICE,2,0,NOT_VERIFIED", rows);
+        }
+    }
+}
