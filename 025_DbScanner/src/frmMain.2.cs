@@ -104,8 +104,7 @@ namespace DbScanner
             scanMode = ScanMode.AppendToBatch;
             m_scanProfile = batch.Profile;
 
-            ScanImage();
-            return false;
+            return ScanImage();
         }
 
         private bool EncryptBatch()
@@ -227,8 +226,7 @@ namespace DbScanner
             // document.
             scanMode = ScanMode.AppendToPage;
             m_scanProfile = document.ParentBatch.Profile;
-            ScanImage();
-            return false;
+            return ScanImage();
         }
 
         private void RenameDocumentGetLock()

@@ -39,7 +39,7 @@ namespace DbScanner
             int paperwidth = e.PageSettings.PaperSize.Width;
             int paperheight = e.PageSettings.PaperSize.Height;
             Bitmap bitMap = null;
-            bitMap = new Bitmap(_filePrints[this._currentPrintPage]);
+            bitMap = new Bitmap(_filePrints[this._currentPrintPage].Replace('\\', Path.DirectorySeparatorChar)); // Bitmap takes no backslash paths under Mono
 
             Size imageSize = GetDimensions(paperwidth, paperheight, ref bitMap);
 

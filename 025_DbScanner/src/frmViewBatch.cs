@@ -775,16 +775,14 @@ namespace DbScanner
                 if (_filePrints.Count > 0)
                 {
                     System.Drawing.Printing.PrintDocument prdPrintDoc = new System.Drawing.Printing.PrintDocument();
-                    IntPtr hdc = System.IntPtr.Zero;
                     PrintDialog dialog = new PrintDialog();
                     dialog.Document = prdPrintDoc;
                     DialogResult printResult = dialog.ShowDialog();
                     // Cancelling the dialog ends printing with nothing sent.
                     if (printResult != DialogResult.OK)
                         return;
-                    Graphics gfx = dialog.PrinterSettings.CreateMeasurementGraphics();
-                    hdc = gfx.GetHdc();
-                    
+                    // No device context is taken beforehand: nothing used it, and Mono has no printer
+                    // measurement graphics.
                     // The page counters are reset on every run, so printing starts from the first
                     // collected file. Each run uses a new PrintDocument, so the handler is
                     // attached once per run.

@@ -4,7 +4,7 @@
 // as files), the failed-entry log, BLOB fetch and conversion to TIFF/JPEG pages, and the MIME table.
 // Tag blocks are "DOCTYPE\nNAME:value\n..."; answers of validation are "NAME:2:message" lines for the
 // fields that fail and, from the server, a "VALID:<1 or 0>:message" line; a lookup answers "NAME:value"
-// lines, a form feed, then the VALID line. Deposit codes: 0 done, 1 not logged on, 2 unknown document type,
+// lines, a form feed on a line of its own, then the VALID line. Deposit codes: 0 done, 1 not logged on, 2 unknown document type,
 // 3 tag file not readable, 4 tag values refused, 5 BLOB file missing, 6 store not writable.
 using System;
 using System.Collections.Generic;
@@ -263,7 +263,7 @@ namespace DbCSArchive
                 }
                 return matches.Count;
             });
-            answer.Append("\n\f").Append(first != null ? "VALID:0:" + first : "VALID:1");
+            answer.Append("\n\f\n").Append(first != null ? "VALID:0:" + first : "VALID:1");
             return Answer(resultfile, answer.ToString());
         }
 

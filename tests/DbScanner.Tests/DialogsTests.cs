@@ -48,7 +48,7 @@ namespace DbScanner.Tests
         }
 
         /// <summary>Shows the dialog modally, runs act once it is up, and closes it if act left it open.</summary>
-        private static DialogResult Show(Form form, Action act)
+        internal static DialogResult Show(Form form, Action act)
         {
             EventHandler idle = null;
             idle = delegate

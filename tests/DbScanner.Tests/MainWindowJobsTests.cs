@@ -1,6 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.Diagnostics;
+using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using System.Reflection;
 using System.Windows.Forms;
@@ -13,7 +16,8 @@ namespace DbScanner.Tests
 {
     /// <summary>
     /// Main window jobs as a user does them from the program's start: each runs in the test host
-    /// (a child program, see Host) on a fresh sign-in store, and prints what it then finds.
+    /// (a child program, see Host) on a fresh sign-in store, with the Kofax scanner's feeder
+    /// holding four sheets, and prints what the batch folder then holds.
     /// </summary>
     public class MainWindowJobsTests
     {
@@ -21,13 +25,26 @@ namespace DbScanner.Tests
         {
             string self = typeof(Host).Assembly.Location;
             string store = Path.Combine(Path.GetTempPath(), "DbScannerJobs" + Guid.NewGuid().ToString("N"));
-            string batches = Path.Combine(store, "Batches");
+            string batches = Path.Combine(store, "Batches"), feeder = Path.Combine(store, "Feeder");
             Directory.CreateDirectory(batches);
-            // A scan source is defined (else the program asks for one first).
+            Directory.CreateDirectory(feeder);
+            // Sheets with a block of noise, so that none is taken for a blank page.
+            for (int i = 0; i < 4; i++)
+                using (Bitmap sheet = new Bitmap(300, 400))
+                {
+                    using (Graphics g = Graphics.FromImage(sheet))
+                    {
+                        g.Clear(Color.White);
+                        Random random = new Random(i);
+                        for (int n = 0; n < 2000; n++)
+                            g.FillRectangle(Brushes.Black, 20 + random.Next(250), 100 + random.Next(250), 2, 2);
+                    }
+                    sheet.Save(Path.Combine(feeder, "sheet" + i + ".png"), ImageFormat.Png);
+                }
             string source = Path.Combine(store, "Version One Shared", "ScanSources", "Kofax"), err = "";
             Directory.CreateDirectory(source);
             new DbAcqCommon.AcqSource { Name = "Scanner", AcquistionType = DbAcqCommon.Types.AcquisitionType.ACQ_KOFAX, KofaxChannelName = "Simulated Scanner" }.SaveXML(Path.Combine(source, "ScanSource.xml"), ref err);
-            // admin also has the archive, whose document types are the profiles' tables.
+            // admin also has the archive, whose document types the scanned documents take.
             string was = Environment.GetEnvironmentVariable("DBLOGIN_STORE");
             Environment.SetEnvironmentVariable("DBLOGIN_STORE", store);
             SyriRia.DbLoginIf.ConnectToDbLoginServer("localhost", "32000");
@@ -43,27 +60,22 @@ namespace DbScanner.Tests
             // The scan sources lie under the working folder where there is no common program files folder.
             psi.WorkingDirectory = store;
             psi.EnvironmentVariables["DBLOGIN_STORE"] = store;
+            psi.EnvironmentVariables["KOFAX_SCAN_FOLDER"] = feeder;
             psi.EnvironmentVariables["DBARCHIVE_STORE"] = Path.Combine(store, "archive");
             psi.EnvironmentVariables["XDG_CONFIG_HOME"] = Path.Combine(store, "config");
-            // The archive server is set up, as after the first run's setup, for the run only.
+            // The archive server is set up, as the first run's setup and close leave it (the version
+            // that run saved lets the start group the grid), for the run only.
             RegistryKey settings = Registry.CurrentUser.CreateSubKey(@"Software\ExampleVendor\DbScanner");
             Dictionary<string, object> saved = new Dictionary<string, object>();
-            foreach (string[] value in new[] { new[] { "DbArchiveServer", "localhost" }, new[] { "DbArchivePort", "31417" }, new[] { "FirstTimeInvoked", "1" }, new[] { "Release2", "1" } })
+            foreach (string[] value in new[] { new[] { "DbArchiveServer", "localhost" }, new[] { "DbArchivePort", "31417" }, new[] { "FirstTimeInvoked", "1" }, new[] { "Release2", "1" }, new[] { "ProductVersion", typeof(Host).Assembly.GetName().Version.ToString() } })
             {
                 saved[value[0]] = settings.GetValue(value[0]);
                 settings.SetValue(value[0], value[1]);
             }
             settings.Flush();
-            List<string> lines = new List<string>();
             try
             {
-                using (Process p = Process.Start(psi))
-                {
-                    for (string line; (line = p.StandardOutput.ReadLine()) != null; )
-                        if (line.Contains("="))
-                            lines.Add(line);
-                    p.WaitForExit();
-                }
+                return StartTests.Read(psi);
             }
             finally
             {
@@ -73,13 +85,107 @@ namespace DbScanner.Tests
                 settings.Close();
                 Directory.Delete(store, true);
             }
-            return lines;
         }
 
-        // In the host: main window members.
+        // In the host: main window members, the Kofax source and a one-click profile scanning from it.
         private static object Call(Form main, string method, params object[] args)
         {
             return main.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Public).Invoke(main, args);
+        }
+
+        /// <summary>The item's row made the grid's active and selected row, and the item the one acted on.</summary>
+        private static void Select(Form main, object item)
+        {
+            Call(main, "SetFocusTo", item);
+            main.GetType().GetField("m_SelectedObject", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(main, item);
+        }
+
+        /// <summary>The item's row right-clicked, and the command of its context menu chosen.</summary>
+        private static void Menu(Form main, object item, string command)
+        {
+            Select(main, item);
+            Infragistics.Win.UltraWinGrid.UltraGrid grid = Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain");
+            Call(main, "gridMain_MouseDown", grid, new MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0));
+            List<MenuItem> items = new List<MenuItem>();
+            foreach (MenuItem menu in grid.ContextMenu.MenuItems)
+            {
+                items.Add(menu);
+                foreach (MenuItem sub in menu.MenuItems)
+                    items.Add(sub);
+            }
+            items.Find(m => command.Equals(m.Tag)).PerformClick();
+        }
+
+        private static ScanProfile ScanFromKofax(Form main)
+        {
+            // The start (sign-in, settings, batches) ends with the grid bound to the batches.
+            for (DateTime end = DateTime.Now.AddSeconds(30); Host.Get<Control>(main, "gridMain").Visible == false || ((Infragistics.Win.UltraWinGrid.UltraGrid)Host.Get<Control>(main, "gridMain")).DataSource == null; )
+            {
+                Application.DoEvents();
+                if (DateTime.Now > end) break;
+            }
+            // The Kofax runtime is found through the registration of its two controls.
+            string runtime = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Kofax.dll");
+            foreach (string clsid in new[] { "{84BCAF04-5BB5-11CF-96D7-00AA004A32FB}", "{FACE0300-0008-11CF-AFBE-00AA006B77CB}" })
+                using (RegistryKey key = Registry.ClassesRoot.CreateSubKey(@"CLSID\" + clsid + @"\InprocServer32"))
+                    key.SetValue("", runtime);
+            ScanProfile profile = new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = "Kofax", DefaultScanSource = "Scanner", ToolbarOneClick = true,
+                Destination = DestinationType.DbArchive, SelectedTable = "INVOICE",
+                Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "INVOICE", Fields = new List<DestinationField>() } } };
+            DbScannerHelper.AddScanProfile(profile);
+            Call(main, "OneClickScan", profile.ProfileId);
+            return profile;
+        }
+
+        /// <summary>Each batch of the batch folder, read back from its file: name, then each document's name and page count.</summary>
+        private static void PrintBatches()
+        {
+            foreach (Batch b in DbScannerHelper.Batches)
+            {
+                Batch read = new Batch { Name = b.Name, Path = b.Path };
+                string err = "", line = b.Name.Substring(0, 3);
+                read.Get(Path.Combine(b.Path, b.Name), false, ref err);
+                line += " " + read.State;
+                foreach (Document d in read.Documents)
+                    line += " " + d.Name + ":" + d.Pages.Count;
+                Host.Print("batch", line);
+            }
+        }
+
+        public static void Scan(Form main)
+        {
+            ScanFromKofax(main);
+            PrintBatches();
+        }
+
+        public static void Pages(Form main)
+        {
+            ScanFromKofax(main);
+            // Yes to each question, a new name in each input box.
+            Queue<string> names = new Queue<string>(new[] { "Letters", "Contracts" });
+            Host.Answer = form =>
+            {
+                if (Yes(form)) return true;
+                if (form.GetType().Name != "frmInputBox") return false;
+                foreach (Control c in form.Controls)
+                    if (c is TextBox) c.Text = names.Dequeue();
+                form.DialogResult = DialogResult.OK;
+                return true;
+            };
+            // The batches are read again after each change.
+            Menu(main, DbScannerHelper.Batches[0].Documents[0].Pages[2], "cmiConvertToDocument");
+            PrintBatches();
+            Menu(main, DbScannerHelper.Batches[0].Documents[1].Pages[1], "cmiDeletePage");
+            PrintBatches();
+            Menu(main, DbScannerHelper.Batches[0].Documents[1], "cmiRelegateToPreviousDocument");
+            PrintBatches();
+            Menu(main, DbScannerHelper.Batches[0].Documents[0], "cmiAddPage");
+            PrintBatches();
+            Menu(main, DbScannerHelper.Batches[0].Documents[0], "cmiRenameDocument");
+            PrintBatches();
+            Menu(main, DbScannerHelper.Batches[0], "cmiGroupByProfile");
+            DataRowView group = (DataRowView)Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain").Rows[0].ListObject;
+            Host.Print("group", group["Name"]);
         }
 
         private static bool Yes(Form form)
@@ -117,12 +223,31 @@ namespace DbScanner.Tests
         }
 
         [Fact]
+        public void OneClickKofaxScan_MakesABatchOfTheFeedersSheets_AndOpensItsReview()
+        {
+            List<string> lines = Run("Scan");
+            Assert.Equal(new[] { "dialog=frmViewBatch", "batch=ODC Unchecked Doc1:4" }, lines);
+        }
+
+        [Fact]
         public void LocalProfiles_AddedAndDeletedInTheirDialog_AreTheMainWindowsProfiles()
         {
             List<string> lines = Run("Profiles");
             Assert.Equal(3, lines.Count);
             Assert.StartsWith("box=Are you sure you want to delete", lines[0]);
             Assert.Equal(new[] { "profile=Day scans", "saved=1" }, lines.GetRange(1, 2));
+        }
+
+        [Fact]
+        public void PageOperations_FromTheGridsContextMenu_AreWrittenToTheScannedBatchsFile()
+        {
+            List<string> lines = Run("Pages");
+            // From the grid's context menu: a page made a document, a page deleted, a document relegated
+            // to the one before, the feeder's four sheets added to it, it renamed; then the batches
+            // grouped by their profile.
+            Assert.Equal(new[] { "dialog=frmViewBatch", "batch=ODC Unchecked Doc1:2 Letters:2",
+                "box=Are you sure you want to delete this page?", "batch=ODC Unchecked Doc1:2 Letters:1",
+                "batch=ODC Unchecked Doc1:3", "batch=ODC Unchecked Doc1:7", "batch=ODC Unchecked Contracts:7", "group=Kofax" }, lines);
         }
     }
 }

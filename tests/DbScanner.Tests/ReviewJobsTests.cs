@@ -154,20 +154,40 @@ namespace DbScanner.Tests
             Assert.Equal(new DateTime(2024, 3, 5), DateTime.Parse(saved.Documents[0].DestinationFields.Find(f => f.FieldName == "INVOICE_DATE").DefaultValue, new System.Globalization.CultureInfo("en-GB")));
         }
     
-        /// <summary>Shows the dialog modally, runs act once it is up, and closes it if act left it open.</summary>
-        private static void Show(Form form, Action act)
+        [Fact]
+        public void ExportToDbCapture_TakesServerAndPortFromTheSLFile_AndWithoutALicensedSessionTheDocumentFails()
         {
-            EventHandler idle = null;
-            idle = delegate
+            Batch batch = WriteBatch();
+            batch.Documents[0].DestinationType = DestinationType.DbCapture;
+            batch.ServerName = "localhost";
+            batch.ServerPort = 31450;
+            string exportFolder = Path.Combine(folder, "ToCapture"), server = DbScannerHelper.DbCaptureServer;
+            int port = DbScannerHelper.DbCapturePort;
+            Assert.True(batch.Export(exportFolder));
+            DbArchiveExport.Log log = new DbArchiveExport.Log(Path.Combine(exportFolder, "DbCaptureExport.log"));
+            string docLog = Path.Combine(exportFolder, "B1", "D1.LOG");
+            try
             {
-                if (!form.Visible) return;
-                Application.Idle -= idle;
-                act();
-                if (form.Visible) form.Close();
-            };
-            Application.Idle += idle;
-            using (new TestSupport.MessageBoxWatcher())
-                form.ShowDialog();
+                // Another capture server than the one configured: refused before any call to it.
+                // The configured one: the document goes to its profile, which no licensed session can select here.
+                foreach (int configured in new[] { 31451, 31450 })
+                {
+                    DbScannerHelper.DbCaptureServer = "localhost";
+                    DbScannerHelper.DbCapturePort = configured;
+                    DbArchiveExport.DocExportInfo doc = new DbArchiveExport.DocExportManager().ScanExportDirectory(new List<DbArchiveExport.DocExportInfo>(), new List<Batch>(), exportFolder, log, false)[0];
+                    new DbArchiveExport.DocExportManager().ProcessDocument(doc, "B1", new DirectoryInfo(doc.Folder), log);
+                    Assert.Equal("FAILED", doc.Status);
+                    Assert.Contains(configured == 31451 ? "Unable to connect to server localhost" : "SelectProfile", File.ReadAllText(docLog));
+                    File.Delete(docLog);
+                }
+            }
+            finally
+            {
+                DbScannerHelper.DbCaptureServer = server;
+                DbScannerHelper.DbCapturePort = port;
+            }
+            // The batch stays in the export folder for a later try.
+            Assert.True(File.Exists(Path.Combine(exportFolder, "B1", "D1.SL")));
         }
 
         /// <summary>The page count check of the batch: the user reads the counts (actual ones, then the
@@ -176,7 +196,7 @@ namespace DbScanner.Tests
         {
             frmPageCountChecking check = new frmPageCountChecking(new System.Collections.Hashtable { { "ViewEnteredValues", "1" } }) { lstSelectedBatch = new List<Batch> { batch } };
             string shown = null;
-            Show(check, delegate
+            DialogsTests.Show(check, delegate
             {
                 shown = Field<Control>(check, "txtActBatch").Text + "," + Field<Control>(check, "txtActDocument").Text + "," + Field<Control>(check, "txtActPage").Text + " expected " + Field<Control>(check, "txtExpPage").Text;
                 Field<Control>(check, "txtExpPage").Text = expectedPages;
@@ -208,7 +228,7 @@ namespace DbScanner.Tests
 
             frmViewBatchReport report = new frmViewBatchReport(new List<string> { "B1" });
             string expected = null, rows = null;
-            Show(report, delegate
+            DialogsTests.Show(report, delegate
             {
                 expected = Field<Control>(report, "lblExpected").Text + " | " + Field<Control>(report, "lblActual").Text;
                 System.Data.DataTable table = (System.Data.DataTable)Field<UltraGrid>(report, "gvReport").DataSource;

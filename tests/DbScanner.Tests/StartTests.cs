@@ -25,21 +25,27 @@ namespace DbScanner.Tests
             psi.RedirectStandardOutput = true;
             psi.WorkingDirectory = Path.GetDirectoryName(self);
             psi.EnvironmentVariables["DBLOGIN_STORE"] = store;
-            List<string> lines = new List<string>();
             try
             {
-                using (Process p = Process.Start(psi))
-                {
-                    for (string line; (line = p.StandardOutput.ReadLine()) != null; )
-                        if (line.Contains("="))
-                            lines.Add(line);
-                    p.WaitForExit();
-                }
+                return Read(psi);
             }
             finally
             {
                 if (Directory.Exists(store))
                     Directory.Delete(store, true);
+            }
+        }
+
+        /// <summary>Runs the host program and returns the "name=value" lines it prints.</summary>
+        internal static List<string> Read(ProcessStartInfo psi)
+        {
+            List<string> lines = new List<string>();
+            using (Process p = Process.Start(psi))
+            {
+                for (string line; (line = p.StandardOutput.ReadLine()) != null; )
+                    if (line.Contains("="))
+                        lines.Add(line);
+                p.WaitForExit();
             }
             return lines;
         }

@@ -628,11 +628,11 @@ namespace DbArchiveExport
             string error = "";
             string dbcServer = DbScannerHelper.DbCaptureServer;
             string dbcPort = DbScannerHelper.DbCapturePort.ToString();
-            string[] dbserver = objdoc.Server.Split(':');
+            // The .SL file gives the server and the port on lines of their own.
+            string[] dbserver = (objdoc.Server + ":" + objdoc.Port).Split(':');
 
-            // Server must be "host:port" and match the configured capture server and port exactly.
-            // A missing .SL file leaves Server empty, so Split gives one element and the document
-            // fails here.
+            // Server and port must match the configured capture server and port exactly. A
+            // missing .SL file leaves both empty, so the document fails here.
             if (dbserver == null || dbserver.Length < 2 || dbcServer != dbserver[0] || dbcPort != dbserver[1])
             {
                 objdoc.Status = "FAILED";
