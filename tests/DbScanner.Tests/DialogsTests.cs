@@ -20,6 +20,14 @@ namespace DbScanner.Tests
     /// </summary>
     public class DialogsTests
     {
+        private static readonly string store = Path.Combine(Path.GetTempPath(), "DbScannerDialogs" + Guid.NewGuid().ToString("N"));
+
+        // The store again for each test: other classes' tests (which also show dialogs through Show) set their own.
+        public DialogsTests()
+        {
+            Environment.SetEnvironmentVariable("DBLOGIN_STORE", store);
+        }
+
         static DialogsTests()
         {
             // The texts lie beside this assembly; the factories look for them beside the runner.
@@ -27,7 +35,6 @@ namespace DbScanner.Tests
             typeof(UIFactory).GetField("resourceManager", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, new ResourceManager("ZALBEREN.Languages.String.en-GB", texts));
             typeof(MessageFactory).GetField("resourceManager", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, new ResourceManager("ZALBEREN.Languages.Message.en-GB", texts));
 
-            string store = Path.Combine(Path.GetTempPath(), "DbScannerDialogs" + Guid.NewGuid().ToString("N"));
             Environment.SetEnvironmentVariable("DBLOGIN_STORE", store);
             AppDomain.CurrentDomain.ProcessExit += delegate { if (Directory.Exists(store)) Directory.Delete(store, true); };
             SyriRia.DbLoginIf.ConnectToDbLoginServer("localhost", "32000");

@@ -181,6 +181,8 @@ namespace DbScanner.Tests
             // The exported folder leaves the export folder: moved to the exported folder, or purged where that path has a dot.
             Assert.False(Directory.Exists(Path.Combine(Path.Combine(Path.Combine(folder, "config"), "ExportTemp"), "B1")));
             Assert.Equal(!folder.Contains("."), File.Exists(Path.Combine(Path.Combine(Path.Combine(folder, "Exported"), "B1"), "D1.DL")));
+            // The batch left the scanning folder, its lock with it.
+            Assert.False(Directory.Exists(Path.Combine(Path.Combine(folder, "Batches"), "B1")));
         }
 
         [Fact]

@@ -5,6 +5,7 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using DbScanner.BusinessEntities;
@@ -16,8 +17,8 @@ namespace DbScanner.Tests
 {
     /// <summary>
     /// Main window jobs as a user does them from the program's start: each runs in the test host
-    /// (a child program, see Host) on a fresh sign-in store, with the Kofax scanner's feeder
-    /// holding four sheets, and prints what the batch folder then holds.
+    /// (a child program, see Host) on a fresh sign-in store, with the Kofax and TWAIN scanners'
+    /// feeder holding four sheets, and prints what the batch folder then holds.
     /// </summary>
     public class MainWindowJobsTests
     {
@@ -44,6 +45,10 @@ namespace DbScanner.Tests
             string source = Path.Combine(store, "Version One Shared", "ScanSources", "Kofax"), err = "";
             Directory.CreateDirectory(source);
             new DbAcqCommon.AcqSource { Name = "Scanner", AcquistionType = DbAcqCommon.Types.AcquisitionType.ACQ_KOFAX, KofaxChannelName = "Simulated Scanner" }.SaveXML(Path.Combine(source, "ScanSource.xml"), ref err);
+            source = Path.Combine(store, "Version One Shared", "ScanSources", "Twain");
+            Directory.CreateDirectory(source);
+            new DbAcqCommon.AcqSource { Name = "Duplex", AcquistionType = DbAcqCommon.Types.AcquisitionType.ACQ_TWAIN }.SaveXML(Path.Combine(source, "ScanSource.xml"), ref err);
+            new DbAcqCommon.TWAINProps { DeviceDriverName = TwainLib.Twain.SourceName, DefaultDuplex = true, DeleteBackPageEnabled = false }.SaveXML(Path.Combine(source, "DbTWAIN.xml"), ref err);
             // admin also has the archive, whose document types the scanned documents take.
             string was = Environment.GetEnvironmentVariable("DBLOGIN_STORE");
             Environment.SetEnvironmentVariable("DBLOGIN_STORE", store);
@@ -61,6 +66,7 @@ namespace DbScanner.Tests
             psi.WorkingDirectory = store;
             psi.EnvironmentVariables["DBLOGIN_STORE"] = store;
             psi.EnvironmentVariables["KOFAX_SCAN_FOLDER"] = feeder;
+            psi.EnvironmentVariables["TWAINLIB_SCANNER_DIR"] = feeder;
             psi.EnvironmentVariables["DBARCHIVE_STORE"] = Path.Combine(store, "archive");
             psi.EnvironmentVariables["XDG_CONFIG_HOME"] = Path.Combine(store, "config");
             // The archive server is set up, as the first run's setup and close leave it (the version
@@ -152,9 +158,19 @@ namespace DbScanner.Tests
             }
         }
 
+        /// <summary>The one-click profile scanning both sides from the TWAIN source, to a destination chosen later.</summary>
+        private static void ScanFromTwain(Form main)
+        {
+            ScanProfile profile = new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = "Twain", DefaultScanSource = "Duplex", ToolbarOneClick = true, DuplexByDefault = true,
+                Destination = DestinationType.Indeterminate, SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "INVOICE", Fields = new List<DestinationField>() } } };
+            DbScannerHelper.AddScanProfile(profile);
+            Call(main, "OneClickScan", profile.ProfileId);
+        }
+
         public static void Scan(Form main)
         {
             ScanFromKofax(main);
+            ScanFromTwain(main);
             PrintBatches();
         }
 
@@ -186,6 +202,27 @@ namespace DbScanner.Tests
             Menu(main, DbScannerHelper.Batches[0], "cmiGroupByProfile");
             DataRowView group = (DataRowView)Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain").Rows[0].ListObject;
             Host.Print("group", group["Name"]);
+            // A duplex batch to a destination chosen later: a page's back side deleted, the document sent to contracts.
+            ScanFromTwain(main);
+            Batch twain = DbScannerHelper.Batches.Find(b => b.ProfileName == "Twain");
+            // Both sides shown, which offers deleting one.
+            ((Infragistics.Win.UltraWinToolbars.StateButtonTool)Host.Get<Infragistics.Win.UltraWinToolbars.UltraToolbarsManager>(main, "tbmMainToolbar").Tools["tbiOnlyDisplayFrontPage"]).Checked = true;
+            Call(main, "ExecuteCommand", "tbiOnlyDisplayFrontPage");
+            Menu(main, twain.Documents[0].Pages[0], "cmiDeleteSide");
+            Host.Answer = form =>
+            {
+                if (Yes(form)) return true;
+                if (form.GetType().Name != "frmSelectTable") return false;
+                Infragistics.Win.UltraWinEditors.UltraComboEditor table = Host.Get<Infragistics.Win.UltraWinEditors.UltraComboEditor>(form, "cboTable");
+                table.SelectedIndex = table.Items.IndexOf(table.Items.All.First(i => i.DataValue.ToString() == "CONTRACT"));
+                Host.Click(form, "btnOK");
+                return true;
+            };
+            Menu(main, DbScannerHelper.Batches.Find(b => b.ProfileName == "Twain").Documents[0], "cmiChangeDestination");
+            Batch read = new Batch { Name = twain.Name, Path = twain.Path };
+            string err = "";
+            read.Get(Path.Combine(twain.Path, twain.Name), false, ref err);
+            Host.Print("twain", read.Documents[0].DestinationName + " sides " + read.Documents[0].Pages.Sum(pg => pg.Sides));
         }
 
         private static bool Yes(Form form)
@@ -223,10 +260,11 @@ namespace DbScanner.Tests
         }
 
         [Fact]
-        public void OneClickKofaxScan_MakesABatchOfTheFeedersSheets_AndOpensItsReview()
+        public void OneClickKofaxAndTwainScans_MakeABatchEachOfTheFeedersSheets_AndOpenTheirReview()
         {
             List<string> lines = Run("Scan");
-            Assert.Equal(new[] { "dialog=frmViewBatch", "batch=ODC Unchecked Doc1:4" }, lines);
+            // The TWAIN profile's destination is chosen later, so its review finds nothing to validate.
+            Assert.Equal(new[] { "dialog=frmViewBatch", "box=There is nothing to validate: all documents are valid or indeterminate.", "batch=ODC Unchecked Doc1:4", "batch=ODC Unchecked Doc1:4" }, lines);
         }
 
         [Fact]
@@ -244,10 +282,12 @@ namespace DbScanner.Tests
             List<string> lines = Run("Pages");
             // From the grid's context menu: a page made a document, a page deleted, a document relegated
             // to the one before, the feeder's four sheets added to it, it renamed; then the batches
-            // grouped by their profile.
+            // grouped by their profile; of a duplex batch to a destination chosen later, a side deleted and
+            // the document sent to contracts.
             Assert.Equal(new[] { "dialog=frmViewBatch", "batch=ODC Unchecked Doc1:2 Letters:2",
                 "box=Are you sure you want to delete this page?", "batch=ODC Unchecked Doc1:2 Letters:1",
-                "batch=ODC Unchecked Doc1:3", "batch=ODC Unchecked Doc1:7", "batch=ODC Unchecked Contracts:7", "group=Kofax" }, lines);
+                "batch=ODC Unchecked Doc1:3", "batch=ODC Unchecked Doc1:7", "batch=ODC Unchecked Contracts:7", "group=Kofax",
+                "box=There is nothing to validate: all documents are valid or indeterminate.", "box=Are you sure you want to delete this side?", "twain=CONTRACT sides 7" }, lines);
         }
     }
 }

@@ -155,6 +155,44 @@ namespace DbScanner.Tests
         }
     
         [Fact]
+        public void Lookup_FromTheReviewToolbar_OffersTheArchivesSuppliersInTheTagsDropDown()
+        {
+            // Two invoices of other suppliers in the archive.
+            string tags = Path.Combine(folder, "tags.txt"), image = Path.Combine(folder, "page.tif");
+            new Bitmap(10, 10).Save(image, ImageFormat.Tiff);
+            foreach (string supplier in new[] { "Acme Ltd", "Bolt plc" })
+            {
+                File.WriteAllText(tags, "INVOICE\nINVOICE_NO:X-" + supplier.Length + "\nSUPPLIER:" + supplier + "\nINVOICE_DATE:01/02/2024\nAMOUNT:10.00");
+                int blob = 0;
+                Assert.Equal(0, DbCSArchive.ArchiveClient.UniversalAddSingleDocument(DbScannerHelper._hServer, tags, image, null, 2, "test", ref blob));
+            }
+            Batch batch = WriteBatch();
+            batch.Documents[0].DestinationFields.Find(f => f.FieldName == "SUPPLIER").DefaultValue = "";
+            batch.Profile.Tables[0].Fields = new List<DestinationField> { new DestinationField { FieldName = "INVOICE_NO", PassedServerLookup = true }, new DestinationField { FieldName = "SUPPLIER", PassedServerLookup = true } };
+            DbScannerHelper.m_handleServer = DbScannerHelper._hServer;
+            frmViewBatch review = new frmViewBatch { batches = new List<Batch> { batch }, m_ProfileList = new ScanProfiles { batch.Profile }, IsValidated = true, viewImageMode = ViewImageMode.Document, ToolbarName = "tbiTagValidation" };
+            List<string> choices = new List<string>();
+            EventHandler idle = null;
+            idle = delegate
+            {
+                if (!review.Visible) return;
+                Application.Idle -= idle;
+                UltraToolbarsManager tools = Field<UltraToolbarsManager>(review, "tbmMain");
+                typeof(UltraToolbarsManager).GetMethod("OnToolClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tools, new object[] { tools.Tools["tbiExecuteLookup"] });
+                // The supplier's cell offers the archive's suppliers and shows the first.
+                UltraGridCell cell = Field<UltraGrid>(review, "gvwTableDetail").Rows[1].Cells["DefaultValue"];
+                choices.Add(cell.Text);
+                foreach (System.Data.DataRow row in ((System.Data.DataTable)((UltraDropDown)cell.ValueList).DataSource).Rows)
+                    choices.Add(row[0].ToString());
+                review.Close();
+            };
+            Application.Idle += idle;
+            using (new TestSupport.MessageBoxWatcher())
+                review.ShowDialog();
+            Assert.Equal(new[] { "Acme Ltd", "Acme Ltd", "Bolt plc" }, choices);
+        }
+
+        [Fact]
         public void ExportToDbCapture_TakesServerAndPortFromTheSLFile_AndWithoutALicensedSessionTheDocumentFails()
         {
             Batch batch = WriteBatch();

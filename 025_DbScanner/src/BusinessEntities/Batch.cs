@@ -202,7 +202,7 @@ namespace DbScanner.BusinessEntities
         /// <summary>
         /// Writes the batch for export to targetPath\Name: the list of documents (.BL) and per
         /// document its images (.DL, with copies of the images), server (.SL), profiles (.PL) and
-        /// tags (.TAG), as the export reads them.
+        /// tags (.TAG), as the export reads them; the batch's own folder is then removed.
         /// </summary>
         public bool Export(string targetPath)
         {
@@ -232,6 +232,8 @@ namespace DbScanner.BusinessEntities
                     File.WriteAllText(docFile + ".TAG", tag.ToString());
                 }
                 File.WriteAllText(System.IO.Path.Combine(dir, Name + ".BL"), bl.ToString());
+                // The batch moves to the export folder: its scanning folder goes, with the lock the export took.
+                Directory.Delete(Path, true);
                 return true;
             }
             catch (Exception ex)
