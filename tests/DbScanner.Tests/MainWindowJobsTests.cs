@@ -178,8 +178,8 @@ namespace DbScanner.Tests
         {
             ScanFromKofax(main);
             // Yes to each question, a new name in each input box.
-            Queue<string> names = new Queue<string>(new[] { "Letters", "Contracts" });
-            Host.Answer = form =>
+            Queue<string> names = new Queue<string>(new[] { "Letters", "Contracts", "Receipts" });
+            Func<Form, bool> named = form =>
             {
                 if (Yes(form)) return true;
                 if (form.GetType().Name != "frmInputBox") return false;
@@ -188,6 +188,7 @@ namespace DbScanner.Tests
                 form.DialogResult = DialogResult.OK;
                 return true;
             };
+            Host.Answer = named;
             // The batches are read again after each change.
             Menu(main, DbScannerHelper.Batches[0].Documents[0].Pages[2], "cmiConvertToDocument");
             PrintBatches();
@@ -211,8 +212,7 @@ namespace DbScanner.Tests
             Menu(main, twain.Documents[0].Pages[0], "cmiDeleteSide");
             Host.Answer = form =>
             {
-                if (Yes(form)) return true;
-                if (form.GetType().Name != "frmSelectTable") return false;
+                if (form.GetType().Name != "frmSelectTable") return named(form);
                 Infragistics.Win.UltraWinEditors.UltraComboEditor table = Host.Get<Infragistics.Win.UltraWinEditors.UltraComboEditor>(form, "cboTable");
                 table.SelectedIndex = table.Items.IndexOf(table.Items.All.First(i => i.DataValue.ToString() == "CONTRACT"));
                 Host.Click(form, "btnOK");
@@ -223,6 +223,59 @@ namespace DbScanner.Tests
             string err = "";
             read.Get(Path.Combine(twain.Path, twain.Name), false, ref err);
             Host.Print("twain", read.Documents[0].DestinationName + " sides " + read.Documents[0].Pages.Sum(pg => pg.Sides));
+            // Grouped by destination, then by batch; a page dragged from the grid onto the duplex document;
+            // a page made a batch header; a page viewed, then rescanned; large thumbnails shown, then none.
+            Infragistics.Win.UltraWinGrid.UltraGrid grid = Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain");
+            foreach (string by in new[] { "cmiGroupByDestination", "cmiGroupByBatch" })
+            {
+                Menu(main, DbScannerHelper.Batches[0], by);
+                Host.Print("group", ((DataRowView)grid.Rows[0].ListObject)["Name"] + " " + grid.Rows.Count);
+            }
+            Func<string, Document> first = profile => DbScannerHelper.Batches.Find(b => b.ProfileName == profile).Documents[0];
+            Drag(main, first("Kofax").Pages[0], first("Twain"));
+            PrintBatches();
+            Menu(main, first("Kofax").Pages[2], "cmiConvertToBatchHeader");
+            PrintBatches();
+            Menu(main, first("Kofax").Pages[1], "cmiViewImage");
+            string file = Path.Combine(first("Kofax").ParentBatch.Path, first("Kofax").Pages[1].ScanImage.FrontFileName);
+            DateTime scanned = File.GetLastWriteTimeUtc(file);
+            Menu(main, first("Kofax").Pages[1], "cmiRescanPage");
+            Host.Print("rescanned", File.GetLastWriteTimeUtc(file) > scanned);
+            Infragistics.Win.UltraWinListView.UltraListView thumbnails = Host.Get<Infragistics.Win.UltraWinListView.UltraListView>(main, "lvwDetail");
+            Infragistics.Win.UltraWinToolbars.UltraToolbarsManager toolbars = Host.Get<Infragistics.Win.UltraWinToolbars.UltraToolbarsManager>(main, "tbmMainToolbar");
+            Select(main, first("Twain"));
+            Call(main, "FillThumbnailImagesData", Host.Get<object>(main, "m_ViewMode"));
+            ((Infragistics.Win.UltraWinToolbars.ComboBoxTool)toolbars.Tools["cboThumbnailSize"]).SelectedIndex = 2;
+            Host.Print("thumbs", thumbnails.Visible + " " + thumbnails.Items.Count + " " + thumbnails.View + " " + thumbnails.ViewSettingsIcons.ImageSize.Width);
+            ((Infragistics.Win.UltraWinToolbars.StateButtonTool)toolbars.Tools["tbiThumbnailImages"]).Checked = false;
+            Call(main, "ExecuteCommand", "tbiThumbnailImages");
+            Host.Print("thumbs", thumbnails.Visible);
+        }
+
+        /// <summary>The item's row dragged onto the target's row: the grid's drop handlers given the data its SelectionDrag puts in DoDragDrop.</summary>
+        private static void Drag(Form main, object item, object target)
+        {
+            Infragistics.Win.UltraWinGrid.UltraGrid grid = Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain");
+            // Their batches' and documents' rows expanded, as a user opens them.
+            foreach (object shown in new[] { target, item })
+            {
+                Select(main, shown);
+                for (Infragistics.Win.UltraWinGrid.UltraGridRow row = grid.ActiveRow.ParentRow; row != null; row = row.ParentRow)
+                    row.Expanded = true;
+            }
+            Point at = Point.Empty;
+            for (int y = 0; y < grid.Height && at == Point.Empty; y += 4)
+            {
+                Infragistics.Win.UltraWinGrid.UltraGridRow row = grid.DisplayLayout.UIElement.ElementFromPoint(new Point(40, y)).GetContext(typeof(Infragistics.Win.UltraWinGrid.UltraGridRow), true) as Infragistics.Win.UltraWinGrid.UltraGridRow;
+                if (row != null && ((DataRowView)row.ListObject)["ReferObject"] == target) at = grid.PointToScreen(new Point(40, y));
+            }
+            DataObject data = new DataObject(grid.Selected.Rows);
+            foreach (string handler in new[] { "OnDragOver", "OnDragDrop" })
+            {
+                DragEventArgs e = new DragEventArgs(data, 0, at.X, at.Y, DragDropEffects.Move, DragDropEffects.None);
+                typeof(Control).GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] { e });
+                if (handler == "OnDragOver") Host.Print("effect", e.Effect);
+            }
         }
 
         private static bool Yes(Form form)
@@ -283,11 +336,16 @@ namespace DbScanner.Tests
             // From the grid's context menu: a page made a document, a page deleted, a document relegated
             // to the one before, the feeder's four sheets added to it, it renamed; then the batches
             // grouped by their profile; of a duplex batch to a destination chosen later, a side deleted and
-            // the document sent to contracts.
+            // the document sent to contracts; the grid grouped by destination and by batch; a page dragged
+            // to the duplex document; the third page on made a batch of its own; a page viewed and rescanned;
+            // the thumbnails made large and hidden.
             Assert.Equal(new[] { "dialog=frmViewBatch", "batch=ODC Unchecked Doc1:2 Letters:2",
                 "box=Are you sure you want to delete this page?", "batch=ODC Unchecked Doc1:2 Letters:1",
                 "batch=ODC Unchecked Doc1:3", "batch=ODC Unchecked Doc1:7", "batch=ODC Unchecked Contracts:7", "group=Kofax",
-                "box=There is nothing to validate: all documents are valid or indeterminate.", "box=Are you sure you want to delete this side?", "twain=CONTRACT sides 7" }, lines);
+                "box=There is nothing to validate: all documents are valid or indeterminate.", "box=Are you sure you want to delete this side?", "twain=CONTRACT sides 7",
+                "group=CONTRACT 2", "group=ODC 0 2", "effect=Move", "batch=ODC Unchecked Contracts:6", "batch=ODC Unchecked Doc1:5",
+                "batch=ODC Unchecked Contracts:2", "batch=ODC Unchecked Doc1:5", "batch=Rec Unchecked Doc1:4",
+                "dialog=frmViewBatch", "dialog=frmViewBatch", "rescanned=True", "thumbs=True 8 Icons 140", "thumbs=False" }, lines);
         }
     }
 }

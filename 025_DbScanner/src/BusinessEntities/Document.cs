@@ -13,7 +13,8 @@ namespace DbScanner.BusinessEntities
         public string Name { get; set; }
         public DestinationType DestinationType { get; set; }
         public string DestinationName { get; set; }
-        public string DestinationId { get; set; }
+        /// <summary>The destination as "type:name", as the grid's destination rows name it.</summary>
+        [XmlIgnore] public string DestinationId { get { return DestinationType + ":" + DestinationName; } }
         public List<DestinationField> DestinationFields { get; set; }
         /// <summary>A StatusCode: 0 not verified, 1 verified, 2 invalid, 3 verified automatically.</summary>
         public int lDocVerified { get; set; }
@@ -37,7 +38,7 @@ namespace DbScanner.BusinessEntities
 
         public Document()
         {
-            Name = DestinationName = DestinationId = DocVerifiedMsg = ImportFileName = "";
+            Name = DestinationName = DocVerifiedMsg = ImportFileName = "";
             DestinationFields = new List<DestinationField>();
             ScanImage = new ScanImage();
             Pages = new List<Page>();

@@ -393,7 +393,12 @@ namespace Infragistics.Win.UltraWinListView
             {
                 view = value;
                 Inner.View = value == UltraListViewStyle.Details ? System.Windows.Forms.View.Details : value == UltraListViewStyle.List ? System.Windows.Forms.View.List : value == UltraListViewStyle.Tiles ? System.Windows.Forms.View.Tile : System.Windows.Forms.View.LargeIcon;
-                if (value == UltraListViewStyle.Icons) largeImages.ImageSize = ViewSettingsIcons.ImageSize;
+                if (value == UltraListViewStyle.Icons && largeImages.ImageSize != ViewSettingsIcons.ImageSize)
+                {
+                    // A new size empties the image list: the items' images are added again.
+                    largeImages.ImageSize = ViewSettingsIcons.ImageSize;
+                    foreach (UltraListViewItem item in Items) SetImage(item, item.Appearance.Image as Image);
+                }
                 ApplySettings();
                 RebuildColumns();
             }
@@ -455,7 +460,8 @@ namespace Infragistics.Win.UltraWinListView
         {
             if (image == null) { item.Inner.ImageKey = ""; return; }
             string key = System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(image).ToString();
-            if (!smallImages.Images.ContainsKey(key)) { smallImages.Images.Add(key, image); largeImages.Images.Add(key, image); }
+            if (!smallImages.Images.ContainsKey(key)) smallImages.Images.Add(key, image);
+            if (!largeImages.Images.ContainsKey(key)) largeImages.Images.Add(key, image);
             item.Inner.ImageKey = key;
         }
 
