@@ -108,6 +108,7 @@ namespace DbLogin.AdminConsole
                     MessageBoxEx.ShowErrorMessage(Constants.SAVEDATA_ERROR + Environment.NewLine + _serverBC.ConvertErrorCodeToString(ret));
                     return;
                 }
+                _serverBC.AppVersions.Remove(envName + "_" + appName);
                 // The caller restores its tree selection from this environment and application.
                 CurrentEnvironment = envName;
                 SelectedApplication.Version = version;

@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using DbLogin.AdminConsole;
 using DbLogin.BusinessEntities;
 using DbLogin.BusinessLogic;
+using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinListView;
@@ -194,6 +195,25 @@ namespace DbLoginAdminConsole.Tests
             update.SelectedApplication = new ApplicationInfo { Name = "MyApp", Version = "1.0" };
             Print("result", update.ShowDialog());
             update.Dispose();
+            // Right after the update, the user settings editor offers Live's new version.
+            On("UserOptionsEdit", f =>
+            {
+                Get<UltraTree>(f, "tvSettings").GetNodeByKey("tRoot_Live").Selected = true;
+                Tool(f, "tbManager", "tbiAddApplication");
+                f.Close();
+            });
+            On("AddApplicationDialog", f =>
+            {
+                foreach (ValueListItem item in Get<UltraComboEditor>(f, "uceApplicationToAdd").Items)
+                    Print("offered", item.DisplayText);
+                Click(f, "btnCancel");
+            });
+            using (UserOptionsEdit edit = new UserOptionsEdit())
+            {
+                edit.UserNames = new List<string> { "admin" };
+                edit.SelectedUsers = new UserBC().GetFullUserDataFromUserList(edit.UserNames);
+                edit.ShowDialog();
+            }
             Print("version", new ServerBC().GetApplicationVersion("Live", "MyApp"));
             Directory.Delete(folder, true);
         }
