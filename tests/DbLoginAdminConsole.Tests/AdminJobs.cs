@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Text;
 using System.Windows.Forms;
+using System.Xml;
 using DbLogin.AdminConsole;
 using DbLogin.BusinessEntities;
 using DbLogin.BusinessLogic;
@@ -248,6 +249,44 @@ namespace DbLoginAdminConsole.Tests
             using (Form form = new AccessToken())
                 form.ShowDialog(owner);
             owner.Dispose();
+        }
+
+        /// <summary>
+        /// Named allocation behind the licence check: the token is handed in as a licensed server
+        /// would report it, with a named limit of 2.
+        /// </summary>
+        public static void NamedTokens(string[] args)
+        {
+            SignIn();
+            AddUser("jdoe");
+            AddUser("clerk");
+            TokenInfo token = new TokenInfo { CID = (int)Constants.ClientMaxBufferSize, DisplayName = Constants.ApplicationName, NamedAllocLimit = 2 };
+            On("AllocateToken", f =>
+            {
+                UltraListView users = Get<UltraListView>(f, "lvUsers");
+                users.SelectedItems.Clear();
+                users.SelectedItems.Add(users.Items["admin"]);
+                users.SelectedItems.Add(users.Items["jdoe"]);
+                Click(f, "btnCopyLeft");
+                Click(f, "btnSave");
+            });
+            On("AllocateToken", f =>
+            {
+                UltraListView users = Get<UltraListView>(f, "lvUsers");
+                users.SelectedItems.Clear();
+                users.SelectedItems.Add(users.Items["clerk"]);
+                Click(f, "btnCopyLeft");
+                Click(f, "btnSave");
+                BoxAnswer = "No";
+                Click(f, "btnCancel");
+            });
+            foreach (string step in new[] { "allocate", "one more" })
+                using (AllocateToken form = new AllocateToken { SelectedToken = token })
+                    Print(step, form.ShowDialog());
+            XmlDocument store = new XmlDocument();
+            store.Load(Path.Combine(Environment.GetEnvironmentVariable("DBLOGIN_STORE"), "dblogin.xml"));
+            foreach (XmlElement cal in store.SelectNodes("//ACCOUNTS/*/CAL"))
+                Print("stored", cal.ParentNode.SelectSingleNode("USER/USERNAME").InnerText + " " + cal.GetAttribute("cid") + " " + cal.GetAttribute("count"));
         }
 
         public static void Groups(string[] args)
