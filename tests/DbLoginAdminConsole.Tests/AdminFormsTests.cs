@@ -51,7 +51,7 @@ namespace DbLoginAdminConsole.Tests
             List<string> lines = Run("AdminJobs.Applications");
             Assert.Equal(new[] { "box=The application has been imported.", "box=This item has already been imported." }, lines.GetRange(0, 2).ToArray());
             Assert.StartsWith("box=The file was not found.", lines[2]);
-            Assert.Equal(new[] { "row=MyApp 1.0", "row=MyApp 2.0", "current=1.0", "result=OK", "version=2.0" }, lines.GetRange(3, 5).ToArray());
+            Assert.Equal(new[] { "row=MyApp 1.0", "row=MyApp 2.0", "current=1.0", "result=OK", "offered=MyApp 2.0", "version=2.0" }, lines.GetRange(3, 6).ToArray());
         }
 
         [Fact]
@@ -61,6 +61,13 @@ namespace DbLoginAdminConsole.Tests
             Assert.Equal("row=DbLogin Admin Console 0 0 1", lines[0]);
             Assert.Equal("box=No more than 0 tokens can be allocated.", lines[1]);
             Assert.Equal(2, lines.FindAll(l => l == "row=admin DbLogin Admin Console").Count);
+        }
+
+        [Fact]
+        public void Tokens_LicensedNamedLimit_TwoAllocated_OneMoreRefused()
+        {
+            Assert.Equal(new[] { "allocate=OK", "box=No more than 2 tokens can be allocated.", "box=Do you want to save your changes?",
+                "one more=Cancel", "stored=admin 1024 1", "stored=jdoe 1024 1" }, Run("AdminJobs.NamedTokens").ToArray());
         }
 
         [Fact]

@@ -3,9 +3,11 @@ using System.Collections.Generic;
 using System.IO;
 using System.Text;
 using System.Windows.Forms;
+using System.Xml;
 using DbLogin.AdminConsole;
 using DbLogin.BusinessEntities;
 using DbLogin.BusinessLogic;
+using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinListView;
@@ -194,6 +196,25 @@ namespace DbLoginAdminConsole.Tests
             update.SelectedApplication = new ApplicationInfo { Name = "MyApp", Version = "1.0" };
             Print("result", update.ShowDialog());
             update.Dispose();
+            // Right after the update, the user settings editor offers Live's new version.
+            On("UserOptionsEdit", f =>
+            {
+                Get<UltraTree>(f, "tvSettings").GetNodeByKey("tRoot_Live").Selected = true;
+                Tool(f, "tbManager", "tbiAddApplication");
+                f.Close();
+            });
+            On("AddApplicationDialog", f =>
+            {
+                foreach (ValueListItem item in Get<UltraComboEditor>(f, "uceApplicationToAdd").Items)
+                    Print("offered", item.DisplayText);
+                Click(f, "btnCancel");
+            });
+            using (UserOptionsEdit edit = new UserOptionsEdit())
+            {
+                edit.UserNames = new List<string> { "admin" };
+                edit.SelectedUsers = new UserBC().GetFullUserDataFromUserList(edit.UserNames);
+                edit.ShowDialog();
+            }
             Print("version", new ServerBC().GetApplicationVersion("Live", "MyApp"));
             Directory.Delete(folder, true);
         }
@@ -228,6 +249,44 @@ namespace DbLoginAdminConsole.Tests
             using (Form form = new AccessToken())
                 form.ShowDialog(owner);
             owner.Dispose();
+        }
+
+        /// <summary>
+        /// Named allocation behind the licence check: the token is handed in as a licensed server
+        /// would report it, with a named limit of 2.
+        /// </summary>
+        public static void NamedTokens(string[] args)
+        {
+            SignIn();
+            AddUser("jdoe");
+            AddUser("clerk");
+            TokenInfo token = new TokenInfo { CID = (int)Constants.ClientMaxBufferSize, DisplayName = Constants.ApplicationName, NamedAllocLimit = 2 };
+            On("AllocateToken", f =>
+            {
+                UltraListView users = Get<UltraListView>(f, "lvUsers");
+                users.SelectedItems.Clear();
+                users.SelectedItems.Add(users.Items["admin"]);
+                users.SelectedItems.Add(users.Items["jdoe"]);
+                Click(f, "btnCopyLeft");
+                Click(f, "btnSave");
+            });
+            On("AllocateToken", f =>
+            {
+                UltraListView users = Get<UltraListView>(f, "lvUsers");
+                users.SelectedItems.Clear();
+                users.SelectedItems.Add(users.Items["clerk"]);
+                Click(f, "btnCopyLeft");
+                Click(f, "btnSave");
+                BoxAnswer = "No";
+                Click(f, "btnCancel");
+            });
+            foreach (string step in new[] { "allocate", "one more" })
+                using (AllocateToken form = new AllocateToken { SelectedToken = token })
+                    Print(step, form.ShowDialog());
+            XmlDocument store = new XmlDocument();
+            store.Load(Path.Combine(Environment.GetEnvironmentVariable("DBLOGIN_STORE"), "dblogin.xml"));
+            foreach (XmlElement cal in store.SelectNodes("//ACCOUNTS/*/CAL"))
+                Print("stored", cal.ParentNode.SelectSingleNode("USER/USERNAME").InnerText + " " + cal.GetAttribute("cid") + " " + cal.GetAttribute("count"));
         }
 
         public static void Groups(string[] args)
