@@ -1,5 +1,5 @@
 // Stand-in for the OCR engine object that the native FREngine.dll hands out (GetEngineObject,
-// DeinitializeEngine) and for the parameter objects it creates.
+// DeinitializeEngine) and for the parameter objects it creates. Its licence check always refuses.
 using System.IO;
 
 namespace FREngine
@@ -7,13 +7,14 @@ namespace FREngine
     /// <summary>The two exports of FREngine.dll that the loaders call.</summary>
     public static class FREngineDll
     {
-        static Engine current;
+        /// <summary>COM's "class is not licensed for use".</summary>
+        const int CLASS_E_NOTLICENSED = unchecked((int)0x80040112);
 
-        /// <summary>The serial number is only handed over, as to the engine; it is not checked here.</summary>
+        /// <summary>There is no licence: every serial is refused, with no engine.</summary>
         public static int GetEngineObject(string devSN, string reserved1, string reserved2, ref Engine engine)
         {
-            engine = current = new Engine();
-            return 0;
+            engine = null;
+            return CLASS_E_NOTLICENSED;
         }
 
         public static int GetEngineObject(string devSN, string reserved1, string reserved2, ref IEngine engine)
@@ -26,7 +27,6 @@ namespace FREngine
 
         public static int DeinitializeEngine()
         {
-            current = null;
             return 0;
         }
 

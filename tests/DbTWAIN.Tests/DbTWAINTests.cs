@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
+using System.Reflection;
 using System.Windows.Forms;
 using DbAcqCommon;
 using TestSupport;
@@ -183,8 +184,12 @@ namespace DbTWAIN.Tests
             var engine = new AbFrEngine { EngineDir = Path.Combine(m_dir, "missing") };
             Assert.False(engine.LoadEngine());
 
+            // The engine stand-in refuses every serial: the job begins behind that check, with the
+            // engine object a licensed GetEngineObject hands out.
             engine.EngineDir = m_dir;
-            Assert.True(engine.LoadEngine());
+            Assert.False(engine.LoadEngine());
+            typeof(AbFrEngine).GetField("engine", BindingFlags.NonPublic | BindingFlags.Instance)
+                .SetValue(engine, Activator.CreateInstance(typeof(FREngine.Engine), true));
             var values = new List<string>(); var types = new List<string>(); var lefts = new List<int>(); var tops = new List<int>();
             engine.BarcodeType = (int)(Types.AbbyyFRBarcodeType.BT_Code128 | Types.AbbyyFRBarcodeType.BT_EAN13);
             Assert.True(engine.ExtractBarcodes(tif, ref values, ref types, ref lefts, ref tops));

@@ -1,6 +1,8 @@
 Imports System.Reflection
 
 Public Class VisualComponentsFormTests
+    Private Const Loader As String = "VisualComponents.FREngineLoader, VisualComponents"
+
     Private Shared Sub CallPrivate(ByVal form As Form, ByVal name As String, ParamArray args As Object())
         form.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, args)
     End Sub
@@ -9,6 +11,7 @@ Public Class VisualComponentsFormTests
     Public Sub OpenRecognizeValidateAndExportDemo()
         Dim images As String = SeedSamples()
         Using form As New VisualComponents.VisualComponentsForm
+            SetLoaderEngine(Loader, LicensedEngine())
             form.Show()
             ' The open button's work once its dialog returned Demo.tif.
             CallPrivate(form, "openImage", New Object() {New String() {IO.Path.Combine(images, "Demo.tif")}})
@@ -30,6 +33,18 @@ Public Class VisualComponentsFormTests
             CallPrivate(form, "synthesizeIfNeed")
             form.document.Export(rtf, FREngine.FileExportFormatEnum.FEF_RTF, Nothing)
             Assert.Contains("Recognition of the quiz word.", IO.File.ReadAllText(rtf))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartReportsTheEngineRefusingItsLicence()
+        SeedSamples()
+        ' As at the program's start: the engine handed in above stays loaded until the program exits.
+        SetLoaderEngine(Loader, Nothing)
+        Using form As New VisualComponents.VisualComponentsForm
+            Assert.Single(MessagesOf(AddressOf form.Show))
+            Assert.Null(Type.GetType(Loader).GetField("Engine").GetValue(Nothing))
+            Assert.True(Find(form, "openButton").Enabled)
         End Using
     End Sub
 End Class
