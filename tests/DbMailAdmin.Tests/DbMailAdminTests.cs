@@ -91,6 +91,14 @@ namespace DbMailAdmin.Tests
             Assert.Equal(new[] { "btnShowFail=Invoice 42;", "mniShowOk=Monthly report;Weekly summary;", "mniShowOk=Monthly report;Invoice 42;Weekly summary;" }, lines);
         }
 
+        [Theory]
+        [InlineData("rdbWin", "txtServer=True", "txtUnixServer=False", "txtUsername=False", "txtPassword=False", "DbMail Location=1")]
+        [InlineData("rdbUnixServer", "txtServer=False", "txtUnixServer=True", "txtUsername=True", "txtPassword=True", "DbMail Location=2")]
+        public void Configure_ClickOnLocation_EnablesItsFields_OkKeepsIt(string set, params string[] expected)
+        {
+            Assert.Equal(expected, Run("location|" + set));
+        }
+
         [Fact]
         public void EditIni_ShowsB64Credentials_RefusesBadAddress_WritesB64()
         {

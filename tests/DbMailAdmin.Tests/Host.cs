@@ -39,6 +39,15 @@ namespace DbMailAdmin.Tests
             }
             UIFactory.SetLocalization();
             MessageFactory.Instance.InitializeResource();
+            if (job[0] == "location")
+            {
+                // location|option set: Configure DbMailAdmin with no settings yet (Local); prints what OK kept, then drops it.
+                Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(@"Software\ElviRa\DbMailAdmin", false);
+                new DBMailAdminConfigurationForm(false).ShowDialog();
+                Print("DbMail Location", Microsoft.Win32.Registry.GetValue(@"HKEY_CURRENT_USER\Software\ElviRa\DbMailAdmin\Settings", "DbMail Location", null));
+                Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(@"Software\ElviRa\DbMailAdmin", false);
+                return 0;
+            }
             // ini|path (local) or ftp|path|server|user|password
             (job[0] == "ini" ? new DBMailPropertiesForm(job[1], false) : new DBMailPropertiesForm(job[1], job[2], job[3], job[4], false, true)).ShowDialog();
             return 0;
@@ -91,6 +100,16 @@ namespace DbMailAdmin.Tests
                         Print(key, shown);
                     }
                     form.Close();
+                    break;
+                case "DBMailAdminConfigurationForm":
+                    // A mouse click on the option set's item: the press and the release that its radio button gets.
+                    Control item = Get<Control>(form, Environment.GetEnvironmentVariable("HOST_JOB").Split('|')[1]).Controls[0];
+                    MethodInfo wndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
+                    wndProc.Invoke(item, new object[] { Message.Create(item.Handle, 0x201, (IntPtr)1, (IntPtr)0x40004) });
+                    wndProc.Invoke(item, new object[] { Message.Create(item.Handle, 0x202, IntPtr.Zero, (IntPtr)0x40004) });
+                    foreach (string box in new[] { "txtServer", "txtUnixServer", "txtUsername", "txtPassword" })
+                        Print(box, Get<Control>(form, box).Enabled);
+                    Get<Button>(form, "btnOk").PerformClick();
                     break;
                 case "DBMailPropertiesForm":
                     foreach (string box in new[] { "txtHostname", "txtUsername", "txtPassword" })

@@ -168,13 +168,34 @@ namespace Infragistics.Win.UltraWinEditors
             Controls.Clear();
             for (int i = 0; i < Items.Count; i++)
             {
-                RadioButton rb = new RadioButton { Text = Items[i].DisplayText, AutoSize = true, Checked = i == checkedIndex, Tag = i };
+                RadioButton rb = new ItemButton { Text = Items[i].DisplayText, AutoSize = true, Checked = i == checkedIndex, Tag = i };
                 rb.CheckedChanged += delegate(object s, EventArgs e) { RadioButton r = (RadioButton)s; if (!syncing && r.Checked) CheckedIndex = (int)r.Tag; };
-                rb.Click += delegate(object s, EventArgs e) { OnClick(e); };
                 rb.KeyPress += delegate(object s, KeyPressEventArgs e) { OnKeyPress(e); };
                 Controls.Add(rb);
             }
             ResumeLayout(true);
+        }
+
+        /// <summary>An item's radio button. A click raises the set's Click while the set is as it was, and then checks
+        /// the item unless the Click handlers have set the set. The mouse press before it only focuses the button
+        /// (Mono checks a radio button that gets the focus while none beside it is checked).</summary>
+        private sealed class ItemButton : RadioButton
+        {
+            protected override void WndProc(ref Message m)
+            {
+                if (m.Msg != 0x201) { base.WndProc(ref m); return; }  // WM_LBUTTONDOWN
+                AutoCheck = false;
+                base.WndProc(ref m);
+                AutoCheck = true;
+            }
+
+            protected override void OnClick(EventArgs e)
+            {
+                UltraOptionSet set = (UltraOptionSet)Parent;
+                int index = set.CheckedIndex;
+                set.OnClick(e);
+                if (set.CheckedIndex == index) base.OnClick(e);
+            }
         }
 
         /// <summary>Items go one under the other, or side by side when the set is too low for that.</summary>
