@@ -19,7 +19,7 @@ namespace DbCapUtil.Tests
         private const string REG = @"HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default";
         private static readonly int s_port = 32100 + (System.Diagnostics.Process.GetCurrentProcess().Id % 400) * 2;
         private readonly string m_root = Path.Combine(Path.GetTempPath(), "DbCapUtilTests" + Guid.NewGuid().ToString("N"));
-        private readonly ServiceHost m_host;
+        private ServiceHost m_host;
         private static readonly Type s_program = Assembly.Load("DbCapUtil").GetType("DbCapUtil.Program");
 
         public DbCapUtilTests()
@@ -218,6 +218,44 @@ namespace DbCapUtil.Tests
             Assert.StartsWith("Command has either not been stated or is unrecognized", Main("FETCH", "-d", "1"));
             SetUser("Level5");
             Assert.Contains("No valid DbCapture licence is installed.", Main("QUERY", "-s", "localhost", "-o", s_port.ToString(), "-u", "admin", "-p", "admin", "-env", "Live", "-dbcp", "Invoices"));
+        }
+
+        [Fact]
+        public void Server_OnAnyAddress_AnswersOnLocalhost()
+        {
+            m_host.Close();
+            string err = "";
+            Assert.True(RalneMex.wcfServerService.ServerWCF("0.0.0.0", s_port, ref m_host, ref err), err);
+            SetUser("Level5");
+            Assert.Contains("No valid DbCapture licence is installed.", Main("QUERY", "-s", "localhost", "-o", s_port.ToString(), "-u", "admin", "-p", "admin", "-env", "Live", "-dbcp", "Invoices"));
+        }
+
+        [Fact]
+        public void FileChannel_AtPortPlusOne_OnlyWithUseSeparateChannel()
+        {
+            const string CLIENT = @"HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture\Settings";
+            string err = "";
+            ServiceHost neighbour = null;
+            Assert.True(RalneMex.wcfServerService.ServerWCF("localhost", s_port + 1, ref neighbour, ref err), err);
+            neighbour.Close();
+
+            m_host.Close();
+            Microsoft.Win32.Registry.SetValue(CLIENT, "UseSeparateChannel", "1");
+            try
+            {
+                Assert.True(RalneMex.wcfServerService.ServerWCF("localhost", s_port, ref m_host, ref err), err);
+                SetUser("Level5");
+                wcfClientService connection = new wcfClientService();
+                object[] s = Open(connection);
+                try
+                {
+                    Assert.NotSame(s[0], s[1]);
+                    Deposit(s, "InvoiceNo:INV-9\nAmount:1\n");
+                    Assert.True(File.Exists(Path.Combine(m_root, "queue", "1", "1.jpg")));
+                }
+                finally { Close(connection, s[0]); }
+            }
+            finally { Microsoft.Win32.Registry.SetValue(CLIENT, "UseSeparateChannel", "0"); }
         }
     }
 }
