@@ -142,8 +142,12 @@ namespace Infragistics.Win.UltraWinEditors
                 for (int i = 0; i < Controls.Count; i++) ((RadioButton)Controls[i]).Checked = i == value;
                 syncing = false;
                 OnValueChanged(EventArgs.Empty);
+                OnTextChanged(EventArgs.Empty);
             }
         }
+
+        /// <summary>The checked item's display text.</summary>
+        public override string Text { get { return CheckedItem == null ? base.Text : CheckedItem.DisplayText; } set { base.Text = value; } }
 
         public ValueListItem CheckedItem
         {
