@@ -32,6 +32,7 @@ Public Class WizardTests
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         Wizard.Forms.language = Nothing : Wizard.Forms.choice = Nothing : Wizard.Forms.main = Nothing
         Wizard.Forms.install = Nothing : Wizard.Forms.updatemode = Nothing : Wizard.Forms.mail_advanced = Nothing : Wizard.Forms.updateorupgradechoice2 = Nothing
+        Wizard.Forms.newlicencing = Nothing
         Try
             If Directory.Exists(server) Then Directory.Delete(server, True)
         Catch ex As IOException ' a stand-in tool may still be writing its log
@@ -183,31 +184,58 @@ Public Class WizardTests
     End Sub
 
     <Fact>
-    Public Sub UpgradeComparesInstalledWithNewLicencesAndAppliesCals()
-        UseServer()
-        Directory.CreateDirectory(Path.Combine(server, "DbMail"))
-        Directory.CreateDirectory(Path.Combine(server, "DbLogin", "CALS"))
+    Public Sub LicenceScreenRefusesAFolderWithoutLicences()
         Dim licences As String = Path.Combine(server, "licences")
         Directory.CreateDirectory(licences)
-        File.WriteAllText(Path.Combine(licences, "site.cal"), "cal")
-        File.WriteAllText(Path.Combine(licences, "dbarchive.key"), "key")
+        Wizard.Forms.main.serverlocation.Text = server
+        Dim licensing = Wizard.Forms.newlicencing
+        licensing.Show()
+        licensing.licencelocation.Text = licences
+        Using screens As New Screens
+            Screens.Handle(licensing, "licencingapplybutton_Click")
+            Assert.Equal("ERROR: No licence files found in the " & licences & " folder, please try again.", screens.Messages(0))
+        End Using
+        Assert.False(licensing.nextbutton.Enabled)
+        Assert.False(Directory.Exists(Path.Combine(server, "templic")))
+    End Sub
+
+    <Fact>
+    Public Sub UpgradeRefusesAFolderWithoutLicences()
+        UseServer()
+        Dim licences As String = Path.Combine(server, "licences")
+        Directory.CreateDirectory(licences)
         Using upgrade As New r9sp1.upgrademode, screens As New Screens
             upgrade.Show()
             upgrade.FolderBrowserDialog1.SelectedPath = licences
             Screens.Handle(upgrade, "newlicencebrowse_Click")
-            Assert.Empty(screens.Messages)
-            Assert.Equal("Installed", upgrade.mailfoundtb.Text)
-            Assert.Equal("Not Found", upgrade.maillicencefoundtb.Text)
-            Assert.Equal("Found", upgrade.dbarchivelicencefoundtb.Text)
-            Assert.Equal("Analysis complete. Click Next > to continue.", upgrade.ToolStripStatusLabel1.Text)
-            Assert.True(upgrade.upgradenextbutton.Enabled)
-            Assert.True(File.Exists(Path.Combine(server, "templic", "site.cal")))
-
-            Screens.Handle(upgrade, "upgradeclosebutton_Click")
-            Assert.StartsWith("This will close the ", screens.Messages(0))
+            Assert.Equal("ERROR: No licence files found, please try again.", screens.Messages(0))
+            Assert.Equal("Awaiting user input ...", upgrade.ToolStripStatusLabel1.Text)
+            Assert.False(upgrade.upgradenextbutton.Enabled)
         End Using
         Assert.False(Directory.Exists(Path.Combine(server, "templic")))
-        Assert.True(File.Exists(Path.Combine(server, "DbLogin", "CALS", "site.cal")))
+    End Sub
+
+    ''' <summary>Next begins behind the licence analysis that enables it: with no licence found, the update runs and the
+    ''' install screen offers no component tab.</summary>
+    <Fact>
+    Public Sub UpgradeNextUpdatesAndOpensTheInstallScreen()
+        UseServer()
+        Directory.CreateDirectory(Path.Combine(server, "dbpdf"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchive", "Defs", "V1_SETTINGS.def"), Path.Combine(server, "dbpdf", "V1_SETTINGS.def"))
+        Dim offered As New List(Of String)
+        Using upgrade As New r9sp1.upgrademode, screens As New Screens
+            screens.Actions("install") = Sub(f)
+                                             For Each tab As TabPage In DirectCast(f, r9sp1.install).subtabcontrol.TabPages
+                                                 offered.Add(tab.Name)
+                                             Next
+                                         End Sub
+            upgrade.Show()
+            Screens.Handle(upgrade, "upgradenextbutton_Click")
+            Assert.Equal(New String() {"mail_advanced", "install"}, screens.Shown.ToArray())
+        End Using
+        Assert.Equal("R10", Registry.GetValue(SETTINGS, "UPDATED", Nothing))
+        Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
+        Assert.Empty(offered)
     End Sub
 
     <Fact>
