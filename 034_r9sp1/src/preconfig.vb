@@ -226,6 +226,9 @@ Public Class preconfig
             ' ShowDialog blocks here until the language form closes.
             language.ShowDialog()
         End If
+        ' Yes on a close prompt disposes this form from inside the dialogs, where Mono posts no quit to
+        ' the main loop and would lose one posted for a disposed main form: the run ends here.
+        If IsDisposed Then My.Application.ApplicationContext.MainForm = Nothing : Application.ExitThread()
 
     End Sub
 

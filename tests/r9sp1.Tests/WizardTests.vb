@@ -346,4 +346,31 @@ Public Class WizardTests
         Assert.False(Directory.Exists(Path.Combine(server, "templic")))
         Assert.True(main.IsDisposed)
     End Sub
+
+    ''' <summary>The program as it runs: Yes on the language screen's close prompt ends it (a watchdog ends a run
+    ''' that hangs, as the splash does).</summary>
+    <Fact>
+    Public Sub YesOnAClosePromptEndsTheProgram()
+        Directory.CreateDirectory(Path.Combine(server, "templic"))
+        Environment.CurrentDirectory = server
+        Wizard.Forms.main.serverlocation.Text = server
+        Dim hung As Boolean = False
+        Dim watchdog As New Timer With {.Interval = 30000}
+        AddHandler watchdog.Tick, Sub()
+                                      hung = True
+                                      watchdog.Stop()
+                                      Wizard.Application.ApplicationContext.MainForm = Nothing
+                                      Application.ExitThread()
+                                  End Sub
+        Using screens As New Screens
+            screens.Actions("language") = Sub(f) f.Close()
+            watchdog.Start()
+            Wizard.Application.Run(New String() {})
+            Application.DoEvents()
+            Assert.StartsWith("This will close the ", screens.Messages(0))
+        End Using
+        watchdog.Dispose()
+        Assert.False(hung, "the program did not end")
+        Assert.False(Directory.Exists(Path.Combine(server, "templic")))
+    End Sub
 End Class
