@@ -2146,6 +2146,8 @@ Public Class updatemode
         Me.Visible = False
         ' run prerequisites form
         updateorupgradechoice2.Show()
+        ' Mono enables the forms this dialog disabled only when it closes, and a hidden one stays open.
+        updateorupgradechoice2.Enabled = True
 
     End Sub
 

@@ -643,5 +643,7 @@ My.Computer.FileSystem.GetFiles(licencelocation.Text, Microsoft.VisualBasic.File
 
         Me.Hide()
         updateorupgradechoice2.Show()
+        ' Mono enables the forms this dialog disabled only when it closes, and a hidden one stays open.
+        updateorupgradechoice2.Enabled = True
     End Sub
 End Class

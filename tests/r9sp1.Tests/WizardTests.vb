@@ -373,4 +373,21 @@ Public Class WizardTests
         Assert.False(hung, "the program did not end")
         Assert.False(Directory.Exists(Path.Combine(server, "templic")))
     End Sub
+
+    <Fact>
+    Public Sub BackFromUpdateAndUpgradeGivesAWorkingChoiceScreen()
+        Dim choice = Wizard.Forms.updateorupgradechoice2
+        choice.Show()
+        For Each route As RadioButton In New RadioButton() {choice.updaterb, choice.upgraderb}
+            Using screens As New Screens
+                screens.Actions("updatemode") = Sub(f) Screens.Handle(f, "backbutton_Click")
+                screens.Actions("upgrademode") = Sub(f) Screens.Handle(f, "backbutton_Click")
+                route.Checked = True
+                Screens.Handle(choice, "nextbutton_Click")
+                Assert.Contains(If(route Is choice.updaterb, "updatemode", "upgrademode"), screens.Shown)
+            End Using
+            Assert.True(choice.Visible)
+            Assert.True(choice.Enabled)
+        Next
+    End Sub
 End Class
