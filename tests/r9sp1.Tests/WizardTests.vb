@@ -390,4 +390,23 @@ Public Class WizardTests
             Assert.True(choice.Enabled)
         Next
     End Sub
+
+    <Fact>
+    Public Sub DatabaseListShowsTheSqlServersOfThisMachine()
+        UseServer()
+        ' Mono takes the folder the list checks as one relative name.
+        Directory.CreateDirectory("C:\WINDOWS\Microsoft.NET\Framework\v3.5")
+        Environment.SetEnvironmentVariable("SQL_SERVER_INSTANCES", "localhost\SQLEXPRESS;sqlhost\OTHER;" & Environment.MachineName)
+        Dim install = Wizard.Forms.install
+        install.Show()
+        Using screens As New Screens
+            Screens.Handle(install, "Button4_Click")
+            Assert.Empty(screens.Messages)
+        End Using
+        Environment.SetEnvironmentVariable("SQL_SERVER_INSTANCES", Nothing)
+        Assert.Equal(2, install.sql_instance_name.Items.Count)
+        Assert.Equal("localhost\SQLEXPRESS", CStr(install.sql_instance_name.Items(0)))
+        Assert.Equal(Environment.MachineName, CStr(install.sql_instance_name.Items(1)))
+        Assert.Equal("localhost\SQLEXPRESS", install.sql_instance_name.Text)
+    End Sub
 End Class
