@@ -409,4 +409,19 @@ Public Class WizardTests
         Assert.Equal(Environment.MachineName, CStr(install.sql_instance_name.Items(1)))
         Assert.Equal("localhost\SQLEXPRESS", install.sql_instance_name.Text)
     End Sub
+
+    <Fact>
+    Public Sub SplashCopiesTheStylesOnceAndSavesThem()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\ElviRa\Style", False)
+        FileIO.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Styles"), Path.Combine(server, "Styles"))
+        Environment.CurrentDirectory = server
+        Using screens As New Screens
+            Screens.Handle(Wizard.Forms.preconfig, "preconfig_Shown")
+            Assert.Equal(New String() {"language"}, screens.Shown.ToArray())
+        End Using
+        ' The next start takes the quick path on these.
+        Assert.Equal("1", Registry.GetValue(SETTINGS, "InitialisedAlready", Nothing))
+        Assert.Equal("Current", Registry.GetValue("HKEY_CURRENT_USER\Software\ElviRa\Style", "Style", Nothing))
+        Assert.EndsWith("\Common Files\ElviRa Shared\Styles", CStr(Registry.GetValue("HKEY_CURRENT_USER\Software\ElviRa\Style", "StylePath", Nothing)))
+    End Sub
 End Class
