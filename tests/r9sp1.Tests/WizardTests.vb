@@ -411,7 +411,7 @@ Public Class WizardTests
     End Sub
 
     <Fact>
-    Public Sub SplashCopiesTheStylesOnceAndSavesThem()
+    Public Sub SplashCopiesTheStylesAndSavesThemForTheQuickPath()
         Registry.CurrentUser.DeleteSubKeyTree("Software\ElviRa\Style", False)
         FileIO.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Styles"), Path.Combine(server, "Styles"))
         Environment.CurrentDirectory = server
