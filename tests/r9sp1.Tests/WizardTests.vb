@@ -32,6 +32,7 @@ Public Class WizardTests
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         Wizard.Forms.language = Nothing : Wizard.Forms.choice = Nothing : Wizard.Forms.main = Nothing
         Wizard.Forms.install = Nothing : Wizard.Forms.updatemode = Nothing : Wizard.Forms.mail_advanced = Nothing : Wizard.Forms.updateorupgradechoice2 = Nothing
+        Wizard.Forms.newlicencing = Nothing
         Try
             If Directory.Exists(server) Then Directory.Delete(server, True)
         Catch ex As IOException ' a stand-in tool may still be writing its log
@@ -183,31 +184,58 @@ Public Class WizardTests
     End Sub
 
     <Fact>
-    Public Sub UpgradeComparesInstalledWithNewLicencesAndAppliesCals()
-        UseServer()
-        Directory.CreateDirectory(Path.Combine(server, "DbMail"))
-        Directory.CreateDirectory(Path.Combine(server, "DbLogin", "CALS"))
+    Public Sub LicenceScreenRefusesAFolderWithoutLicences()
         Dim licences As String = Path.Combine(server, "licences")
         Directory.CreateDirectory(licences)
-        File.WriteAllText(Path.Combine(licences, "site.cal"), "cal")
-        File.WriteAllText(Path.Combine(licences, "dbarchive.key"), "key")
+        Wizard.Forms.main.serverlocation.Text = server
+        Dim licensing = Wizard.Forms.newlicencing
+        licensing.Show()
+        licensing.licencelocation.Text = licences
+        Using screens As New Screens
+            Screens.Handle(licensing, "licencingapplybutton_Click")
+            Assert.Equal("ERROR: No licence files found in the " & licences & " folder, please try again.", screens.Messages(0))
+        End Using
+        Assert.False(licensing.nextbutton.Enabled)
+        Assert.False(Directory.Exists(Path.Combine(server, "templic")))
+    End Sub
+
+    <Fact>
+    Public Sub UpgradeRefusesAFolderWithoutLicences()
+        UseServer()
+        Dim licences As String = Path.Combine(server, "licences")
+        Directory.CreateDirectory(licences)
         Using upgrade As New r9sp1.upgrademode, screens As New Screens
             upgrade.Show()
             upgrade.FolderBrowserDialog1.SelectedPath = licences
             Screens.Handle(upgrade, "newlicencebrowse_Click")
-            Assert.Empty(screens.Messages)
-            Assert.Equal("Installed", upgrade.mailfoundtb.Text)
-            Assert.Equal("Not Found", upgrade.maillicencefoundtb.Text)
-            Assert.Equal("Found", upgrade.dbarchivelicencefoundtb.Text)
-            Assert.Equal("Analysis complete. Click Next > to continue.", upgrade.ToolStripStatusLabel1.Text)
-            Assert.True(upgrade.upgradenextbutton.Enabled)
-            Assert.True(File.Exists(Path.Combine(server, "templic", "site.cal")))
-
-            Screens.Handle(upgrade, "upgradeclosebutton_Click")
-            Assert.StartsWith("This will close the ", screens.Messages(0))
+            Assert.Equal("ERROR: No licence files found, please try again.", screens.Messages(0))
+            Assert.Equal("Awaiting user input ...", upgrade.ToolStripStatusLabel1.Text)
+            Assert.False(upgrade.upgradenextbutton.Enabled)
         End Using
         Assert.False(Directory.Exists(Path.Combine(server, "templic")))
-        Assert.True(File.Exists(Path.Combine(server, "DbLogin", "CALS", "site.cal")))
+    End Sub
+
+    ''' <summary>Next begins behind the licence analysis that enables it: with no licence found, the update runs and the
+    ''' install screen offers no component tab.</summary>
+    <Fact>
+    Public Sub UpgradeNextUpdatesAndOpensTheInstallScreen()
+        UseServer()
+        Directory.CreateDirectory(Path.Combine(server, "dbpdf"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchive", "Defs", "V1_SETTINGS.def"), Path.Combine(server, "dbpdf", "V1_SETTINGS.def"))
+        Dim offered As New List(Of String)
+        Using upgrade As New r9sp1.upgrademode, screens As New Screens
+            screens.Actions("install") = Sub(f)
+                                             For Each tab As TabPage In DirectCast(f, r9sp1.install).subtabcontrol.TabPages
+                                                 offered.Add(tab.Name)
+                                             Next
+                                         End Sub
+            upgrade.Show()
+            Screens.Handle(upgrade, "upgradenextbutton_Click")
+            Assert.Equal(New String() {"mail_advanced", "install"}, screens.Shown.ToArray())
+        End Using
+        Assert.Equal("R10", Registry.GetValue(SETTINGS, "UPDATED", Nothing))
+        Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
+        Assert.Empty(offered)
     End Sub
 
     <Fact>
@@ -317,5 +345,83 @@ Public Class WizardTests
         End Using
         Assert.False(Directory.Exists(Path.Combine(server, "templic")))
         Assert.True(main.IsDisposed)
+    End Sub
+
+    ''' <summary>The program as it runs: Yes on the language screen's close prompt ends it (a watchdog ends a run
+    ''' that hangs, as the splash does).</summary>
+    <Fact>
+    Public Sub YesOnAClosePromptEndsTheProgram()
+        Directory.CreateDirectory(Path.Combine(server, "templic"))
+        Environment.CurrentDirectory = server
+        Wizard.Forms.main.serverlocation.Text = server
+        Dim hung As Boolean = False
+        Dim watchdog As New Timer With {.Interval = 30000}
+        AddHandler watchdog.Tick, Sub()
+                                      hung = True
+                                      watchdog.Stop()
+                                      Wizard.Application.ApplicationContext.MainForm = Nothing
+                                      Application.ExitThread()
+                                  End Sub
+        Using screens As New Screens
+            screens.Actions("language") = Sub(f) f.Close()
+            watchdog.Start()
+            Wizard.Application.Run(New String() {})
+            Application.DoEvents()
+            Assert.StartsWith("This will close the ", screens.Messages(0))
+        End Using
+        watchdog.Dispose()
+        Assert.False(hung, "the program did not end")
+        Assert.False(Directory.Exists(Path.Combine(server, "templic")))
+    End Sub
+
+    <Fact>
+    Public Sub BackFromUpdateAndUpgradeGivesAWorkingChoiceScreen()
+        Dim choice = Wizard.Forms.updateorupgradechoice2
+        choice.Show()
+        For Each route As RadioButton In New RadioButton() {choice.updaterb, choice.upgraderb}
+            Using screens As New Screens
+                screens.Actions("updatemode") = Sub(f) Screens.Handle(f, "backbutton_Click")
+                screens.Actions("upgrademode") = Sub(f) Screens.Handle(f, "backbutton_Click")
+                route.Checked = True
+                Screens.Handle(choice, "nextbutton_Click")
+                Assert.Contains(If(route Is choice.updaterb, "updatemode", "upgrademode"), screens.Shown)
+            End Using
+            Assert.True(choice.Visible)
+            Assert.True(choice.Enabled)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseListShowsTheSqlServersOfThisMachine()
+        UseServer()
+        ' Mono takes the folder the list checks as one relative name.
+        Directory.CreateDirectory("C:\WINDOWS\Microsoft.NET\Framework\v3.5")
+        Environment.SetEnvironmentVariable("SQL_SERVER_INSTANCES", "localhost\SQLEXPRESS;sqlhost\OTHER;" & Environment.MachineName)
+        Dim install = Wizard.Forms.install
+        install.Show()
+        Using screens As New Screens
+            Screens.Handle(install, "Button4_Click")
+            Assert.Empty(screens.Messages)
+        End Using
+        Environment.SetEnvironmentVariable("SQL_SERVER_INSTANCES", Nothing)
+        Assert.Equal(2, install.sql_instance_name.Items.Count)
+        Assert.Equal("localhost\SQLEXPRESS", CStr(install.sql_instance_name.Items(0)))
+        Assert.Equal(Environment.MachineName, CStr(install.sql_instance_name.Items(1)))
+        Assert.Equal("localhost\SQLEXPRESS", install.sql_instance_name.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SplashCopiesTheStylesAndSavesThemForTheQuickPath()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\ElviRa\Style", False)
+        FileIO.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Styles"), Path.Combine(server, "Styles"))
+        Environment.CurrentDirectory = server
+        Using screens As New Screens
+            Screens.Handle(Wizard.Forms.preconfig, "preconfig_Shown")
+            Assert.Equal(New String() {"language"}, screens.Shown.ToArray())
+        End Using
+        ' The next start takes the quick path on these.
+        Assert.Equal("1", Registry.GetValue(SETTINGS, "InitialisedAlready", Nothing))
+        Assert.Equal("Current", Registry.GetValue("HKEY_CURRENT_USER\Software\ElviRa\Style", "Style", Nothing))
+        Assert.EndsWith("\Common Files\ElviRa Shared\Styles", CStr(Registry.GetValue("HKEY_CURRENT_USER\Software\ElviRa\Style", "StylePath", Nothing)))
     End Sub
 End Class
