@@ -318,7 +318,8 @@ namespace Infragistics.Win.UltraWinToolbars
             if (notify) Changed();
         }
 
-        public void Remove(ToolBase tool) { if (items.Remove(tool)) { tool.ParentCollection = null; Changed(); } }
+        // Removes the tool itself or, for another instance, the tool of its key.
+        public void Remove(ToolBase tool) { if (!items.Contains(tool)) tool = Find(tool.Key); if (tool != null && items.Remove(tool)) { tool.ParentCollection = null; Changed(); } }
         public void RemoveAt(int index) { Remove(items[index]); }
         public void Remove(string key) { ToolBase t = Find(key); if (t != null) Remove(t); }
         public void Clear() { foreach (ToolBase t in items) t.ParentCollection = null; items.Clear(); Changed(); }
