@@ -558,14 +558,14 @@ namespace DbScanner
                         s1.SharedProps.Caption = String.Format(MessageFactory.GetString("ScanSource"), "1") + String.Format(" ({0})", MessageFactory.GetString("NotSet"));
                     }
 
-                    // ToolClick events are turned off just while the restored profile is put into
-                    // the combo, so the click handler does not run for it. They are turned back on
-                    // right away.
-                    eventManager.SetEnabled(ToolbarEventIds.ToolClick, false);
+                    // ToolValueChanged events are turned off just while the restored profile is put
+                    // into the combo, so the value-changed handler does not run for it (it would
+                    // store slot 2 before slot 2 is restored). They are turned back on right away.
+                    eventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
 
                     s1.Value = selectedProfile1.ProfileId;
 
-                    eventManager.SetEnabled(ToolbarEventIds.ToolClick, true);
+                    eventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
                 }
 
                 if (selectedProfile2 != null)
@@ -582,11 +582,11 @@ namespace DbScanner
                     {
                         s2.SharedProps.Caption = String.Format(MessageFactory.GetString("ScanSource"), "2") + String.Format(" ({0})", MessageFactory.GetString("NotSet"));
                     }
-                    eventManager.SetEnabled(ToolbarEventIds.ToolClick, false);
+                    eventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
 
                     s2.Value = selectedProfile2.ProfileId;
 
-                    eventManager.SetEnabled(ToolbarEventIds.ToolClick, true);
+                    eventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
                 }
 
                 // Slot 2 becomes the active source only when both the default profile and the
@@ -636,8 +636,8 @@ namespace DbScanner
                                 }
                             }
 
-                            // Unlike the restore above, this assignment runs with ToolClick events
-                            // enabled.
+                            // Unlike the restore above, this assignment runs with ToolValueChanged
+                            // events enabled.
                             cboSource.Value = scanProfile.ProfileId;
                         }
                     }
