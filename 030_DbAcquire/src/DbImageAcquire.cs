@@ -1186,6 +1186,7 @@ namespace DbAcquire
             try
             {
                 filterfiles = Array.FindAll(System.IO.Directory.GetFiles(batchsourcedir), f => Path.GetExtension(f).ToUpper().StartsWith(filterextn));
+                Array.Sort(filterfiles, StringComparer.OrdinalIgnoreCase);
                 if (filterfiles.Length == 0)
                 {
                     string errstr = "";
