@@ -1,7 +1,8 @@
 // Stand-in for the TWAIN wrapper (TwainLib.Twain over the TWAIN source manager) with one simulated
 // source: a sheet-fed duplex scanner whose feeder holds the image files (TIF, JPG, PNG, BMP, GIF) of the
 // folder named by the environment variable TWAINLIB_SCANNER_DIR, in name order. Each file is a sheet:
-// its first frame is the front, its second frame (or a white page when it has none) the back. Pages are
+// its first frame is the front, its second frame (or a white page when it has none) the back; a file
+// without a resolution counts as 200 dpi, the scanner's default. Pages are
 // handed over as DIB handles whose global memory block holds a managed Bitmap (Win32.GlobalMemory).
 // As a real source does, the source posts its events (transfer ready, close) to the window given to
 // LibraryInit; PassMessage recognises them.
@@ -25,6 +26,7 @@ namespace TwainLib
     {
         public const string ScannerFolderVariable = "TWAINLIB_SCANNER_DIR";
         public const string SourceName = "Simulated TWAIN Scanner";
+        const float DefaultDpi = 200;
 
         // The messages the source posts to the application window.
         const int MsgTransferReady = 0x7E01, MsgCloseOk = 0x7E02;
@@ -169,6 +171,8 @@ namespace TwainLib
         /// <summary>One side at the set resolution and pixel type (0 black and white, 1 grey, 2 colour); a null side is white.</summary>
         Bitmap Scan(Image side, int width, int height, float dpix, float dpiy)
         {
+            // A sheet without a resolution is taken at the scanner's default resolution.
+            if (dpix <= 0 || dpiy <= 0) dpix = dpiy = DefaultDpi;
             float scale = DefaultResolution || Resolution <= 0 ? 1 : Resolution / dpix;
             Bitmap page = new Bitmap(Math.Max(1, (int)(width * scale)), Math.Max(1, (int)(height * dpiy / dpix * scale)), PixelFormat.Format24bppRgb);
             page.SetResolution(dpix * scale, dpix * scale);
