@@ -119,6 +119,27 @@ namespace DbAcquire.Tests
         }
 
         [Fact]
+        public void FileImportTakesTheFolderInNameOrder()
+        {
+            string inbox = Path.Combine(m_dir, "inbox");
+            Directory.CreateDirectory(inbox);
+            string[] names = { "p01.tif", "p02.tif", "p03.tif", "p04.tif", "p05.tif", "p06.tif" };
+            // Written last name first, the folder lists them in an order of its own.
+            using (Bitmap page = Page(null))
+                foreach (string name in Enumerable.Reverse(names))
+                    page.Save(Path.Combine(inbox, name), ImageFormat.Tiff);
+            SaveSource(new AcqSource { Name = "Import", AcquistionType = Types.AcquisitionType.ACQ_FILEIMPORT, FileImportSource = inbox, PostImportSource = Path.Combine(m_dir, "done") });
+
+            List<Page> acquired;
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                acquired = m_acquire.ImageAcquire(m_sources, "Import", false, false, false, m_target, false);
+                Assert.Empty(boxes.Shown);
+            }
+            Assert.Equal(names, acquired.Select(p => Name(p.SourceFileName)));
+        }
+
+        [Fact]
         public void KofaxScannerAcquiresDuplexSheetsWithTheirBarcodes()
         {
             string feeder = Path.Combine(m_dir, "feeder");
