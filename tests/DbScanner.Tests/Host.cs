@@ -34,9 +34,15 @@ namespace DbScanner.Tests
             string err = "";
             session.Connect("localhost", "32000", 0x604, 0x302, ref err);
             session.GrantSession("admin", "admin", null, false, ref err);
-            DbLoginIf.DbCSAddApplicationToEnvironment("Live", "DbScanner");
-            // Level 2 gives admin the global (administrator) menus, as ./start seeds it.
-            DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Live", "DbScanner", "<DbScanner><DbScannerAdminLevel>2</DbScannerAdminLevel></DbScanner>");
+            // Level 2 gives admin the global (administrator) menus, as ./start seeds it: once, so that a
+            // later start keeps the profiles saved in the user's settings.
+            System.Text.StringBuilder user = new System.Text.StringBuilder(32000);
+            int length = user.Capacity;
+            if (DbLoginIf.DbCSGetUserXML("admin", user, ref length) == 0 && !user.ToString().Contains("<DbScanner>"))
+            {
+                DbLoginIf.DbCSAddApplicationToEnvironment("Live", "DbScanner");
+                DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Live", "DbScanner", "<DbScanner><DbScannerAdminLevel>2</DbScannerAdminLevel></DbScanner>");
+            }
             session.EndSession();
             RegEdit.SaveSetting(DbScanner.Helpers.DbScannerHelper.DbScannerSetting, "BatchScanningFolder", args[2]);
 

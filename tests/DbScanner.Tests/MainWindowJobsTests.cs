@@ -22,7 +22,7 @@ namespace DbScanner.Tests
     /// </summary>
     public class MainWindowJobsTests
     {
-        private static List<string> Run(string job)
+        private static List<string> Run(params string[] jobs)
         {
             string self = typeof(Host).Assembly.Location;
             string store = Path.Combine(Path.GetTempPath(), "DbScannerJobs" + Guid.NewGuid().ToString("N"));
@@ -58,8 +58,7 @@ namespace DbScanner.Tests
             SyriRia.DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Live", "DbArchive", "<DbArchive />");
             Environment.SetEnvironmentVariable("DBLOGIN_STORE", was);
             bool mono = Type.GetType("Mono.Runtime") != null;
-            ProcessStartInfo psi = new ProcessStartInfo(mono ? "mono" : self,
-                (mono ? "\"" + self + "\" " : "") + job + " admin,admin \"" + batches + "\"");
+            ProcessStartInfo psi = new ProcessStartInfo(mono ? "mono" : self);
             psi.UseShellExecute = false;
             psi.RedirectStandardOutput = true;
             // The scan sources lie under the working folder where there is no common program files folder.
@@ -81,7 +80,14 @@ namespace DbScanner.Tests
             settings.Flush();
             try
             {
-                return StartTests.Read(psi);
+                // Each job a start of its own on the same store and settings, as the program is started again.
+                List<string> lines = new List<string>();
+                foreach (string job in jobs)
+                {
+                    psi.Arguments = (mono ? "\"" + self + "\" " : "") + job + " admin,admin \"" + batches + "\"";
+                    lines.AddRange(StartTests.Read(psi));
+                }
+                return lines;
             }
             finally
             {
@@ -122,14 +128,19 @@ namespace DbScanner.Tests
             items.Find(m => command.Equals(m.Tag)).PerformClick();
         }
 
-        private static ScanProfile ScanFromKofax(Form main)
+        /// <summary>The start (sign-in, settings, batches) run: it ends with the grid bound to the batches.</summary>
+        private static void Started(Form main)
         {
-            // The start (sign-in, settings, batches) ends with the grid bound to the batches.
             for (DateTime end = DateTime.Now.AddSeconds(30); Host.Get<Control>(main, "gridMain").Visible == false || ((Infragistics.Win.UltraWinGrid.UltraGrid)Host.Get<Control>(main, "gridMain")).DataSource == null; )
             {
                 Application.DoEvents();
                 if (DateTime.Now > end) break;
             }
+        }
+
+        private static ScanProfile ScanFromKofax(Form main)
+        {
+            Started(main);
             // The Kofax runtime is found through the registration of its two controls.
             string runtime = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Kofax.dll");
             foreach (string clsid in new[] { "{84BCAF04-5BB5-11CF-96D7-00AA004A32FB}", "{FACE0300-0008-11CF-AFBE-00AA006B77CB}" })
@@ -295,11 +306,13 @@ namespace DbScanner.Tests
                 // The dialog is answered once, though it is met again when the box over it closes.
                 if (form.GetType().Name != "frmConfigScanProfiles" || answered) return form.GetType().Name == "frmConfigScanProfiles";
                 answered = true;
-                foreach (string name in new[] { "Day scans", "Night scans" })
+                // The first has a one-click button, which each later save and the delete build again.
+                foreach (string name in new[] { "One click", "Day scans", "Night scans" })
                 {
                     Host.Click(form, "btnNew");
                     Host.Get<Control>(form, "txtProfileName").Text = name;
                     Host.Get<Control>(form, "cboTable").Text = "INVOICE";
+                    Host.Get<CheckBox>(form, "chkToolbarOneClick").Checked = name == "One click";
                     Host.Click(form, "btnSave");
                 }
                 Host.Click(form, "btnDelete");
@@ -310,6 +323,62 @@ namespace DbScanner.Tests
             foreach (ScanProfile profile in Host.Get<ScanProfiles>(main, "m_ProfileList"))
                 Host.Print("profile", profile.ProfileName);
             Host.Print("saved", DbScannerHelper.LoadScanProfiles(false).Count);
+            Host.Print("oneClick", Host.Get<Infragistics.Win.UltraWinToolbars.UltraToolbarsManager>(main, "tbmMainToolbar").Toolbars["tbmOneClickToolbar"].Tools.Count);
+        }
+
+        /// <summary>Source 1 the Kofax scanner and source 2 the TWAIN one, a profile for each; then source 2 and its profile chosen to scan with.</summary>
+        public static void ChooseSource(Form main)
+        {
+            Started(main);
+            foreach (string[] p in new[] { new[] { "Kofax", "Scanner" }, new[] { "Twain", "Duplex" } })
+                DbScannerHelper.AddScanProfile(new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = p[0], DefaultScanSource = p[1], Destination = DestinationType.Indeterminate,
+                    SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "INVOICE", Fields = new List<DestinationField>() } } });
+            // As the profiles dialog leaves the main window after a save.
+            Call(main, "ReloadScanScanWizard", DbScannerHelper.LoadScanProfiles(false));
+            Queue<string> sources = new Queue<string>(new[] { "Scanner", "Duplex" }), profiles = new Queue<string>(new[] { "Kofax", "Twain" });
+            Host.Answer = form =>
+            {
+                Infragistics.Win.UltraWinEditors.UltraComboEditor combo;
+                if (form.GetType().Name == "frmSelectScanSource")
+                {
+                    combo = Host.Get<Infragistics.Win.UltraWinEditors.UltraComboEditor>(form, "cboSource");
+                    string source = sources.Dequeue();
+                    combo.SelectedIndex = combo.Items.IndexOf(combo.Items.All.First(i => i.DataValue.ToString() == source));
+                }
+                else if (form.GetType().Name == "frmScanProfileSelection")
+                {
+                    Host.Get<Infragistics.Win.UltraWinEditors.UltraComboEditor>(form, "cboScanSource").SelectedIndex = 2 - profiles.Count;
+                    combo = Host.Get<Infragistics.Win.UltraWinEditors.UltraComboEditor>(form, "cboProfile");
+                    string profile = profiles.Dequeue();
+                    combo.SelectedIndex = combo.Items.IndexOf(combo.Items.All.First(i => i.DisplayText == profile));
+                }
+                else
+                    return false;
+                Host.Click(form, "btnOK");
+                return true;
+            };
+            Call(main, "ExecuteCommand", "mniDefineSource1");
+            Call(main, "ExecuteCommand", "mniDefineSource2");
+            // Source 1 with its profile, then source 2 with its own, which stays the active one.
+            Call(main, "ExecuteCommand", "mniSelectScanSourceAndProfile");
+            Call(main, "ExecuteCommand", "mniSelectScanSourceAndProfile");
+        }
+
+        /// <summary>The source a scan takes after the program is started again, and the batch it makes.</summary>
+        public static void ScanAfterRestart(Form main)
+        {
+            // A question is printed and answered No.
+            Host.Answer = form =>
+            {
+                if (form.GetType().Name != "MessageBoxForm") return false;
+                Host.Print("box", Host.Get<string>(form, "msgbox_text"));
+                form.DialogResult = DialogResult.No;
+                return true;
+            };
+            Started(main);
+            Host.Print("source", DbScannerHelper.ActiveScanSource);
+            Call(main, "ExecuteCommand", "tbiScanImage");
+            PrintBatches();
         }
 
         [Fact]
@@ -324,9 +393,17 @@ namespace DbScanner.Tests
         public void LocalProfiles_AddedAndDeletedInTheirDialog_AreTheMainWindowsProfiles()
         {
             List<string> lines = Run("Profiles");
-            Assert.Equal(3, lines.Count);
+            Assert.Equal(5, lines.Count);
             Assert.StartsWith("box=Are you sure you want to delete", lines[0]);
-            Assert.Equal(new[] { "profile=Day scans", "saved=1" }, lines.GetRange(1, 2));
+            Assert.Equal(new[] { "profile=One click", "profile=Day scans", "saved=2", "oneClick=1" }, lines.GetRange(1, 4));
+        }
+
+        [Fact]
+        public void ScanSource2ChosenWithItsProfile_IsTheSourceScannedFromAfterARestart()
+        {
+            List<string> lines = Run("ChooseSource", "ScanAfterRestart");
+            // The TWAIN source's profile makes a batch of the feeder's four sheets.
+            Assert.Equal(new[] { "source=Duplex", "batch=ODC Unchecked Doc1:4" }, lines);
         }
 
         [Fact]
