@@ -23,6 +23,7 @@ using System.Web;
 using System.Xml;
 using DbCSArchive;
 using DbCSFax;
+using DbImageViewer;
 
 namespace DbWebQ
 {
@@ -356,7 +357,7 @@ namespace DbWebQ
             return frame;
         }
 
-        /// <summary>Side n as a TIFF page (USAGE=FAX or none) or the document as a PDF (USAGE=PDF, PDF documents only).</summary>
+        /// <summary>Side n as a black and white CCITT4 TIFF page, as a fax sends it (USAGE=FAX or none), or the document as a PDF (USAGE=PDF, PDF documents only).</summary>
         private static string Convert(int connection, int blob, int n, string usage, List<string> temp)
         {
             string file = PageFile(connection, blob, n, temp);
@@ -366,8 +367,9 @@ namespace DbWebQ
             if (pdf)
                 return file;
             string tiff = Temp(temp, ".tif");
-            using (Image image = Image.FromFile(file))
-                image.Save(tiff, ImageFormat.Tiff);
+            ImageProcessor page = new ImageProcessor();
+            page.FileNames.Add(file);
+            page.JoinTIFFImages(tiff, EncoderValue.CompressionCCITT4);
             return tiff;
         }
 

@@ -4,9 +4,11 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.Drawing.Printing;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
+using BitMiracle.LibTiff.Classic;
 using DbCSArchive;
 using DbWebQViewer;
 using TestSupport;
@@ -65,10 +67,15 @@ namespace DbWebQViewer.Tests
         /// <summary>The example host with the arguments a DbWebQ page gives for the invoice, shown and loaded.</summary>
         private Form Show()
         {
-            string url = "http://127.0.0.1:" + s_port, alias = "/dbwebq", query = url + alias + "?SID=" + m_sid + "&BLOB=" + m_blob + "&DbQCMD=";
+            return Show(m_blob, "BLOBTypeValue=" + unchecked((int)(255u | 0x80000000u)));
+        }
+
+        /// <summary>The example host with the arguments a DbWebQ page gives for a document of the given type, shown and loaded.</summary>
+        private Form Show(int blob, params string[] type)
+        {
+            string url = "http://127.0.0.1:" + s_port, alias = "/dbwebq", query = url + alias + "?SID=" + m_sid + "&BLOB=" + blob + "&DbQCMD=";
             Form host = DbWebQViewerHost.Program.CreateHost(new[] { "DbWebQHostURL=" + url, "DbWebQURL=" + alias, "SIDValue=" + m_sid, "DocIdValue=INVOICE",
-                "BLOBValue=" + m_blob, "BLOBTypeValue=" + unchecked((int)(255u | 0x80000000u)), "TagsFileName=" + query + "GETTAGS",
-                "PermsFileName=" + query + "GETPERMS", "LinksFileName=" + query + "GETLINKS" });
+                "BLOBValue=" + blob, "TagsFileName=" + query + "GETTAGS", "PermsFileName=" + query + "GETPERMS", "LinksFileName=" + query + "GETLINKS" }.Concat(type).ToArray());
             host.Show();
             Application.DoEvents();
             return host;
@@ -164,6 +171,53 @@ namespace DbWebQViewer.Tests
             string attachment = Assert.Single(request, line => line.StartsWith("+")).Substring(1).Replace('\\', '/');
             using (Image pages = Image.FromFile(attachment))
                 Assert.Equal(2, pages.GetFrameCount(FrameDimension.Page));
+        }
+
+        [Fact]
+        public void FaxesAScannedGroup4DocumentOnTheClient()
+        {
+            // A scanned page as `convert page.png -monochrome -compress Group4` writes it: one bitonal CCITT
+            // Group 4 strip with a white point, which libgdiplus cannot write back.
+            string tiff = Path.Combine(m_root, "scan.tif");
+            using (Tiff scan = Tiff.Open(tiff, "w"))
+            {
+                scan.SetField(TiffTag.IMAGEWIDTH, 600);
+                scan.SetField(TiffTag.IMAGELENGTH, 800);
+                scan.SetField(TiffTag.BITSPERSAMPLE, 1);
+                scan.SetField(TiffTag.SAMPLESPERPIXEL, 1);
+                scan.SetField(TiffTag.PHOTOMETRIC, Photometric.MINISWHITE);
+                scan.SetField(TiffTag.COMPRESSION, Compression.CCITTFAX4);
+                scan.SetField(TiffTag.ROWSPERSTRIP, 800);
+                scan.SetField(TiffTag.WHITEPOINT, new float[] { 0.3127f, 0.329f });
+                for (int y = 0; y < 800; y++)
+                    scan.WriteScanline(new byte[75], y);
+            }
+            int connection = ArchiveClient.DbCSConnect("localhost", 4000), reason = 0, blob = 0;
+            Assert.NotEqual(0, ArchiveClient.DbCSLogon(connection, "admin", "admin", ref reason));
+            Assert.Equal(0, ArchiveClient.UniversalAddSingleDocument(connection, Path.Combine(m_root, "inv.tag"), tiff, "", 2, "test", ref blob));
+            ArchiveClient.DbCSDisconnect(connection);
+            const string general = @"HKEY_CURRENT_USER\SOFTWARE\VB and VBA Program Settings\dbclient\general";
+            Microsoft.Win32.Registry.SetValue(general, "fax_executable_path", "/bin/true");
+            try
+            {
+                using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+                using (Form host = Show(blob, "BLOBTypeValue=2", "MaxNumSides=1"))
+                {
+                    Call(host, "tbbtnFaxSplit_Click", null, EventArgs.Empty);
+                    Assert.Empty(boxes.Shown);
+                }
+            }
+            finally
+            {
+                Microsoft.Win32.Registry.SetValue(general, "fax_executable_path", "");
+            }
+            string[] request = File.ReadAllLines(Path.Combine(Path.GetTempPath(), "DbWebQ", blob.ToString(), "req.tmp"));
+            string attachment = Assert.Single(request, line => line.StartsWith("+")).Substring(1).Replace('\\', '/');
+            using (Image fax = Image.FromFile(attachment))
+            {
+                Assert.Equal(1, fax.GetFrameCount(FrameDimension.Page));
+                Assert.Equal(4, BitConverter.ToInt16(fax.GetPropertyItem(0x103).Value, 0));
+            }
         }
 
         [Fact]
