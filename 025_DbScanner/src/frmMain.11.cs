@@ -720,7 +720,7 @@ namespace DbScanner
         public void CreateNewDocument(ref Batch batch, ref Document doc, string tableID)
         {
             doc.DestinationType = m_scanProfile.Destination;
-            if (m_scanProfile.Destination == DestinationType.Indeterminate)
+            if (m_scanProfile.Destination == DestinationType.Indeterminate || m_scanProfile.Destination == DestinationType.DbArchive)
             {
                 doc.DestinationName = m_scanProfile.Tables[0].TableName;
             }
