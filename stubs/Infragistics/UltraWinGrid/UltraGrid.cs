@@ -216,7 +216,18 @@ namespace Infragistics.Win.UltraWinGrid
             reloading = true;
             try { rows.Sync(); }
             finally { reloading = false; }
+            // Rows that left the bound lists leave the active row and the selection.
+            if (activeRow != null && !InRows(activeRow)) { activeRow = null; activeCell = null; }
+            Selected.Rows.list.RemoveAll(r => !InRows(r));
+            Selected.Cells.list.RemoveAll(c => !InRows(c.Row));
             RowsChanged();
+        }
+
+        private bool InRows(UltraGridRow row)
+        {
+            for (; row.ParentRow != null; row = row.ParentRow)
+                if (row.ParentCollection == null || !row.ParentCollection.Contains(row)) return false;
+            return row.ParentCollection == rows && rows.Contains(row);
         }
 
         internal UltraGridRow AddNewRow(UltraGridBand band)
