@@ -29,9 +29,11 @@ namespace DbScanner
         {
             #region handle command line
             // Any argument at all switches to silent export: this block always returns, so no
-            // window, skin, localization or single-instance check runs in that mode.
+            // window, skin or single-instance check runs in that mode; the translation is set as
+            // for the window.
             if (args.Length > 0)
             {
+                UIFactory.SetLocalization();
                 string server = "";
                 string office = "";
                 string username = "";
@@ -90,6 +92,7 @@ namespace DbScanner
                 DbScannerHelper.isSilentMode = true;//silent mode true
                 DbScannerHelper.silentModeBatchDir = batchsdir;
                 DbScannerHelper.ReadBatches(false, false);//load all batches into list
+                DbScannerHelper.SetEventID();
                 //check and export
                 List<Batch> expBatches = new List<Batch>();
                 DirectoryInfo tdi = new DirectoryInfo(DbScannerHelper.SilentModeExportDir);
