@@ -146,7 +146,7 @@ namespace DbScanner.BusinessEntities
         }
 
         /// <summary>
-        /// Removes the batch folder, or moves it to the deleted batches folder when that exists,
+        /// Removes the batch folder and its lock, or moves the folder to the deleted batches folder when that exists,
         /// with the reason written beside it.
         /// </summary>
         public bool Delete(string reason)
@@ -168,6 +168,7 @@ namespace DbScanner.BusinessEntities
                 {
                     Directory.Delete(Path, true);
                 }
+                File.Delete(Path + ".lck");
                 return true;
             }
             catch (Exception ex)
@@ -232,8 +233,9 @@ namespace DbScanner.BusinessEntities
                     File.WriteAllText(docFile + ".TAG", tag.ToString());
                 }
                 File.WriteAllText(System.IO.Path.Combine(dir, Name + ".BL"), bl.ToString());
-                // The batch moves to the export folder: its scanning folder goes, with the lock the export took.
+                // The batch moves to the export folder: its scanning folder goes, and the lock the export took.
                 Directory.Delete(Path, true);
+                File.Delete(Path + ".lck");
                 return true;
             }
             catch (Exception ex)

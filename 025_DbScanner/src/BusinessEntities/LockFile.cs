@@ -7,7 +7,7 @@ using SyriRia;
 namespace DbScanner.BusinessEntities
 {
     /// <summary>
-    /// The lock of a batch: a file "lock" in the batch folder holding
+    /// The lock of a batch: a file "<batch name>.lck" in the scanning folder holding
     /// "owner,date,eventID,session,message". The session is this machine and process.
     /// </summary>
     public class LockFile
@@ -27,7 +27,7 @@ namespace DbScanner.BusinessEntities
             FileName = "";
             if (string.IsNullOrEmpty(folder) || !Directory.Exists(Path.Combine(folder, batchName)))
                 return false;
-            FileName = Path.Combine(Path.Combine(folder, batchName), "lock");
+            FileName = Path.Combine(folder, batchName + ".lck");
             return true;
         }
 

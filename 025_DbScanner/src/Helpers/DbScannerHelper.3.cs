@@ -492,6 +492,7 @@ namespace DbScanner.Helpers
                 {
                     MessageBoxEx.ShowErrorMessage(strErrMsg, ApplicationName);
                 }
+                lockFile.DeleteLockFile();
                 return 1;
             }
             else
