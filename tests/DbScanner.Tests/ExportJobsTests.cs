@@ -106,15 +106,17 @@ namespace DbScanner.Tests
             Directory.Delete(folder, true);
         }
 
-        /// <summary>Writes batch B1 with one invoice of one page, in the given state, as the scan does.</summary>
+        /// <summary>Writes batch B1 of profile Invoices with one invoice of one page, in the given state, as the scan does.</summary>
         private Batch WriteBatch(BatchState state, string invoiceNo)
         {
+            List<DestinationField> tags = new List<DestinationField>();
+            foreach (string[] tag in new[] { new[] { "INVOICE_NO", invoiceNo }, new[] { "SUPPLIER", "Acme Ltd" }, new[] { "INVOICE_DATE", "05/03/2024" }, new[] { "AMOUNT", "125.50" } })
+                tags.Add(new DestinationField { FieldName = tag[0], DefaultValue = tag[1] });
+            ScanProfile profile = new ScanProfile { ProfileId = "P1", ProfileName = "Invoices", Destination = DestinationType.DbArchive, SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "Invoice", Fields = tags } } };
             Batch batch = new Batch { Name = "B1", ProfileName = "Invoices", State = state, ScanUser = "admin" };
             batch.Path = Path.Combine(Path.Combine(folder, "Batches"), batch.Name);
             Directory.CreateDirectory(batch.Path);
-            Document doc = new Document(batch) { Name = "D1", DestinationType = DestinationType.DbArchive, DestinationName = "INVOICE" };
-            foreach (string[] tag in new[] { new[] { "INVOICE_NO", invoiceNo }, new[] { "SUPPLIER", "Acme Ltd" }, new[] { "INVOICE_DATE", "05/03/2024" }, new[] { "AMOUNT", "125.50" } })
-                doc.DestinationFields.Add(new DestinationField { FieldName = tag[0], DefaultValue = tag[1] });
+            Document doc = ScanJobsTests.ScannedDocument(batch, profile, "D1");
             Page page = new Page(doc) { Name = "P1" };
             page.ScanImage.FrontFileName = "P1.TIF";
             using (Bitmap image = new Bitmap(200, 100))
@@ -142,6 +144,8 @@ namespace DbScanner.Tests
             // The silent export works in the user's application data: a folder of the test's own.
             psi.EnvironmentVariables["XDG_CONFIG_HOME"] = Path.Combine(folder, "config");
             psi.EnvironmentVariables["MONO_IOMAP"] = "all";
+            // A locale with no texts of its own: the program falls back to its English ones.
+            psi.EnvironmentVariables["LANG"] = psi.EnvironmentVariables["LC_ALL"] = "C.UTF-8";
             using (Process p = Process.Start(psi))
                 if (!p.WaitForExit(120000))
                 {
@@ -174,6 +178,8 @@ namespace DbScanner.Tests
         public void SilentExport_DepositsTheValidatedBatchToTheArchive_AndMovesItsExportFolder()
         {
             WriteBatch(BatchState.Validated, "A-100");
+            // Validated in the window, which recorded its edit in the events file.
+            Assert.True(DbScannerHelper.BatchRecordEditingEvent("B1", "Tag Validation"));
             RunProgram("-slocalhost", "-o32000", "-uadmin", "-padmin", "-b" + Path.Combine(folder, "Batches"));
 
             // A compound document: its document list and its one image.
@@ -230,9 +236,11 @@ namespace DbScanner.Tests
             Assert.True(DbScannerHelper.BatchEncrypted(batch));
             Assert.False(File.Exists(image));
             Assert.NotEqual(plain, File.ReadAllBytes(Path.Combine(batch.Path, "~P1.TIF")));
+            // Secured, the batch is let go: no lock stays behind.
+            LockFile lockFile = new LockFile();
+            Assert.True(lockFile.SetLockBatchId(DbScannerHelper.DbScannerSetting, "B1"));
+            Assert.False(lockFile.IsPresent());
 
-            // The secured batch keeps the lock it was secured under; a later session finds it removed (delete stale locks).
-            File.Delete(Path.Combine(batch.Path, "lock"));
             string refused = null;
             using (new TestSupport.MessageBoxWatcher())
             {

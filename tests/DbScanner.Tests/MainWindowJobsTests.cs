@@ -122,7 +122,7 @@ namespace DbScanner.Tests
             items.Find(m => command.Equals(m.Tag)).PerformClick();
         }
 
-        private static ScanProfile ScanFromKofax(Form main)
+        private static ScanProfile ScanFromKofax(Form main, TagValidationType validation = TagValidationType.Manual)
         {
             // The start (sign-in, settings, batches) ends with the grid bound to the batches.
             for (DateTime end = DateTime.Now.AddSeconds(30); Host.Get<Control>(main, "gridMain").Visible == false || ((Infragistics.Win.UltraWinGrid.UltraGrid)Host.Get<Control>(main, "gridMain")).DataSource == null; )
@@ -135,7 +135,7 @@ namespace DbScanner.Tests
             foreach (string clsid in new[] { "{84BCAF04-5BB5-11CF-96D7-00AA004A32FB}", "{FACE0300-0008-11CF-AFBE-00AA006B77CB}" })
                 using (RegistryKey key = Registry.ClassesRoot.CreateSubKey(@"CLSID\" + clsid + @"\InprocServer32"))
                     key.SetValue("", runtime);
-            ScanProfile profile = new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = "Kofax", DefaultScanSource = "Scanner", ToolbarOneClick = true,
+            ScanProfile profile = new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = "Kofax", DefaultScanSource = "Scanner", ToolbarOneClick = true, TagValidation = validation,
                 Destination = DestinationType.DbArchive, SelectedTable = "INVOICE",
                 Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "INVOICE", Fields = new List<DestinationField>() } } };
             DbScannerHelper.AddScanProfile(profile);
@@ -286,6 +286,38 @@ namespace DbScanner.Tests
             return true;
         }
 
+        public static void Export(Form main)
+        {
+            // The export folder set (File Locations); the scanned batch, with nothing to check, is
+            // validated at once and offered for export: exported, and the export form closed.
+            DbScannerHelper.BatchExportToDbArchiveFolder = Path.Combine(Path.GetDirectoryName(DbScannerHelper.BatchScanningFolder), "Export");
+            Directory.CreateDirectory(DbScannerHelper.BatchExportToDbArchiveFolder);
+            Host.Answer = form =>
+            {
+                if (form.GetType().Name != "frmExportForm") return false;
+                Host.Get<Infragistics.Win.Misc.UltraButton>(form, "btnExport").PerformClick();
+                Host.Get<Infragistics.Win.Misc.UltraButton>(form, "btnClose").PerformClick();
+                return true;
+            };
+            ScanFromKofax(main, TagValidationType.None);
+            Host.Print("rows", Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain").Rows.Count);
+            PrintBatches();
+        }
+
+        public static void Locks(Form main)
+        {
+            ScanFromKofax(main);
+            // A lock left by an edit of a session that ended.
+            Batch batch = DbScannerHelper.Batches[0];
+            DbScannerHelper.LockBatch(batch, "Edit");
+            LockFile lockFile = new LockFile();
+            lockFile.SetLockBatchId(DbScannerHelper.DbScannerSetting, batch.Name);
+            Host.Print("locked", lockFile.IsPresent());
+            Host.Answer = Yes;
+            Call(main, "ExecuteCommand", "mniDeleteStaleLocks");
+            Host.Print("locked", lockFile.IsPresent());
+        }
+
         public static void Profiles(Form main)
         {
             bool answered = false;
@@ -318,6 +350,22 @@ namespace DbScanner.Tests
             List<string> lines = Run("Scan");
             // The TWAIN profile's destination is chosen later, so its review finds nothing to validate.
             Assert.Equal(new[] { "dialog=frmViewBatch", "box=There is nothing to validate: all documents are valid or indeterminate.", "batch=ODC Unchecked Doc1:4", "batch=ODC Unchecked Doc1:4" }, lines);
+        }
+
+        [Fact]
+        public void ClosingTheExportForm_LeavesTheExportedBatchOutOfTheList()
+        {
+            List<string> lines = Run("Export");
+            Assert.Equal(new[] { "rows=0" }, lines);
+        }
+
+        [Fact]
+        public void DeleteStaleLocks_FindsAndRemovesTheLockOfAnEdit()
+        {
+            List<string> lines = Run("Locks");
+            Assert.Equal("locked=True", lines[1]);
+            Assert.StartsWith("box=", lines[2]);
+            Assert.Equal("locked=False", lines[3]);
         }
 
         [Fact]

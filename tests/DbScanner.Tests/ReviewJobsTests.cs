@@ -77,16 +77,18 @@ namespace DbScanner.Tests
             }
         }
 
-        /// <summary>Writes batch B1 of profile Invoices: one invoice of two pages, as the scan does.</summary>
-        private Batch WriteBatch()
+        /// <summary>Writes batch B1 of profile Invoices (to the archive's document type INVOICE, or to
+        /// capture): one invoice of two pages, as the scan does, its tags the profile's defaults.</summary>
+        private Batch WriteBatch(DestinationType destination = DestinationType.DbArchive)
         {
-            ScanProfile profile = new ScanProfile { ProfileId = "P1", PageCountChecking = true, ProfileName = "Invoices", Destination = DestinationType.DbArchive, TagValidation = TagValidationType.Manual, SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "Invoice" } } };
+            List<DestinationField> tags = new List<DestinationField>();
+            foreach (string[] tag in new[] { new[] { "INVOICE_NO", "A-100" }, new[] { "SUPPLIER", "Acme Ltd" }, new[] { "INVOICE_DATE", "05/03/2024" }, new[] { "AMOUNT", "125.50" } })
+                tags.Add(new DestinationField { FieldName = tag[0], DefaultValue = tag[1] });
+            ScanProfile profile = new ScanProfile { ProfileId = "P1", PageCountChecking = true, ProfileName = "Invoices", Destination = destination, TagValidation = TagValidationType.Manual, SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "Invoice", Fields = tags } } };
             Batch batch = new Batch { Name = "B1", Id = "B1", ProfileName = "Invoices", Profile = profile, State = BatchState.Checked, ScanUser = "admin" };
             batch.Path = Path.Combine(Path.Combine(folder, "Batches"), batch.Name);
             Directory.CreateDirectory(batch.Path);
-            Document doc = new Document(batch) { Name = "D1", DestinationType = DestinationType.DbArchive, DestinationName = "INVOICE" };
-            foreach (string[] tag in new[] { new[] { "INVOICE_NO", "A-100" }, new[] { "SUPPLIER", "Acme Ltd" }, new[] { "INVOICE_DATE", "05/03/2024" }, new[] { "AMOUNT", "125.50" } })
-                doc.DestinationFields.Add(new DestinationField { FieldName = tag[0], DefaultValue = tag[1] });
+            Document doc = ScanJobsTests.ScannedDocument(batch, profile, "D1");
             for (int n = 1; n <= 2; n++)
             {
                 Page page = new Page(doc) { Name = "P" + n };
@@ -155,6 +157,15 @@ namespace DbScanner.Tests
         }
     
         [Fact]
+        public void ScanWithAnArchiveProfile_NamesItsDocumentType_AndTheBatchStaysListed()
+        {
+            // Read back as the main window lists the batch folder.
+            Document doc = WriteBatch().Documents[0];
+            Assert.Equal(DestinationType.DbArchive + ":INVOICE", doc.DestinationId);
+            Assert.Equal("A-100", doc.DestinationFields.Find(f => f.FieldName == "INVOICE_NO").DefaultValue);
+        }
+
+        [Fact]
         public void Lookup_FromTheReviewToolbar_OffersTheArchivesSuppliersInTheTagsDropDown()
         {
             // Two invoices of other suppliers in the archive.
@@ -195,8 +206,7 @@ namespace DbScanner.Tests
         [Fact]
         public void ExportToDbCapture_TakesServerAndPortFromTheSLFile_AndWithoutALicensedSessionTheDocumentFails()
         {
-            Batch batch = WriteBatch();
-            batch.Documents[0].DestinationType = DestinationType.DbCapture;
+            Batch batch = WriteBatch(DestinationType.DbCapture);
             batch.ServerName = "localhost";
             batch.ServerPort = 31450;
             string exportFolder = Path.Combine(folder, "ToCapture"), server = DbScannerHelper.DbCaptureServer;

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Reflection;
 using DbScanner.BusinessEntities;
 using DbScanner.Helpers;
 using Xunit;
@@ -10,6 +11,18 @@ namespace DbScanner.Tests
     /// <summary>The scan's barcode separation and the batch file it leaves, read back as the grid reads it.</summary>
     public class ScanJobsTests
     {
+        /// <summary>A document of the batch as the scan makes it: the main window scanning with the profile starts it.</summary>
+        internal static Document ScannedDocument(Batch batch, ScanProfile profile, string name)
+        {
+            using (frmMain main = new frmMain())
+            {
+                typeof(frmMain).GetField("m_scanProfile", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(main, profile);
+                Document doc = new Document(batch) { Name = name };
+                main.CreateNewDocument(ref batch, ref doc);
+                return doc;
+            }
+        }
+
         private static List<DbAcquire.Barcode> Codes(params string[] values)
         {
             List<DbAcquire.Barcode> codes = new List<DbAcquire.Barcode>();
