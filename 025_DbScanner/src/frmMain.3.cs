@@ -170,6 +170,7 @@ namespace DbScanner
            _frmViewBatch.parentIA = this.dbImageAcquire1;
           
             _frmViewBatch.ShowDialog();
+            _frmViewBatch.Dispose();
 
             // The tree is refreshed after the modal viewer closes.
             UpdateTreeViewLayoutDisplay();

@@ -365,6 +365,9 @@ namespace DbScanner
                 {
                     MessageBox.Show(ex.ToString());
                 }
+                // Disposed once closed: under Mono an undisposed review window is laid out again from
+                // the finalizer of a message box it owned, which ends the program.
+                newfrmViewBatch.Dispose();
                 
             }
             else if (doneBatches.Count == 0 && lstTmpBatches.Count == 1 && parentBatch != null && parentBatch.Profile.Destination == DestinationType.Indeterminate)
@@ -604,6 +607,7 @@ namespace DbScanner
 
                 newfrmViewBatch.parentIA = this.dbImageAcquire1;
                 newfrmViewBatch.ShowDialog(this);
+                newfrmViewBatch.Dispose();
                 
                 List<Batch> auto = new List<Batch>();
                 // The loop walks a copy because auto-exported batches are removed from
