@@ -72,7 +72,7 @@ namespace DbScanner.Tests
             // that run saved lets the start group the grid), for the run only.
             RegistryKey settings = Registry.CurrentUser.CreateSubKey(@"Software\ExampleVendor\DbScanner");
             Dictionary<string, object> saved = new Dictionary<string, object>();
-            foreach (string[] value in new[] { new[] { "DbArchiveServer", "localhost" }, new[] { "DbArchivePort", "31417" }, new[] { "FirstTimeInvoked", "1" }, new[] { "Release2", "1" }, new[] { "ProductVersion", typeof(Host).Assembly.GetName().Version.ToString() } })
+            foreach (string[] value in new[] { new[] { "DbArchiveServer", "localhost" }, new[] { "DbArchivePort", "31417" }, new[] { "FirstTimeInvoked", "1" }, new[] { "BatchExportToDbArchiveFolder", "" }, new[] { "Release2", "1" }, new[] { "ProductVersion", typeof(Host).Assembly.GetName().Version.ToString() } })
             {
                 saved[value[0]] = settings.GetValue(value[0]);
                 settings.SetValue(value[0], value[1]);
@@ -411,6 +411,54 @@ namespace DbScanner.Tests
             Host.Print("source", DbScannerHelper.ActiveScanSource);
             Call(main, "ExecuteCommand", "tbiScanImage");
             PrintBatches();
+        }
+
+        /// <summary>A page's delete asked from the review of a scan and declined, the review left, an export folder set in File Locations, then File > Exit.</summary>
+        public static void Locations(Form main)
+        {
+            string folder = Path.Combine(Path.GetDirectoryName(DbScannerHelper.BatchScanningFolder), "Export");
+            Directory.CreateDirectory(folder);
+            bool reviewed = false;
+            Host.Answer = form =>
+            {
+                // The review is answered once, though it is met again when the box over it closes.
+                if (form.GetType().Name == "frmViewBatch" && !reviewed)
+                {
+                    reviewed = true;
+                    Infragistics.Win.UltraWinToolbars.UltraToolbarsManager tools = Host.Get<Infragistics.Win.UltraWinToolbars.UltraToolbarsManager>(form, "tbmMain");
+                    typeof(Infragistics.Win.UltraWinToolbars.UltraToolbarsManager).GetMethod("OnToolClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tools, new object[] { tools.Tools["tbiDelete"] });
+                    form.Close();
+                }
+                else if (form.GetType().Name == "MessageBoxForm")
+                {
+                    Host.Print("box", Host.Get<string>(form, "msgbox_text"));
+                    form.DialogResult = DialogResult.No;
+                }
+                else if (form.GetType().Name == "frmConfigureFileLocations")
+                {
+                    Host.Get<Control>(form, "txtBatchExportToDbArchiveFolder").Text = folder;
+                    Host.Get<Infragistics.Win.Misc.UltraButton>(form, "bntOK").PerformClick();
+                }
+                else
+                    return false;
+                return true;
+            };
+            ScanFromKofax(main);
+            Call(main, "ExecuteCommand", "mniFileLocations");
+            Call(main, "ExecuteCommand", "mniExit");
+        }
+
+        public static void LocationsAfterRestart(Form main)
+        {
+            Started(main);
+            Host.Print("export", Path.GetFileName(DbScannerHelper.BatchExportToDbArchiveFolder));
+        }
+
+        [Fact]
+        public void ExportFolderSetInFileLocations_AfterAReviewWithItsMessage_IsKeptByExitForTheNextStart()
+        {
+            List<string> lines = Run("Locations", "LocationsAfterRestart");
+            Assert.Equal("export=Export", lines[lines.Count - 1]);
         }
 
         [Fact]
