@@ -297,6 +297,28 @@ namespace DbScanner.Tests
             return true;
         }
 
+        public static void ConvertThenBatchMenu(Form main)
+        {
+            ScanFromKofax(main);
+            // The input box's name taken as it is offered.
+            Host.Answer = form =>
+            {
+                if (form.GetType().Name != "frmInputBox") return false;
+                form.DialogResult = DialogResult.OK;
+                return true;
+            };
+            Batch batch = DbScannerHelper.Batches[0];
+            Menu(main, batch.Documents[0].Pages[2], "cmiConvertToDocument");
+            // Then the batch's row right-clicked on its name, where the grid's current cell is.
+            Infragistics.Win.UltraWinGrid.UltraGrid grid = Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain");
+            DataGridView view = grid.Controls.OfType<DataGridView>().First();
+            Rectangle cell = view.GetCellDisplayRectangle(view.CurrentCell.ColumnIndex, view.CurrentCell.RowIndex, false);
+            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { new MouseEventArgs(MouseButtons.Right, 1, cell.X + 5, cell.Y + 5, 0) });
+            Host.Print("row", ((DataRowView)grid.ActiveRow.ListObject)["Name"]);
+            Host.Print("menu", string.Join(",", grid.ContextMenu.MenuItems.Cast<MenuItem>().Select(m => m.Tag).Where(t => t != null).Take(3)));
+            PrintBatches();
+        }
+
         public static void Export(Form main)
         {
             // The export folder set (File Locations); the scanned batch, with nothing to check, is
@@ -452,6 +474,13 @@ namespace DbScanner.Tests
             List<string> lines = Run("ChooseSource", "ScanAfterRestart");
             // The TWAIN source's profile makes a batch of the feeder's four sheets.
             Assert.Equal(new[] { "source=Duplex", "batch=ODC Unchecked Doc1:4" }, lines);
+        }
+
+        [Fact]
+        public void ConvertToDocument_ThenTheBatchRowRightClicked_OffersTheBatchMenu()
+        {
+            List<string> lines = Run("ConvertThenBatchMenu");
+            Assert.Equal(new[] { "dialog=frmViewBatch", "row=ODC 0", "menu=GroupBy,cmiRenameBatch,cmiDeleteBatch", "batch=ODC Unchecked Doc1:2 Doc2:2" }, lines);
         }
 
         [Fact]
