@@ -139,7 +139,7 @@ namespace TwainLib
                             page = Scan(sheet);
                         }
                         else
-                            page = Scan(null, sheet.Width, sheet.Height, sheet.HorizontalResolution, sheet.VerticalResolution);
+                            page = Scan(null, sheet.Width, sheet.Height, Dpi(sheet, sheet.HorizontalResolution), Dpi(sheet, sheet.VerticalResolution));
                         count++;
                         if (PageEnd != null)
                             PageEnd(Win32.GlobalMemory.Alloc(page), (int)page.HorizontalResolution, (int)page.VerticalResolution);
@@ -165,7 +165,13 @@ namespace TwainLib
 
         Bitmap Scan(Image side)
         {
-            return Scan(side, side.Width, side.Height, side.HorizontalResolution, side.VerticalResolution);
+            return Scan(side, side.Width, side.Height, Dpi(side, side.HorizontalResolution), Dpi(side, side.VerticalResolution));
+        }
+
+        // libgdiplus gives a PNG without a resolution 96 dpi, without the HasRealDpi flag: no resolution.
+        static float Dpi(Image image, float dpi)
+        {
+            return (image.Flags & (int)ImageFlags.HasRealDpi) != 0 ? dpi : 0;
         }
 
         /// <summary>One side at the set resolution and pixel type (0 black and white, 1 grey, 2 colour); a null side is white.</summary>

@@ -143,24 +143,29 @@ namespace DbTWAIN.Tests
         [Fact]
         public void ASheetWithoutAResolutionIsScannedAtTheScannersDefault()
         {
-            // A TIFF written without a resolution tag, as libgdiplus writes a bitmap of its own.
+            // A TIFF without a resolution tag and a PNG without a pHYs chunk (read as 96 dpi, not real),
+            // as libgdiplus writes a bitmap of its own.
             using (Bitmap sheet = BarcodePage(BarcodeFormat.CODE_128, "NO-DPI"))
             using (Bitmap bare = new Bitmap(sheet.Width, sheet.Height))
             {
                 using (Graphics g = Graphics.FromImage(bare))
                     g.DrawImage(sheet, new Rectangle(0, 0, sheet.Width, sheet.Height));
-                bare.Save(Path.Combine(m_feeder, "sheet.tif"), ImageFormat.Tiff);
+                bare.Save(Path.Combine(m_feeder, "sheet1.tif"), ImageFormat.Tiff);
+                bare.Save(Path.Combine(m_feeder, "sheet2.png"), ImageFormat.Png);
             }
 
             var boxes = new List<KeyValuePair<string, string>>();
             List<Acquired> pages = Acquire(false, false, Types.twnPixelType.BW, boxes);
 
             Assert.Empty(boxes);
-            Acquired page = Assert.Single(pages);
-            Assert.Equal(new[] { "NO-DPI" }, page.Values.ToArray());
-            using (Stream file = File.OpenRead(page.File))
-            using (Image scanned = Image.FromStream(file))
-                Assert.Equal(200, scanned.HorizontalResolution);
+            Assert.Equal(2, pages.Count);
+            foreach (Acquired page in pages)
+            {
+                Assert.Equal(new[] { "NO-DPI" }, page.Values.ToArray());
+                using (Stream file = File.OpenRead(page.File))
+                using (Image scanned = Image.FromStream(file))
+                    Assert.Equal(200, scanned.HorizontalResolution);
+            }
         }
 
         [Fact]
