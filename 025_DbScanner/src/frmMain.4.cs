@@ -217,6 +217,7 @@ namespace DbScanner
                     // reflected while the dialog is open.
                     frmConfigScanProfiles.OnReloadScanScanWizard += new frmConfigScanProfiles.ReloadScanScanWizard(this.ReloadScanScanWizard);
                     frmConfigScanProfiles.ShowDialog(this);
+                    frmConfigScanProfiles.Dispose();
                     break;
                 case "mniAddEditGlobalScanProfile":
                     frmConfigScanProfiles frmGlobalConfigScanProfiles = new frmConfigScanProfiles();
@@ -225,6 +226,7 @@ namespace DbScanner
                     frmGlobalConfigScanProfiles.OnReloadScanScanWizard += new frmConfigScanProfiles.ReloadScanScanWizard(this.ReloadScanScanWizard);
                     frmGlobalConfigScanProfiles.m_adminLevel = m_adminLevel;
                     frmGlobalConfigScanProfiles.ShowDialog(this);
+                    frmGlobalConfigScanProfiles.Dispose();
                     break;
                 case "tbiConfigureScanSource":
                     string folder = DbScannerHelper.SourceFolder;
