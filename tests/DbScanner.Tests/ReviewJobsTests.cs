@@ -131,8 +131,12 @@ namespace DbScanner.Tests
                 click("tbiFront");
                 click("tbiNext");
                 captions.Add(review.Text);
-                // The amount typed into its cell; "." and "n" go into the cell, not to the next page.
+                // A date typed day first, then the amount; "." and "n" go into the cell, not to the next page.
                 UltraGrid grid = Field<UltraGrid>(review, "gvwTableDetail");
+                grid.ActiveCell = grid.Rows[2].Cells["DefaultValue"];
+                grid.PerformAction(UltraGridAction.EnterEditMode);
+                Type(grid, "01/11/2026");
+                grid.PerformAction(UltraGridAction.ExitEditMode);
                 grid.ActiveCell = grid.Rows[3].Cells["DefaultValue"];
                 grid.PerformAction(UltraGridAction.EnterEditMode);
                 Type(grid, "99.00");
@@ -152,8 +156,8 @@ namespace DbScanner.Tests
             string err = "";
             Assert.True(saved.Get(Path.Combine(batch.Path, "B1"), false, ref err), err);
             Assert.Equal("99.00", saved.Documents[0].DestinationFields.Find(f => f.FieldName == "AMOUNT").DefaultValue);
-            // The date, shown in the user's format, is kept in the batch file day first.
-            Assert.Equal(new DateTime(2024, 3, 5), DateTime.Parse(saved.Documents[0].DestinationFields.Find(f => f.FieldName == "INVOICE_DATE").DefaultValue, new System.Globalization.CultureInfo("en-GB")));
+            // The date, typed in the user's format (day first under ./start and ./test), is kept in the batch file day first.
+            Assert.Equal(new DateTime(2026, 11, 1), DateTime.Parse(saved.Documents[0].DestinationFields.Find(f => f.FieldName == "INVOICE_DATE").DefaultValue, new System.Globalization.CultureInfo("en-GB")));
         }
     
         [Fact]
