@@ -80,6 +80,21 @@ namespace DbImageViewer
             m_filenames.Add(dstpath);
         }
 
+        /// <summary>
+        /// Writes page index (from 0) of the TIFF file srcpath to dstpath as a one-page TIFF,
+        /// copied line by line so that it keeps its compression, depth and resolution.
+        /// </summary>
+        public static void SavePage(string srcpath, int index, string dstpath)
+        {
+            using (Tiff src = Open(srcpath, "r"))
+            {
+                if (!src.SetDirectory((short)index))
+                    throw new IOException("TIFF file " + srcpath + " has no page " + (index + 1));
+                using (Tiff dst = Open(dstpath, "w"))
+                    CopyPage(src, dst, srcpath);
+            }
+        }
+
         private static Tiff Open(string path, string mode)
         {
             Tiff tif = Tiff.Open(path, mode);

@@ -348,6 +348,12 @@ namespace DbWebQ
             if (n < 1 || n > frames)
                 throw new Failure("Document " + blob + " has no page " + n);
             string frame = Temp(temp, ".tif");
+            string extension = Path.GetExtension(file).ToUpperInvariant();
+            if (extension == ".TIF" || extension == ".TIFF")
+            {
+                ImageProcessor.SavePage(file, n - 1, frame);
+                return frame;
+            }
             using (Image image = Image.FromFile(file))
             {
                 image.SelectActiveFrame(FrameDimension.Page, n - 1);

@@ -176,22 +176,24 @@ namespace DbWebQViewer.Tests
         [Fact]
         public void FaxesAScannedGroup4DocumentOnTheClient()
         {
-            // A scanned page as `convert page.png -monochrome -compress Group4` writes it: one bitonal CCITT
-            // Group 4 strip with a white point, which libgdiplus cannot write back.
+            // Three scanned pages as `convert page*.png -monochrome -compress Group4` writes them: each one
+            // bitonal CCITT Group 4 strip with a white point, which libgdiplus cannot write back.
             string tiff = Path.Combine(m_root, "scan.tif");
             using (Tiff scan = Tiff.Open(tiff, "w"))
-            {
-                scan.SetField(TiffTag.IMAGEWIDTH, 600);
-                scan.SetField(TiffTag.IMAGELENGTH, 800);
-                scan.SetField(TiffTag.BITSPERSAMPLE, 1);
-                scan.SetField(TiffTag.SAMPLESPERPIXEL, 1);
-                scan.SetField(TiffTag.PHOTOMETRIC, Photometric.MINISWHITE);
-                scan.SetField(TiffTag.COMPRESSION, Compression.CCITTFAX4);
-                scan.SetField(TiffTag.ROWSPERSTRIP, 800);
-                scan.SetField(TiffTag.WHITEPOINT, new float[] { 0.3127f, 0.329f });
-                for (int y = 0; y < 800; y++)
-                    scan.WriteScanline(new byte[75], y);
-            }
+                for (int page = 0; page < 3; page++)
+                {
+                    scan.SetField(TiffTag.IMAGEWIDTH, 600);
+                    scan.SetField(TiffTag.IMAGELENGTH, 800);
+                    scan.SetField(TiffTag.BITSPERSAMPLE, 1);
+                    scan.SetField(TiffTag.SAMPLESPERPIXEL, 1);
+                    scan.SetField(TiffTag.PHOTOMETRIC, Photometric.MINISWHITE);
+                    scan.SetField(TiffTag.COMPRESSION, Compression.CCITTFAX4);
+                    scan.SetField(TiffTag.ROWSPERSTRIP, 800);
+                    scan.SetField(TiffTag.WHITEPOINT, new float[] { 0.3127f, 0.329f });
+                    for (int y = 0; y < 800; y++)
+                        scan.WriteScanline(new byte[75], y);
+                    scan.WriteDirectory();
+                }
             int connection = ArchiveClient.DbCSConnect("localhost", 4000), reason = 0, blob = 0;
             Assert.NotEqual(0, ArchiveClient.DbCSLogon(connection, "admin", "admin", ref reason));
             Assert.Equal(0, ArchiveClient.UniversalAddSingleDocument(connection, Path.Combine(m_root, "inv.tag"), tiff, "", 2, "test", ref blob));
@@ -201,7 +203,7 @@ namespace DbWebQViewer.Tests
             try
             {
                 using (MessageBoxWatcher boxes = new MessageBoxWatcher())
-                using (Form host = Show(blob, "BLOBTypeValue=2", "MaxNumSides=1"))
+                using (Form host = Show(blob, "BLOBTypeValue=2", "MaxNumSides=3"))
                 {
                     Call(host, "tbbtnFaxSplit_Click", null, EventArgs.Empty);
                     Assert.Empty(boxes.Shown);
@@ -213,11 +215,18 @@ namespace DbWebQViewer.Tests
             }
             string[] request = File.ReadAllLines(Path.Combine(Path.GetTempPath(), "DbWebQ", blob.ToString(), "req.tmp"));
             string attachment = Assert.Single(request, line => line.StartsWith("+")).Substring(1).Replace('\\', '/');
-            using (Image fax = Image.FromFile(attachment))
+            // Every page stays 1-bit Group 4, so the fax is about as small as the scan.
+            using (Tiff fax = Tiff.Open(attachment, "r"))
             {
-                Assert.Equal(1, fax.GetFrameCount(FrameDimension.Page));
-                Assert.Equal(4, BitConverter.ToInt16(fax.GetPropertyItem(0x103).Value, 0));
+                Assert.Equal(3, fax.NumberOfDirectories());
+                for (short page = 0; page < 3; page++)
+                {
+                    fax.SetDirectory(page);
+                    Assert.Equal(Compression.CCITTFAX4, (Compression)fax.GetField(TiffTag.COMPRESSION)[0].ToInt());
+                    Assert.Equal(1, fax.GetField(TiffTag.BITSPERSAMPLE)[0].ToInt());
+                }
             }
+            Assert.True(new FileInfo(attachment).Length < 2 * new FileInfo(tiff).Length);
         }
 
         [Fact]
