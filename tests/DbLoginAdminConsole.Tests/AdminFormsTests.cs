@@ -49,7 +49,7 @@ namespace DbLoginAdminConsole.Tests
         public void Applications_ImportToPoolOnce_UpdateVersion()
         {
             List<string> lines = Run("AdminJobs.Applications");
-            Assert.Equal(new[] { "box=The application has been imported.", "box=This item has already been imported." }, lines.GetRange(0, 2).ToArray());
+            Assert.Equal(new[] { "box=The application has been imported.", "box=MyApp 1.0 has already been imported." }, lines.GetRange(0, 2).ToArray());
             Assert.StartsWith("box=The file was not found.", lines[2]);
             Assert.Equal(new[] { "row=MyApp 1.0", "row=MyApp 2.0", "current=1.0", "result=OK", "offered=MyApp 2.0", "version=2.0" }, lines.GetRange(3, 6).ToArray());
         }
