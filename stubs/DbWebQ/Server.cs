@@ -197,7 +197,7 @@ namespace DbWebQ
             {
                 Text(context, "**DBAERR**\t" + e.Message);
             }
-            catch (Exception e) when (e is IOException || e is UnauthorizedAccessException || e is XmlException || e is ArgumentException || e is ExternalException || e is OutOfMemoryException || e is SmtpException)
+            catch (Exception e) when (e is IOException || e is UnauthorizedAccessException || e is XmlException || e is ArgumentException || e is ExternalException || e is OutOfMemoryException || e is SmtpException || e is FormatException)
             {
                 Text(context, "**DBAERR**\t" + e.Message);
             }
