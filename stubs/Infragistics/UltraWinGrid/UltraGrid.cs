@@ -646,6 +646,15 @@ namespace Infragistics.Win.UltraWinGrid
             col.Band.SortedColumns.Add(col, next == SortIndicator.Descending);
         }
 
+        internal static readonly string[] FilterSymbols = { "<>", "<=", ">=", "=", "<", ">" };
+        internal static readonly FilterComparisionOperator[] FilterOperators = { FilterComparisionOperator.NotEquals, FilterComparisionOperator.LessThanOrEqualTo, FilterComparisionOperator.GreaterThanOrEqualTo, FilterComparisionOperator.Equals, FilterComparisionOperator.LessThan, FilterComparisionOperator.GreaterThan };
+
+        internal static FilterComparisionOperator DefaultFilterOperator(UltraGridColumn col)
+        {
+            FilterOperatorDefaultValue op = col.FilterOperatorDefaultValue != FilterOperatorDefaultValue.Default ? col.FilterOperatorDefaultValue : col.Band.Resolve(o => o.FilterOperatorDefaultValue);
+            return op == FilterOperatorDefaultValue.Default ? FilterComparisionOperator.StartsWith : (FilterComparisionOperator)Enum.Parse(typeof(FilterComparisionOperator), op.ToString());
+        }
+
         internal void UserFilter(UltraGridColumn col, string text)
         {
             ColumnFilter nf = col.Band.ColumnFilters[col].Clone();
@@ -653,8 +662,10 @@ namespace Infragistics.Win.UltraWinGrid
             nf.FilterConditions.Clear();
             if (!string.IsNullOrEmpty(text))
             {
-                FilterOperatorDefaultValue op = col.FilterOperatorDefaultValue != FilterOperatorDefaultValue.Default ? col.FilterOperatorDefaultValue : col.Band.Resolve(o => o.FilterOperatorDefaultValue);
-                FilterComparisionOperator cmp = op == FilterOperatorDefaultValue.Default ? FilterComparisionOperator.StartsWith : (FilterComparisionOperator)Enum.Parse(typeof(FilterComparisionOperator), op.ToString());
+                FilterComparisionOperator cmp = DefaultFilterOperator(col);
+                // An operator typed before the value chooses the comparison.
+                int k = Array.FindIndex(FilterSymbols, t => text.StartsWith(t, StringComparison.Ordinal));
+                if (k >= 0) { cmp = FilterOperators[k]; text = text.Substring(FilterSymbols[k].Length).Trim(); }
                 object value = text;
                 if (cmp != FilterComparisionOperator.StartsWith && cmp != FilterComparisionOperator.Contains && cmp != FilterComparisionOperator.EndsWith && cmp != FilterComparisionOperator.Like)
                     try { value = UltraGridCell.Convert(text, col.DataType, false); } catch (Exception) { }
