@@ -91,6 +91,19 @@ namespace DbMailAdmin.Tests
             Assert.Equal(new[] { "btnShowFail=Invoice 42;", "mniShowOk=Monthly report;Weekly summary;", "mniShowOk=Monthly report;Invoice 42;Weekly summary;" }, lines);
         }
 
+        [Fact]
+        public void DateFilter_OperatorTypedInFilterRow_ComparesCalendarDays()
+        {
+            string log = "";
+            foreach (string date in new[] { "Wed Oct 28 10:00:00", "Thu Nov 05 09:30:00", "Wed Nov 25 08:15:00", "Wed Nov 25 17:45:00", "Thu Dec 03 12:00:00", "Sun Dec 13 23:59:00" })
+                log += "+ 0000000000 0x000000 " + date + " 2026\r\nT hank@globex.example\r\nS " + date.Substring(4, 6) + "\r\n-\r\n";
+            string folder = TempFolder();
+            File.WriteAllText(Path.Combine(folder, "dbmail.log"), log);
+            List<string> lines = Run("datefilter", Path.Combine(folder, "dbmail.log"));
+            Directory.Delete(folder, true);
+            Assert.Equal(new[] { ">=25/11/2026=Nov 25;Nov 25;Dec 03;Dec 13;", "<05/11/2026=Oct 28;", "25/11/2026=Nov 25;Nov 25;", "<=25/11/2026=Oct 28;Nov 05;Nov 25;Nov 25;" }, lines);
+        }
+
         [Theory]
         [InlineData("rdbWin", "txtServer=True", "txtUnixServer=False", "txtUsername=False", "txtPassword=False", "DbMail Location=1")]
         [InlineData("rdbUnixServer", "txtServer=False", "txtUnixServer=True", "txtUsername=True", "txtPassword=True", "DbMail Location=2")]

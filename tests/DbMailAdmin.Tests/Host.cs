@@ -27,7 +27,7 @@ namespace DbMailAdmin.Tests
         {
             Application.Idle += Drive;
             string[] job = Environment.GetEnvironmentVariable("HOST_JOB").Split('|');
-            if (job[0] == "filter")
+            if (job[0] == "filter" || job[0] == "datefilter")
             {
                 // The admin may use DbMail in Live, and DbMailAdmin is configured: no first run.
                 DbLoginIf.ConnectToDbLoginServer("localhost", "32000");
@@ -88,6 +88,26 @@ namespace DbMailAdmin.Tests
                     break;
                 case "MainForm":
                     UltraGrid grid = Get<UltraGrid>(form, "gvMailInfo");
+                    if (Environment.GetEnvironmentVariable("HOST_JOB") == "datefilter")
+                    {
+                        // Typed into the Date column's cell of the filter row (the grid's first view row).
+                        DataGridView view = (DataGridView)grid.Controls[0];
+                        DataGridViewColumn date = null;
+                        foreach (DataGridViewColumn c in view.Columns)
+                            if (c.Tag == grid.DisplayLayout.Bands[0].Columns["ReceivedDate"])
+                                date = c;
+                        foreach (string text in new[] { ">=25/11/2026", "<05/11/2026", "25/11/2026", "<=25/11/2026" })
+                        {
+                            view.Rows[0].Cells[date.Index].Value = text;
+                            string shown = "";
+                            foreach (UltraGridRow row in grid.Rows)
+                                if (!row.IsFilteredOut)
+                                    shown += ((MailInfo)row.ListObject).Subject + ";";
+                            Print(text, shown);
+                        }
+                        form.Close();
+                        break;
+                    }
                     UltraToolbarsManager tools = Get<UltraToolbarsManager>(form, "tbmMain");
                     MethodInfo click = typeof(UltraToolbarsManager).GetMethod("OnToolClick", BindingFlags.NonPublic | BindingFlags.Instance);
                     foreach (string key in new[] { "btnShowFail", "mniShowOk", "mniShowOk" })
