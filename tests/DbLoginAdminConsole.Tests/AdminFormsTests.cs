@@ -19,6 +19,14 @@ namespace DbLoginAdminConsole.Tests
         }
 
         [Fact]
+        public void UserDetails_LevelTypedOverZeroIsStored()
+        {
+            List<string> lines = Run("AdminJobs.UserLevel");
+            Assert.Contains("row=erin 7", lines);
+            Assert.Equal("stored=7", lines[lines.Count - 1]);
+        }
+
+        [Fact]
         public void PasswordSettings_MixedValuesStayPerUser_SetValuesApplyToAll()
         {
             List<string> lines = Run("AdminJobs.PasswordSettings");

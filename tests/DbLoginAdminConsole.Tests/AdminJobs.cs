@@ -89,6 +89,24 @@ namespace DbLoginAdminConsole.Tests
                 Print("result", form.ShowDialog());
         }
 
+        public static void UserLevel(string[] args)
+        {
+            SignIn();
+            On("UserManagement", f => { Call(f, "AddUser"); PrintRows(f, "gvUsers", "UserName", "UserLevel"); f.Close(); });
+            On("UserInformation", f =>
+            {
+                Set(f, "tbxUsername", "erin");
+                Set(f, "tbxEmail", "erin@example.org");
+                Set(f, "tbxPassword", "secret1");
+                Set(f, "txtConfirmPassword", "secret1");
+                Set(f, "txtLevel", "7");
+                Click(f, "btnUpdate");
+            });
+            using (Form form = new UserManagement())
+                form.ShowDialog();
+            Print("stored", new UserBC().GetUserByUserName("erin").UserLevel);
+        }
+
         public static void PasswordSettings(string[] args)
         {
             SignIn();

@@ -12,10 +12,10 @@ namespace Infragistics.Win.UltraWinEditors
 
         public UltraNumericEditor() { Minimum = int.MinValue; Maximum = int.MaxValue; }
 
-        /// <summary>The number; DBNull when Nullable and empty.</summary>
+        /// <summary>The number, with the typed text taken in first; DBNull when Nullable and empty.</summary>
         public new object Value
         {
-            get { return Nullable && (isNull || Text.Trim().Length == 0) ? (object)DBNull.Value : DecimalPlaces == 0 ? (object)(int)base.Value : base.Value; }
+            get { if (UserEdit) ValidateEditText(); return Nullable && (isNull || Text.Trim().Length == 0) ? (object)DBNull.Value : DecimalPlaces == 0 ? (object)(int)base.Value : base.Value; }
             set
             {
                 isNull = value == null || value == DBNull.Value || value.ToString().Trim().Length == 0;
@@ -39,7 +39,9 @@ namespace Infragistics.Win.UltraWinEditors
         public event EventHandler ValueChanged;
 
         protected override void OnValueChanged(EventArgs e) { isNull = false; base.OnValueChanged(e); if (ValueChanged != null) ValueChanged(this, e); }
-        protected override void UpdateEditText() { if (isNull) Text = ""; else base.UpdateEditText(); }
+        // Mono's UpDownBase keeps ChangingText set when the text it writes is already shown (0 over 0), and then
+        // takes the user's next edit for its own: it is cleared here, as the Text setter does on .NET.
+        protected override void UpdateEditText() { if (isNull) Text = ""; else { base.UpdateEditText(); ChangingText = false; } }
         protected override void ValidateEditText() { if (Text.Trim().Length > 0) { isNull = false; base.ValidateEditText(); } else if (Nullable) isNull = true; else base.ValidateEditText(); }
 
         /// <summary>ExitEditMode commits the typed text to the value.</summary>
