@@ -129,7 +129,9 @@ namespace DbLogin.AdminConsole
             }
             AllocateToken form = new AllocateToken();
             form.SelectedToken = token;
-            if (form.ShowDialog(this) == DialogResult.OK)
+            DialogResult result = form.ShowDialog(this);
+            form.Dispose();
+            if (result == DialogResult.OK)
                 LoadTokens();
         }
 
@@ -150,6 +152,7 @@ namespace DbLogin.AdminConsole
             LoggedOnUsers form = new LoggedOnUsers();
             form.cidDictionary = GetClientNames();
             form.ShowDialog(this);
+            form.Dispose();
             // Kicks and rebuilt tokens change the tokens in use.
             LoadTokens();
         }

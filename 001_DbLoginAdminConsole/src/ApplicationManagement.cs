@@ -575,6 +575,7 @@ namespace DbLogin.AdminConsole
             ImportAppSchema importSchema = new ImportAppSchema();
 
             importSchema.ShowDialog();
+            importSchema.Dispose();
         }
 
 

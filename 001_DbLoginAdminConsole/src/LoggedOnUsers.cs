@@ -484,7 +484,9 @@ namespace DbLogin.AdminConsole
             kickForm.includeServer = true;
             kickForm.disableServer = true;
             kickForm.kickList = ZALBEREN.Globalization.MessageFactory.GetString("KICK_ALL_LIST", "All users excluding self");
-            if (kickForm.ShowDialog(this) == DialogResult.Cancel)
+            DialogResult result = kickForm.ShowDialog(this);
+            kickForm.Dispose();
+            if (result == DialogResult.Cancel)
             {
                 processing = false;
                 return;
@@ -525,7 +527,9 @@ namespace DbLogin.AdminConsole
             kickForm.includeServer = true;
             kickForm.disableServer = false;
             kickForm.kickList = kickList;
-            if (kickForm.ShowDialog(this) == DialogResult.Cancel)
+            DialogResult result = kickForm.ShowDialog(this);
+            kickForm.Dispose();
+            if (result == DialogResult.Cancel)
             {
                 processing = false;
                 return;
@@ -593,7 +597,9 @@ namespace DbLogin.AdminConsole
             kickForm.includeServer = false;
             kickForm.disableServer = false;
             kickForm.kickList = kickList;
-            if (kickForm.ShowDialog(this) == DialogResult.Cancel)
+            DialogResult result = kickForm.ShowDialog(this);
+            kickForm.Dispose();
+            if (result == DialogResult.Cancel)
             {
                 processing = false;
                 return;

@@ -764,7 +764,9 @@ namespace DbLogin.AdminConsole
                 case "mniManageGroups":
                     ManageGroups groupsform = new ManageGroups();
                     // Cancelling leaves the groups list untouched.
-                    if (groupsform.ShowDialog(this) != DialogResult.OK)
+                    DialogResult result = groupsform.ShowDialog(this);
+                    groupsform.Dispose();
+                    if (result != DialogResult.OK)
                         return;
 
                     SetupGroupsList();
@@ -883,6 +885,7 @@ namespace DbLogin.AdminConsole
                     {
                         UpdateStatus(MessageFactory.GetString("NoChange"));
                     }
+                    frmChangePassword.Dispose();
                     break;
 
                 case "mniChangeLanguage":
@@ -917,6 +920,7 @@ namespace DbLogin.AdminConsole
                     {
                         UpdateStatus(MessageFactory.GetString("NoChange"));
                     }
+                    frmChangeLanguage.Dispose();
                     break;
 
                 case "tbiPasswordRulesManagement":
@@ -939,6 +943,7 @@ namespace DbLogin.AdminConsole
                     m_hasParam.Add("DefaultLanguage", CommonViewHelper._session.GetCurLanguage(m_runningEvn));
                     frmCurrentStatus frmCurrentStatus = new frmCurrentStatus(m_hasParam);
                     frmCurrentStatus.ShowDialog(this);
+                    frmCurrentStatus.Dispose();
                     break;
 
                 // Tool keys not handled above, including tools an extension put on the toolbars,

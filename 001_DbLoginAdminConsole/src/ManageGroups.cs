@@ -265,7 +265,9 @@ namespace DbLogin.AdminConsole
                     }
                 }
 
-                if (Form.ShowDialog(this) == DialogResult.OK)
+                DialogResult result = Form.ShowDialog(this);
+                Form.Dispose();
+                if (result == DialogResult.OK)
                 {
                     SetDirty(true);
 

@@ -99,7 +99,9 @@ namespace DbLogin.AdminConsole
             UserInformation form = new UserInformation(ActionMode.Add);
             form.FormCaption = Constants.NEW_USER;
             // UserData stays null when the dialog was closed without a valid entry.
-            if (DialogResult.OK != form.ShowDialog(this) || form.UserData == null)
+            DialogResult result = form.ShowDialog(this);
+            form.Dispose();
+            if (DialogResult.OK != result || form.UserData == null)
                 return;
             try
             {
@@ -130,7 +132,9 @@ namespace DbLogin.AdminConsole
                 // The record is read again so that the stored password hash is written back unchanged.
                 form.UserData = _userBC.GetUserByUserName(userName);
                 form.FormCaption = Constants.EDIT_0_INFORMATION + " - " + userName;
-                if (DialogResult.OK != form.ShowDialog(this))
+                DialogResult result = form.ShowDialog(this);
+                form.Dispose();
+                if (DialogResult.OK != result)
                     return;
                 _userBC.UpdateUser(form.UserData);
                 _changed = true;
@@ -174,7 +178,9 @@ namespace DbLogin.AdminConsole
         private void ImportADUsers()
         {
             ADUserForm form = new ADUserForm();
-            if (DialogResult.OK != form.ShowDialog(this))
+            DialogResult result = form.ShowDialog(this);
+            form.Dispose();
+            if (DialogResult.OK != result)
                 return;
             try
             {
