@@ -58,6 +58,16 @@ namespace DbMailAdmin.Tests
             Console.WriteLine(name + "=" + value);
         }
 
+        // The subjects of the log rows the grid shows.
+        private static string Subjects(UltraGrid grid, Func<UltraGridRow, bool> shown)
+        {
+            string subjects = "";
+            foreach (UltraGridRow row in grid.Rows)
+                if (shown(row))
+                    subjects += ((MailInfo)row.ListObject).Subject + ";";
+            return subjects;
+        }
+
         private static T Get<T>(Form form, string field)
         {
             return (T)form.GetType().GetField(field, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
@@ -99,11 +109,7 @@ namespace DbMailAdmin.Tests
                         foreach (string text in new[] { ">=25/11/2026", "<05/11/2026", "25/11/2026", "<=25/11/2026" })
                         {
                             view.Rows[0].Cells[date.Index].Value = text;
-                            string shown = "";
-                            foreach (UltraGridRow row in grid.Rows)
-                                if (!row.IsFilteredOut)
-                                    shown += ((MailInfo)row.ListObject).Subject + ";";
-                            Print(text, shown);
+                            Print(text, Subjects(grid, row => !row.IsFilteredOut));
                         }
                         form.Close();
                         break;
@@ -113,11 +119,7 @@ namespace DbMailAdmin.Tests
                     foreach (string key in new[] { "btnShowFail", "mniShowOk", "mniShowOk" })
                     {
                         click.Invoke(tools, new object[] { tools.Tools[key] });
-                        string shown = "";
-                        foreach (UltraGridRow row in grid.Rows)
-                            if (!row.Hidden)
-                                shown += ((MailInfo)row.ListObject).Subject + ";";
-                        Print(key, shown);
+                        Print(key, Subjects(grid, row => !row.Hidden));
                     }
                     form.Close();
                     break;
