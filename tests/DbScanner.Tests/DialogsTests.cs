@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Resources;
 using System.Windows.Forms;
@@ -117,6 +118,28 @@ namespace DbScanner.Tests
             Assert.Equal("Deeds", detail.Destination);
             Assert.Equal(3, detail.NumOfPage);
             Assert.Equal(SeparationType.PageNum, detail.Separation);
+        }
+
+        [Fact]
+        public void DocumentSets_EditOfADropDownCellThatHoldsAValue_KeepsTheValue()
+        {
+            frmDocumentSets dialog = new frmDocumentSets();
+            dialog.IsGlobal = false;
+            object separation = null;
+            Show(dialog, delegate
+            {
+                Click(dialog, "btnAddDocument");
+                Infragistics.Win.UltraWinGrid.UltraGrid grid = Field<Infragistics.Win.UltraWinGrid.UltraGrid>(dialog, "gvDocuments");
+                DataTable rows = (DataTable)grid.DataSource;
+                rows.Rows[0]["Separation"] = (int)SeparationType.PageNum;
+                DataGridView view = grid.Controls.OfType<DataGridView>().Single();
+                view.CurrentCell = view.Rows[0].Cells[view.Columns.Cast<DataGridViewColumn>().Single(c => c.HeaderText == "Separation").Index];
+                view.BeginEdit(false);
+                view.EndEdit();
+                separation = rows.Rows[0]["Separation"];
+            });
+
+            Assert.Equal((int)SeparationType.PageNum, separation);
         }
 
         [Fact]
