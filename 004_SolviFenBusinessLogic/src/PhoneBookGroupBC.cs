@@ -123,14 +123,14 @@ namespace SolviFen.BusinessLogic
         /// <returns>Whether the PhoneBookGroup is existed</returns>
         public bool IsDuplicateAddressContacts(AddressContact contact, PhoneBookGroup pbGroup)
         {
-            // The nickname comparison ignores case through ToUpper. NickName is dereferenced on
-            // both sides, so the contacts compared here must carry a non-null NickName. A null
+            // The nickname comparison ignores case through ToUpper. A null NickName on either
+            // side never matches. A null
             // contact or group gives false.
             if (contact != null && pbGroup != null)
             {
                foreach (AddressContact item in pbGroup.AddressContacts)
                {
-                   if (contact.NickName.ToUpper() == item.NickName.ToUpper())
+                   if (contact.NickName != null && item.NickName != null && contact.NickName.ToUpper() == item.NickName.ToUpper())
                    {
                        return true;
                    }

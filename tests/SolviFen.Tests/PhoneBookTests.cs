@@ -40,6 +40,7 @@ namespace SolviFen.Tests
                 + g.AddressContacts[0].Name + "," + g.AddressContacts[0].Company + "," + g.AddressContacts[0].FaxNo).ToArray());
             Assert.True(bc.IsDuplicateAddressContacts(new AddressContact("BOB", "", "", ""), read[0]));
             Assert.False(bc.IsDuplicateAddressContacts(new AddressContact("bobby", "", "", ""), read[0]));
+            Assert.False(bc.IsDuplicateAddressContacts(new AddressContact(null, "Fax Recipient", "", "555 0002"), read[0]));
             Assert.True(bc.IsPhoneBookGroupExisted(read, group));
             Assert.False(bc.IsPhoneBookGroupExisted(read, new PhoneBookGroup(0, folder, "sales.pbg")));
         }
