@@ -27,14 +27,13 @@ namespace SyriRia
 
             switch (key)
             {
-                // These keys replace the helpname argument. Any other key, including null, keeps
+                // F1 and mniHelp replace the helpname argument. Any other key, including null, keeps
                 // helpname as passed.
                 case "F1":
                 case "mniHelp":  // general help
                     helpname = "elvira";
                     break;
-                case "F2": // applications overall help
-                    helpname = "helpname";
+                case "F2": // applications overall help, given by helpname as passed
                     break;
             } // end switch
 

@@ -7,9 +7,8 @@ namespace SyriRia
     public class HelpFile
     {
         /// <summary>
-        /// For "F1" and "mniHelp" the key replaces helpname with one shared file, and for "F2" with
-        /// the literal "helpname"; any other key keeps the given name. The topic is passed as a
-        /// topic ID. Always returns true.
+        /// For "F1" and "mniHelp" the key replaces helpname with one shared file; "F2" and any other
+        /// key keep the given name. The topic is passed as a topic ID. Always returns true.
         /// </summary>
         public static bool GetHelp(Control ctlparent, string topic, string helpname, string key)
         {
@@ -24,7 +23,6 @@ namespace SyriRia
                     helpname = "elvira";
                     break;
                 case "F2":
-                    helpname = "helpname";
                     break;
             }
 
