@@ -124,8 +124,7 @@ namespace SolviFen.BusinessLogic
         public bool IsDuplicateAddressContacts(AddressContact contact, PhoneBookGroup pbGroup)
         {
             // The nickname comparison ignores case through ToUpper. A null NickName on either
-            // side never matches. A null
-            // contact or group gives false.
+            // side never matches. A null contact or group gives false.
             if (contact != null && pbGroup != null)
             {
                foreach (AddressContact item in pbGroup.AddressContacts)
