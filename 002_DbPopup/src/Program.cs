@@ -20,7 +20,7 @@ namespace DbPopup
 
 
         /// <summary>
-        /// Rss186: Add INI-file-based option.
+        /// Add INI-file-based option.
         /// </summary>
         static void Main(string[] args)
         {

@@ -700,8 +700,8 @@ namespace DbScanner.Helpers
                 }
                 if (add)
                 {
-                    p.OCRFrontProcessed = false; //EXC2038
-                    p.OCRBackProcessed = false;  //EXC2038
+                    p.OCRFrontProcessed = false;
+                    p.OCRBackProcessed = false;
                     pagesMoved.Add(p);
                 }
             }
@@ -775,8 +775,8 @@ namespace DbScanner.Helpers
             // matches page order.
             currBatch.Documents.Insert(index + 1, newDoc);
             newDoc.ScanImage = page.ScanImage;
-            newDoc.OCRFrontProcessed = false; //EXC2038
-            newDoc.OCRBackProcessed = false;  //EXC2038
+            newDoc.OCRFrontProcessed = false;
+            newDoc.OCRBackProcessed = false;
 
             newDoc.Expanded = true;
 
@@ -802,8 +802,8 @@ namespace DbScanner.Helpers
                     // set new docs
                     p.ParentDocument = newDoc;
                     newDoc.Pages.Add(p);
-                    p.OCRFrontProcessed = false; //EXC2038
-                    p.OCRBackProcessed = false;  //EXC2038
+                    p.OCRFrontProcessed = false;
+                    p.OCRBackProcessed = false;
 
                     // store for deletion from old doc
                     pagesMoved.Add(p);

@@ -25,7 +25,7 @@ namespace DbLoginLib
         private Session.LoginTypes m_logintype = Session.LoginTypes.UNKNOWN;
         private string m_CurrLanguage = "";
 
-        // 04/01/10 TK-16475 Internationalize strings
+        // Internationalize strings
         private string WINDOWS_DESC_CONST = MessageStrings.GetString("LoginLib_Dialog_WindowsAuthenticate", "Windows");
         private string INTERNAL_DESC_CONST = MessageStrings.GetString("LoginLib_Dialog_InternalAuthenticate", "Internal DbLogin");
         private string CURRENT_USER_WINDOWS_DESC_CONST = MessageStrings.GetString("LoginLib_Dialog_Current_Windows_UserAuthenticate", "Current Windows User");
@@ -147,7 +147,7 @@ namespace DbLoginLib
             //
             InitializeComponent();
 
-            // 28/04/10 TK-6801 take program icon and logo from registry
+            // Take program icon and logo from registry
                         
             // Get program icon file
             styleregpath = ConfigurationManager.AppSettings["StyleRegistryPath"];
@@ -223,7 +223,7 @@ namespace DbLoginLib
             MessageStrings.Instance.ApplyCulture(new CultureInfo(m_CurrLanguage));
             UIStrings.Instance.ApplyCulture(new CultureInfo(m_CurrLanguage));
 
-            // 04/01/10 TK-16475 Internationalize strings
+            // Internationalize strings
             WINDOWS_DESC_CONST = MessageStrings.GetString("LoginLib_Dialog_WindowsAuthenticate", "Windows");
             INTERNAL_DESC_CONST = MessageStrings.GetString("LoginLib_Dialog_InternalAuthenticate", "Internal DbLogin");
             CURRENT_USER_WINDOWS_DESC_CONST = MessageStrings.GetString("LoginLib_Dialog_Current_Windows_UserAuthenticate", "Current Windows User");
