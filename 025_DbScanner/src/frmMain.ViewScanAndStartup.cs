@@ -523,29 +523,29 @@ namespace DbScanner
                     if (m_SelectedObject != null)
                     {
                         String batchName;
-                        Batch xyz = m_SelectedObject as Batch;
-                        if (xyz == null)
+                        Batch selectedBatch = m_SelectedObject as Batch;
+                        if (selectedBatch == null)
                         {
                             MessageBox.Show("Selected object is not a batch: Aborting");
                         }
                         else
                         {
-                            batchName = xyz.Name;
+                            batchName = selectedBatch.Name;
 
                             // Review runs only when the page-count check has not left the batch
                             // Invalid. After review the batch must be Reviewed or Validated before
                             // validation runs.
-                            bool proceed = !(xyz.Profile.PageCountChecking == true && xyz.State == BatchState.Invalid);
-                            if (proceed && xyz.Profile.ImageReviewRequired == true)
+                            bool proceed = !(selectedBatch.Profile.PageCountChecking == true && selectedBatch.State == BatchState.Invalid);
+                            if (proceed && selectedBatch.Profile.ImageReviewRequired == true)
                             {
                                 ImageReview("tbiImageReview",false);
                                 // The batch is looked up again by name and the selection reset to
                                 // it before its state is read.
-                                xyz = DbScannerHelper.Batches.Find(item => item.Name == batchName);
-                                m_SelectedObject = xyz;
+                                selectedBatch = DbScannerHelper.Batches.Find(item => item.Name == batchName);
+                                m_SelectedObject = selectedBatch;
                                 m_SelectedObjects.Clear();
-                                m_SelectedObjects.Add(xyz);
-                                if ((xyz.State != BatchState.Reviewed) && (xyz.State != BatchState.Validated))
+                                m_SelectedObjects.Add(selectedBatch);
+                                if ((selectedBatch.State != BatchState.Reviewed) && (selectedBatch.State != BatchState.Validated))
                                 {
                                     proceed = false;
                                 }
@@ -554,20 +554,20 @@ namespace DbScanner
                             if (proceed)
                             {
                                 ValidateImages( );
-                                xyz = DbScannerHelper.Batches.Find(item => item.Name == batchName);
-                                m_SelectedObject = xyz;
+                                selectedBatch = DbScannerHelper.Batches.Find(item => item.Name == batchName);
+                                m_SelectedObject = selectedBatch;
                                 m_SelectedObjects.Clear();
-                                if (xyz != null)
+                                if (selectedBatch != null)
                                 {
-                                    m_SelectedObjects.Add(xyz);
-                                    if ((xyz.State == BatchState.Reviewed) || (xyz.State == BatchState.Validated))
+                                    m_SelectedObjects.Add(selectedBatch);
+                                    if ((selectedBatch.State == BatchState.Reviewed) || (selectedBatch.State == BatchState.Validated))
                                     {
                                         // Export here is limited to Validated batches whose
                                         // profile has AutoExport off.
-                                        if ((xyz.Profile.AutoExport == false) && (xyz.State == BatchState.Validated))
+                                        if ((selectedBatch.Profile.AutoExport == false) && (selectedBatch.State == BatchState.Validated))
                                         {
                                             List<Batch> lstb = new List<Batch>();
-                                            lstb.Add(xyz);
+                                            lstb.Add(selectedBatch);
                                             Export(lstb);
                                         }
                                     }

@@ -132,8 +132,8 @@ namespace DbScanner
         /// </summary>
         private void SetStateButtonChecked(string[] sbToolKey, bool isChecked)
         {
-            ToolbarsEventManager keh = tbmMain.EventManager;
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+            ToolbarsEventManager toolbarEvents = tbmMain.EventManager;
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
             //employed for any StateButtonTool
 
             foreach (string key in sbToolKey)
@@ -142,7 +142,7 @@ namespace DbScanner
                 if (sbTool != null)
                     sbTool.Checked = isChecked;
             }
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
         }
 
         private void SetAnnotationGridVisible(bool isVisible)
@@ -159,8 +159,8 @@ namespace DbScanner
             StateButtonTool smbAnnotation = tbmMain.Tools["mniDisplayAnnotations"] as StateButtonTool;
             ButtonTool smbInsert = tbmMain.Tools["mniInsertAnnotation"] as ButtonTool;
 
-            ToolbarsEventManager keh = tbmMain.EventManager;
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+            ToolbarsEventManager toolbarEvents = tbmMain.EventManager;
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
 
             // A menu click flips the toolbar display button so menu and toolbar stay in step.
             if (isMenuClick)
@@ -186,7 +186,7 @@ namespace DbScanner
             if (!sbtInsert.SharedProps.Enabled)
                 sbtInsert.Checked = false;
 
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
         }
         #endregion
 
@@ -270,8 +270,8 @@ namespace DbScanner
                 imvBack.RefreshImage();
             }
 
-            ToolbarsEventManager keh = tbmMain.EventManager;
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+            ToolbarsEventManager toolbarEvents = tbmMain.EventManager;
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
 
             if (isMenuClick)
                 (tbmMain.Tools["tbiFitPage"] as StateButtonTool).Checked = true;
@@ -279,7 +279,7 @@ namespace DbScanner
             (tbmMain.Tools["tbiZoom100"] as StateButtonTool).Checked = false;
             (tbmMain.Tools["tbiFitWidth"] as StateButtonTool).Checked = false;
 
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
             UpdateButtonState();
         }
 
@@ -297,8 +297,8 @@ namespace DbScanner
                 imvBack.RefreshImage();
             }
             
-            ToolbarsEventManager keh = tbmMain.EventManager;
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+            ToolbarsEventManager toolbarEvents = tbmMain.EventManager;
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
 
             if (isMenuClick)
                 (tbmMain.Tools["tbiFitWidth"] as StateButtonTool).Checked = true;
@@ -306,7 +306,7 @@ namespace DbScanner
             (tbmMain.Tools["tbiZoom100"] as StateButtonTool).Checked = false;
             (tbmMain.Tools["tbiFitPage"] as StateButtonTool).Checked = false;
 
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
             UpdateButtonState();
         }
 
@@ -646,10 +646,10 @@ namespace DbScanner
             StateButtonTool sbt = tbmMain.Tools["tbiToggle"] as StateButtonTool;
             StateButtonTool sbm = tbmMain.Tools["mniTogglePage"] as StateButtonTool;
 
-            ToolbarsEventManager keh = tbmMain.EventManager;
+            ToolbarsEventManager toolbarEvents = tbmMain.EventManager;
             // Value-change events stay off until the end, so setting Checked here does not raise
             // ToolValueChanged.
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
             this.imvBack.Visible = false;
             splitContainer1.Panel2Collapsed = true;
             imvFront.CloseImage();
@@ -678,7 +678,7 @@ namespace DbScanner
             imvFront.RefreshImage();
 
             UpdateButtonState();
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
         }
       
         /// <summary>
@@ -696,8 +696,8 @@ namespace DbScanner
             ButtonTool smbRotateLeft = tbmMain.Tools["mniRotateLeft"] as ButtonTool;
             ButtonTool smbRotateRight = tbmMain.Tools["mniRotateRight"] as ButtonTool;
 
-            ToolbarsEventManager keh = tbmMain.EventManager;
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+            ToolbarsEventManager toolbarEvents = tbmMain.EventManager;
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
 
             if (isMenuClick)
                 sbtFrontBack.Checked = true;
@@ -750,7 +750,7 @@ namespace DbScanner
             // Repaints the form before events are turned back on.
             this.Update();
 
-            keh.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            toolbarEvents.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
             UpdateWindowCaption();
         }
         #endregion
