@@ -49,7 +49,7 @@ Partial Public Class install
         registry_root = System.Configuration.ConfigurationManager.AppSettings("StyleRegistryPath")
 
 
-        'BUG 7834 ignore any errors of a invalid or blank regestry key
+        'ignore any errors of a invalid or blank regestry key
         Try
             ' If the key or value is missing, GetValue returns Nothing, which the empty check
             ' below treats the same as no skin installed.
