@@ -385,8 +385,8 @@ Partial Public Class upgrademode
                     'copy the defs files from the installation dbarchive defs to install defs, this will over write the pre existing ones
                     Try
                         Dim def_files As String
-                        Dim myNewarray120a() As String = Directory.GetFiles(keyvalue & "\DbArchive\Defs", "*.def")
-                        For Each def_files In myNewarray120a
+                        Dim defFilePaths() As String = Directory.GetFiles(keyvalue & "\DbArchive\Defs", "*.def")
+                        For Each def_files In defFilePaths
 
                             If System.IO.File.Exists(def_files) Then
                                 Dim validFileName As String = String.Empty
@@ -586,17 +586,17 @@ Partial Public Class upgrademode
                     End Try
 
                     Try
-                        Dim xmyArray00(2) As String
-                        xmyArray00(0) = "cd\"
+                        Dim apacheInstallLines(2) As String
+                        apacheInstallLines(0) = "cd\"
                         ' The batch changes into the web server's bin folder and registers it as a
                         ' Windows service named "EDM Apache". That name must match the net start
                         ' call below.
-                        xmyArray00(1) = "cd /d " + Quote(main.serverlocation.Text + "\Process\EDMAPACHE\bin")
-                        xmyArray00(2) = "httpd.exe -n " + Quote("EDM Apache") + " -k install"
+                        apacheInstallLines(1) = "cd /d " + Quote(main.serverlocation.Text + "\Process\EDMAPACHE\bin")
+                        apacheInstallLines(2) = "httpd.exe -n " + Quote("EDM Apache") + " -k install"
 
                         Dim xobjWriter0 As New System.IO.StreamWriter(main.serverlocation.Text + "\EDMAPACHE.bat")
                         For k = 0 To 2
-                            xobjWriter0.WriteLine(xmyArray00(k))
+                            xobjWriter0.WriteLine(apacheInstallLines(k))
                         Next
                         xobjWriter0.Close()
                         System.Threading.Thread.Sleep(500)
@@ -1103,14 +1103,14 @@ Partial Public Class upgrademode
                     'EdmApache install
 
                     Try
-                        Dim xmyArray00(2) As String
-                        xmyArray00(0) = "cd\"
-                        xmyArray00(1) = "cd /d " + Quote(main.serverlocation.Text + "\Process\EDMAPACHE\bin")
-                        xmyArray00(2) = "httpd.exe -n " + Quote("EDM Apache") + " -k install"
+                        Dim apacheInstallLines(2) As String
+                        apacheInstallLines(0) = "cd\"
+                        apacheInstallLines(1) = "cd /d " + Quote(main.serverlocation.Text + "\Process\EDMAPACHE\bin")
+                        apacheInstallLines(2) = "httpd.exe -n " + Quote("EDM Apache") + " -k install"
 
                         Dim xobjWriter0 As New System.IO.StreamWriter(main.serverlocation.Text + "\EDMAPACHE.bat")
                         For k = 0 To 2
-                            xobjWriter0.WriteLine(xmyArray00(k))
+                            xobjWriter0.WriteLine(apacheInstallLines(k))
                         Next
                         xobjWriter0.Close()
                         System.Threading.Thread.Sleep(500)
