@@ -37,12 +37,12 @@ Partial Public Class install
             Me.ToolStripToolStripProgressBar1.Value = 10
             Me.Update()
 
-            Dim regkeyay76, regmykeyay76 As Microsoft.Win32.RegistryKey
-            Dim ay76string As String
+            Dim x3IntegrationRoot, x3IntegrationKey As Microsoft.Win32.RegistryKey
+            Dim x3InstallFolder As String
             Dim ocrdistexists As Boolean
-            regkeyay76 = Microsoft.Win32.Registry.CurrentUser
-            regmykeyay76 = regkeyay76.CreateSubKey("Software\ElviRa\X3Integration")
-            ay76string = regmykeyay76.GetValue("X3Install")
+            x3IntegrationRoot = Microsoft.Win32.Registry.CurrentUser
+            x3IntegrationKey = x3IntegrationRoot.CreateSubKey("Software\ElviRa\X3Integration")
+            x3InstallFolder = x3IntegrationKey.GetValue("X3Install")
             Thread.Sleep(500)
             ocrdistexists = My.Computer.FileSystem.DirectoryExists(main.serverlocation.Text & "\DbCapture\ABBYY")
             Try
@@ -104,7 +104,7 @@ Partial Public Class install
                     procexp.Enabled = False
                     Me.Update()
                     Try
-                        Shell(Quote(ay76string & "\DbCapture\ABBYY10DistribDisk\setup.exe") & " /qb /v INSTALLDIR=" & Quote(main.serverlocation.Text & "\DbCapture\ABBYY") & " MODULES=all", AppWinStyle.Hide, True)
+                        Shell(Quote(x3InstallFolder & "\DbCapture\ABBYY10DistribDisk\setup.exe") & " /qb /v INSTALLDIR=" & Quote(main.serverlocation.Text & "\DbCapture\ABBYY") & " MODULES=all", AppWinStyle.Hide, True)
                     Catch ex As Exception
                         Dim ocrERRORMESSAGEAPPEND As String
                         If language.languagecb.Text = "English" Then
@@ -131,7 +131,7 @@ Partial Public Class install
                     Me.Update()
                     Thread.Sleep(1000)
                     Try
-                        Shell("msiexec /i " & Quote(ay76string & "\DbCapture\DbCapBackground.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapBackground") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3InstallFolder & "\DbCapture\DbCapBackground.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapBackground") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Me.ToolStripToolStripProgressBar1.Value = 30
                     Catch ex As Exception
                     End Try
@@ -141,9 +141,9 @@ Partial Public Class install
 
                     End Try
                     Try
-                        My.Computer.FileSystem.CopyFile(ay76string & "\DbCapture\DbCSCaptureServer.exe", main.serverlocation.Text & "\DbCapBackground\DbCSCaptureServer.exe")
-                        My.Computer.FileSystem.CopyFile(ay76string & "\DbCapture\DbCSCaptureServerExport.exe", main.serverlocation.Text & "\DbCapBackground\DbCSCaptureServerExport.exe")
-                        My.Computer.FileSystem.CopyFile(ay76string & "\DbCapture\DbCSCaptureServer.exe", main.serverlocation.Text & "\DbCapBackground\DbCSCaptureServerUnpack.exe")
+                        My.Computer.FileSystem.CopyFile(x3InstallFolder & "\DbCapture\DbCSCaptureServer.exe", main.serverlocation.Text & "\DbCapBackground\DbCSCaptureServer.exe")
+                        My.Computer.FileSystem.CopyFile(x3InstallFolder & "\DbCapture\DbCSCaptureServerExport.exe", main.serverlocation.Text & "\DbCapBackground\DbCSCaptureServerExport.exe")
+                        My.Computer.FileSystem.CopyFile(x3InstallFolder & "\DbCapture\DbCSCaptureServer.exe", main.serverlocation.Text & "\DbCapBackground\DbCSCaptureServerUnpack.exe")
                     Catch ex As Exception
 
                     End Try
@@ -153,9 +153,9 @@ Partial Public Class install
 
                     End Try
                     Try
-                        My.Computer.FileSystem.CopyFile(ay76string & "\DbCapture\Build_DL_List.bat", main.serverlocation.Text & "\DbCapture\Build_DL_List.bat")
-                        My.Computer.FileSystem.CopyFile(ay76string & "\DbCapture\DbCapQuery.exe", main.serverlocation.Text & "\DbCapture\DbCapQuery.exe")
-                        My.Computer.FileSystem.CopyFile(ay76string & "\DbCapture\DbCapMaint.exe", main.serverlocation.Text & "\DbCapture\DbCapMaint.exe")
+                        My.Computer.FileSystem.CopyFile(x3InstallFolder & "\DbCapture\Build_DL_List.bat", main.serverlocation.Text & "\DbCapture\Build_DL_List.bat")
+                        My.Computer.FileSystem.CopyFile(x3InstallFolder & "\DbCapture\DbCapQuery.exe", main.serverlocation.Text & "\DbCapture\DbCapQuery.exe")
+                        My.Computer.FileSystem.CopyFile(x3InstallFolder & "\DbCapture\DbCapMaint.exe", main.serverlocation.Text & "\DbCapture\DbCapMaint.exe")
                     Catch ex As Exception
 
                     End Try
@@ -176,17 +176,17 @@ Partial Public Class install
                     Me.Update()
                     Try
                         Dim exQuery As String
-                        Dim regkey08021 As Microsoft.Win32.RegistryKey
-                        Dim regmykey08021 As Microsoft.Win32.RegistryKey
+                        Dim dbLoginRoot As Microsoft.Win32.RegistryKey
+                        Dim dbLoginKey As Microsoft.Win32.RegistryKey
                         exQuery = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\ElviRa", "DbLogin", Nothing)
                         If exQuery = "" Then
-                            regkey08021 = Microsoft.Win32.Registry.LocalMachine
-                            regkey08021 = Microsoft.Win32.Registry.LocalMachine
-                            regmykey08021 = regkey08021.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
-                            regmykey08021.SetValue("ServerName", ocrappsservertb.Text)
-                            regkey08021 = Microsoft.Win32.Registry.LocalMachine
-                            regmykey08021 = regkey08021.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
-                            regmykey08021.SetValue("ServerPort", "32000")
+                            dbLoginRoot = Microsoft.Win32.Registry.LocalMachine
+                            dbLoginRoot = Microsoft.Win32.Registry.LocalMachine
+                            dbLoginKey = dbLoginRoot.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
+                            dbLoginKey.SetValue("ServerName", ocrappsservertb.Text)
+                            dbLoginRoot = Microsoft.Win32.Registry.LocalMachine
+                            dbLoginKey = dbLoginRoot.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
+                            dbLoginKey.SetValue("ServerPort", "32000")
                         Else
 
                         End If
@@ -197,7 +197,7 @@ Partial Public Class install
                     Me.ToolStripToolStripProgressBar1.Value = 60
                     Me.Update()
                     Try
-                        Shell("msiexec /i " & Quote(ay76string & "\DbCapture\DbCapComms.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Communications Server") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3InstallFolder & "\DbCapture\DbCapComms.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Communications Server") & " /qn", AppWinStyle.MinimizedFocus, True)
                         Dim fileName As String = Quote(Quote(main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"))
                         Dim args As String = "-install 31450 " & Quote("DbCapture: Communication Service")
                         Dim psi As New ProcessStartInfo()
@@ -209,38 +209,38 @@ Partial Public Class install
 
                     End Try
                     Try
-                        Shell("msiexec /i " & Quote(ay76string & "\DbCapture\DbCapUtil.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Util") & " /qn", AppWinStyle.MinimizedFocus, True)
+                        Shell("msiexec /i " & Quote(x3InstallFolder & "\DbCapture\DbCapUtil.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Util") & " /qn", AppWinStyle.MinimizedFocus, True)
                     Catch ex As Exception
 
                     End Try
-                    Dim regkey04674key As Microsoft.Win32.RegistryKey
-                    Dim regkey11674 As Microsoft.Win32.RegistryKey
+                    Dim servicesRoot As Microsoft.Win32.RegistryKey
+                    Dim serviceKey As Microsoft.Win32.RegistryKey
                     Try
-                        regkey04674key = Microsoft.Win32.Registry.LocalMachine
-                        regkey11674 = regkey04674key.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServerUnpack")
-                        regkey11674.SetValue("description", "This service controls the main DbCapture PDF Unpacking process")
-                        regkey11674 = regkey04674key.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServer")
-                        regkey11674.SetValue("description", "This service controls the main DbCapture process")
-                        regkey11674 = regkey04674key.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServerExport")
-                        regkey11674.SetValue("description", "This service controls the main DbCapture Export process")
-                        regkey11674 = regkey04674key.CreateSubKey("SYSTEM\ControlSet001\Services\DbCapComms")
-                        regkey11674.SetValue("description", "This service controls the main DbCapture Communication process on port 31450")
+                        servicesRoot = Microsoft.Win32.Registry.LocalMachine
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServerUnpack")
+                        serviceKey.SetValue("description", "This service controls the main DbCapture PDF Unpacking process")
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServer")
+                        serviceKey.SetValue("description", "This service controls the main DbCapture process")
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServerExport")
+                        serviceKey.SetValue("description", "This service controls the main DbCapture Export process")
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCapComms")
+                        serviceKey.SetValue("description", "This service controls the main DbCapture Communication process on port 31450")
                     Catch ex As Exception
 
                     End Try
 
                     Try
-                        My.Computer.FileSystem.CopyDirectory(ay76string & "\DbCapture\DbCaptureFileWatcher", main.serverlocation.Text & "\DbCapture\DbCaptureFileWatcher")
+                        My.Computer.FileSystem.CopyDirectory(x3InstallFolder & "\DbCapture\DbCaptureFileWatcher", main.serverlocation.Text & "\DbCapture\DbCaptureFileWatcher")
                     Catch ex As Exception
                     End Try
                     Try
                         My.Computer.FileSystem.CreateDirectory(main.serverlocation.Text & "\DbCapture\defs")
                         My.Computer.FileSystem.CreateDirectory(main.serverlocation.Text & "\DbCapture\Queue")
-                        My.Computer.FileSystem.CopyDirectory(ay76string & "\DbCapture\Profile", main.serverlocation.Text & "\DbCapture\Profile")
+                        My.Computer.FileSystem.CopyDirectory(x3InstallFolder & "\DbCapture\Profile", main.serverlocation.Text & "\DbCapture\Profile")
                         PermissionsAllFilesInFolder(main.serverlocation.Text & "\DbCapture\Profile")
-                        My.Computer.FileSystem.CopyDirectory(ay76string & "\DbCapture\defs", main.serverlocation.Text & "\DbCapture\defs")
+                        My.Computer.FileSystem.CopyDirectory(x3InstallFolder & "\DbCapture\defs", main.serverlocation.Text & "\DbCapture\defs")
                         PermissionsAllFilesInFolder(main.serverlocation.Text & "\DbCapture\defs")
-                        My.Computer.FileSystem.CopyDirectory(ay76string & "\DbCapture\trans", main.serverlocation.Text & "\DbCapture\trans")
+                        My.Computer.FileSystem.CopyDirectory(x3InstallFolder & "\DbCapture\trans", main.serverlocation.Text & "\DbCapture\trans")
                         PermissionsAllFilesInFolder(main.serverlocation.Text & "\DbCapture\trans")
 
                         My.Computer.FileSystem.CreateDirectory(main.serverlocation.Text & "\DbCapture\Template")
@@ -325,29 +325,29 @@ Partial Public Class install
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "DbFormCMD", main.serverlocation.Text & "\DbForm\bin\dbform.exe")
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "DbFormDir", main.serverlocation.Text & "\DbCapture\defs")
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "Background_Idle_Time", "10")
-                        Dim regkey28384, regmykey28384 As Microsoft.Win32.RegistryKey
-                        regkey28384 = Microsoft.Win32.Registry.LocalMachine
-                        regmykey28384 = regkey28384.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\ABBYY")
-                        regmykey28384.SetValue("EngineDir", main.serverlocation.Text & "\DbCapture\ABBYY\bin")
-                        regkey28384 = Microsoft.Win32.Registry.LocalMachine
-                        regmykey28384 = regkey28384.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\ABBYY")
-                        regmykey28384.SetValue("ProjectID", "YOUR-ABBYY-PROJECT-ID")
-                        Dim regkey29384, regmykey29384 As Microsoft.Win32.RegistryKey
-                        regkey29384 = Microsoft.Win32.Registry.LocalMachine
-                        regmykey29384 = regkey29384.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
-                        regmykey29384.SetValue("docaccesslevelfilter", "200")
-                        regkey29384 = Microsoft.Win32.Registry.LocalMachine
-                        regmykey29384 = regkey29384.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
-                        regmykey29384.SetValue("OCRAlwaysLoaded", "1")
-                        regkey29384 = Microsoft.Win32.Registry.LocalMachine
-                        regmykey29384 = regkey29384.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
-                        regmykey29384.SetValue("OCRDefer", "1")
-                        regkey29384 = Microsoft.Win32.Registry.LocalMachine
-                        regmykey29384 = regkey29384.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
-                        regmykey29384.SetValue("OCRLog", "1")
-                        regkey29384 = Microsoft.Win32.Registry.LocalMachine
-                        regmykey29384 = regkey29384.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
-                        regmykey29384.SetValue("ProcessorLog", "1")
+                        Dim abbyyRoot, abbyyKey As Microsoft.Win32.RegistryKey
+                        abbyyRoot = Microsoft.Win32.Registry.LocalMachine
+                        abbyyKey = abbyyRoot.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\ABBYY")
+                        abbyyKey.SetValue("EngineDir", main.serverlocation.Text & "\DbCapture\ABBYY\bin")
+                        abbyyRoot = Microsoft.Win32.Registry.LocalMachine
+                        abbyyKey = abbyyRoot.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\ABBYY")
+                        abbyyKey.SetValue("ProjectID", "YOUR-ABBYY-PROJECT-ID")
+                        Dim serverDefaultRoot, serverDefaultKey As Microsoft.Win32.RegistryKey
+                        serverDefaultRoot = Microsoft.Win32.Registry.LocalMachine
+                        serverDefaultKey = serverDefaultRoot.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
+                        serverDefaultKey.SetValue("docaccesslevelfilter", "200")
+                        serverDefaultRoot = Microsoft.Win32.Registry.LocalMachine
+                        serverDefaultKey = serverDefaultRoot.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
+                        serverDefaultKey.SetValue("OCRAlwaysLoaded", "1")
+                        serverDefaultRoot = Microsoft.Win32.Registry.LocalMachine
+                        serverDefaultKey = serverDefaultRoot.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
+                        serverDefaultKey.SetValue("OCRDefer", "1")
+                        serverDefaultRoot = Microsoft.Win32.Registry.LocalMachine
+                        serverDefaultKey = serverDefaultRoot.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
+                        serverDefaultKey.SetValue("OCRLog", "1")
+                        serverDefaultRoot = Microsoft.Win32.Registry.LocalMachine
+                        serverDefaultKey = serverDefaultRoot.CreateSubKey("SOFTWARE\ElviRa\DbCapture Server\Default")
+                        serverDefaultKey.SetValue("ProcessorLog", "1")
                     Catch ex As Exception
 
                     End Try
@@ -440,27 +440,27 @@ Partial Public Class install
                         Dim pdftodaydate As DateTime : pdftodaydate = DateTime.Now.Date
                         Dim tagfileString As String
                         tagfileString = importfolder.Text & "\PDF\POP_INVOICE\INVOICEPDF.tag"
-                        Dim writer52 As StreamWriter
-                        Dim myline52(3) As String
-                        myline52(0) = "ARCH_USER:administrator"
-                        myline52(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
-                        myline52(2) = "V1_INVOICE_TYPE:POP"
+                        Dim tagWriter As StreamWriter
+                        Dim tagLines(3) As String
+                        tagLines(0) = "ARCH_USER:administrator"
+                        tagLines(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
+                        tagLines(2) = "V1_INVOICE_TYPE:POP"
                         If language.languagecb.Text = "English" Then
-                            myline52(3) = "TRANSACTION_TYPE:INVOICE"
+                            tagLines(3) = "TRANSACTION_TYPE:INVOICE"
                         ElseIf language.languagecb.Text = "Français" Then
-                            myline52(3) = "TRANSACTION_TYPE:FACTURE"
+                            tagLines(3) = "TRANSACTION_TYPE:FACTURE"
                         ElseIf language.languagecb.Text = "Español" Then
-                            myline52(3) = "TRANSACTION_TYPE:FACTURA"
+                            tagLines(3) = "TRANSACTION_TYPE:FACTURA"
                         ElseIf language.languagecb.Text = "Português" Then
-                            myline52(3) = "TRANSACTION_TYPE:FATURA"
+                            tagLines(3) = "TRANSACTION_TYPE:FATURA"
                         ElseIf language.languagecb.Text = "Deutsch" Then
-                            myline52(3) = "TRANSACTION_TYPE:RECHNUNG"
+                            tagLines(3) = "TRANSACTION_TYPE:RECHNUNG"
                         End If
-                        writer52 = New StreamWriter(tagfileString, True)
-                        For counter52 = 0 To 3
-                            writer52.WriteLine(myline52(counter52))
+                        tagWriter = New StreamWriter(tagfileString, True)
+                        For lineIndex = 0 To 3
+                            tagWriter.WriteLine(tagLines(lineIndex))
                         Next
-                        writer52.Close()
+                        tagWriter.Close()
                     Catch ex As Exception
 
                     End Try
@@ -518,27 +518,27 @@ Partial Public Class install
                         Dim pdftodaydate As DateTime : pdftodaydate = DateTime.Now.Date
                         Dim tagfileString As String
                         tagfileString = importfolder.Text & "\PDF\POP_CREDIT\INVOICEPDF.tag"
-                        Dim writer52 As StreamWriter
-                        Dim myline52(3) As String
-                        myline52(0) = "ARCH_USER:administrator"
-                        myline52(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
-                        myline52(2) = "V1_INVOICE_TYPE:POP"
+                        Dim tagWriter As StreamWriter
+                        Dim tagLines(3) As String
+                        tagLines(0) = "ARCH_USER:administrator"
+                        tagLines(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
+                        tagLines(2) = "V1_INVOICE_TYPE:POP"
                         If language.languagecb.Text = "English" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDIT"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDIT"
                         ElseIf language.languagecb.Text = "Français" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDIT"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDIT"
                         ElseIf language.languagecb.Text = "Español" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDITO"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDITO"
                         ElseIf language.languagecb.Text = "Português" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDITO"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDITO"
                         ElseIf language.languagecb.Text = "Deutsch" Then
-                            myline52(3) = "TRANSACTION_TYPE:KREDIT"
+                            tagLines(3) = "TRANSACTION_TYPE:KREDIT"
                         End If
-                        writer52 = New StreamWriter(tagfileString, True)
-                        For counter52 = 0 To 3
-                            writer52.WriteLine(myline52(counter52))
+                        tagWriter = New StreamWriter(tagfileString, True)
+                        For lineIndex = 0 To 3
+                            tagWriter.WriteLine(tagLines(lineIndex))
                         Next
-                        writer52.Close()
+                        tagWriter.Close()
                     Catch ex As Exception
 
                     End Try
@@ -596,27 +596,27 @@ Partial Public Class install
                         Dim pdftodaydate As DateTime : pdftodaydate = DateTime.Now.Date
                         Dim tagfileString As String
                         tagfileString = importfolder.Text & "\PDF\DIRECT_INVOICE\INVOICEPDF.tag"
-                        Dim writer52 As StreamWriter
-                        Dim myline52(3) As String
-                        myline52(0) = "ARCH_USER:administrator"
-                        myline52(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
-                        myline52(2) = "V1_INVOICE_TYPE:DIRECT"
+                        Dim tagWriter As StreamWriter
+                        Dim tagLines(3) As String
+                        tagLines(0) = "ARCH_USER:administrator"
+                        tagLines(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
+                        tagLines(2) = "V1_INVOICE_TYPE:DIRECT"
                         If language.languagecb.Text = "English" Then
-                            myline52(3) = "TRANSACTION_TYPE:INVOICE"
+                            tagLines(3) = "TRANSACTION_TYPE:INVOICE"
                         ElseIf language.languagecb.Text = "Français" Then
-                            myline52(3) = "TRANSACTION_TYPE:FACTURE"
+                            tagLines(3) = "TRANSACTION_TYPE:FACTURE"
                         ElseIf language.languagecb.Text = "Español" Then
-                            myline52(3) = "TRANSACTION_TYPE:FACTURA"
+                            tagLines(3) = "TRANSACTION_TYPE:FACTURA"
                         ElseIf language.languagecb.Text = "Português" Then
-                            myline52(3) = "TRANSACTION_TYPE:FATURA"
+                            tagLines(3) = "TRANSACTION_TYPE:FATURA"
                         ElseIf language.languagecb.Text = "Deutsch" Then
-                            myline52(3) = "TRANSACTION_TYPE:RECHNUNG"
+                            tagLines(3) = "TRANSACTION_TYPE:RECHNUNG"
                         End If
-                        writer52 = New StreamWriter(tagfileString, True)
-                        For counter52 = 0 To 3
-                            writer52.WriteLine(myline52(counter52))
+                        tagWriter = New StreamWriter(tagfileString, True)
+                        For lineIndex = 0 To 3
+                            tagWriter.WriteLine(tagLines(lineIndex))
                         Next
-                        writer52.Close()
+                        tagWriter.Close()
                     Catch ex As Exception
 
                     End Try
@@ -674,27 +674,27 @@ Partial Public Class install
                         Dim pdftodaydate As DateTime : pdftodaydate = DateTime.Now.Date
                         Dim tagfileString As String
                         tagfileString = importfolder.Text & "\PDF\DIRECT_CREDIT\INVOICEPDF.tag"
-                        Dim writer52 As StreamWriter
-                        Dim myline52(3) As String
-                        myline52(0) = "ARCH_USER:administrator"
-                        myline52(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
-                        myline52(2) = "V1_INVOICE_TYPE:DIRECT"
+                        Dim tagWriter As StreamWriter
+                        Dim tagLines(3) As String
+                        tagLines(0) = "ARCH_USER:administrator"
+                        tagLines(1) = "ARCH_DATE:" & pdftodaydate.ToString("dd/MM/yy")
+                        tagLines(2) = "V1_INVOICE_TYPE:DIRECT"
                         If language.languagecb.Text = "English" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDIT"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDIT"
                         ElseIf language.languagecb.Text = "Français" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDIT"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDIT"
                         ElseIf language.languagecb.Text = "Español" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDITO"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDITO"
                         ElseIf language.languagecb.Text = "Português" Then
-                            myline52(3) = "TRANSACTION_TYPE:CREDITO"
+                            tagLines(3) = "TRANSACTION_TYPE:CREDITO"
                         ElseIf language.languagecb.Text = "Deutsch" Then
-                            myline52(3) = "TRANSACTION_TYPE:KREDIT"
+                            tagLines(3) = "TRANSACTION_TYPE:KREDIT"
                         End If
-                        writer52 = New StreamWriter(tagfileString, True)
-                        For counter52 = 0 To 3
-                            writer52.WriteLine(myline52(counter52))
+                        tagWriter = New StreamWriter(tagfileString, True)
+                        For lineIndex = 0 To 3
+                            tagWriter.WriteLine(tagLines(lineIndex))
                         Next
-                        writer52.Close()
+                        tagWriter.Close()
                     Catch ex As Exception
 
                     End Try
@@ -710,7 +710,7 @@ Partial Public Class install
                     Next
                     mywriter0A.Close()
                     Try
-                        My.Computer.FileSystem.CopyFile(ay76string & "\DbCapture\DbCaptureFileWatcher\DbCapturePDFFileWatcher.exe", main.serverlocation.Text & "\DbCapture\DbCapturePDFFileWatcher.exe", True)
+                        My.Computer.FileSystem.CopyFile(x3InstallFolder & "\DbCapture\DbCaptureFileWatcher\DbCapturePDFFileWatcher.exe", main.serverlocation.Text & "\DbCapture\DbCapturePDFFileWatcher.exe", True)
                     Catch ex As Exception
                     End Try
                     Try
@@ -733,11 +733,11 @@ Partial Public Class install
                     Catch ex As Exception
 
                     End Try
-                    Dim regkey04675key As Microsoft.Win32.RegistryKey
-                    Dim regkey11675 As Microsoft.Win32.RegistryKey
-                    regkey04675key = Microsoft.Win32.Registry.LocalMachine
-                    regkey11675 = regkey04675key.CreateSubKey("SYSTEM\ControlSet001\Services\DbCapturePDFFileWatcher")
-                    regkey11675.SetValue("description", "Periodically polls the " & importfolder.Text & " directory for PDF files that meet the requirements of the integration. When found they are processed and added to the DbCapture system.")
+                    Dim pdfWatcherRoot As Microsoft.Win32.RegistryKey
+                    Dim pdfWatcherServiceKey As Microsoft.Win32.RegistryKey
+                    pdfWatcherRoot = Microsoft.Win32.Registry.LocalMachine
+                    pdfWatcherServiceKey = pdfWatcherRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCapturePDFFileWatcher")
+                    pdfWatcherServiceKey.SetValue("description", "Periodically polls the " & importfolder.Text & " directory for PDF files that meet the requirements of the integration. When found they are processed and added to the DbCapture system.")
 
                     Thread.Sleep(1000)
                     Try
@@ -809,10 +809,10 @@ Partial Public Class install
                     ocrclosebutton.Enabled = True
                     ocrinstallbutton.Enabled = False
                     procexp.Enabled = True
-                    Dim k1key4736, k1mykey4736 As Microsoft.Win32.RegistryKey
-                    k1key4736 = Microsoft.Win32.Registry.CurrentUser
-                    k1mykey4736 = k1key4736.CreateSubKey("Software\ElviRa\X3Integration")
-                    k1mykey4736.SetValue("OCRServerConfig", "1")
+                    Dim ocrConfigRoot, ocrConfigKey As Microsoft.Win32.RegistryKey
+                    ocrConfigRoot = Microsoft.Win32.Registry.CurrentUser
+                    ocrConfigKey = ocrConfigRoot.CreateSubKey("Software\ElviRa\X3Integration")
+                    ocrConfigKey.SetValue("OCRServerConfig", "1")
                     Dim ocrinstallcompletestring As String
                     If language.languagecb.Text = "English" Then
                         ocrinstallcompletestring = "Operation complete."

@@ -60,13 +60,13 @@ Public Class preconfig
         Dim installpreprepped As String
         Dim restoreLocation As Object
 
-        Dim isThing As RegistryKey = Registry.CurrentUser
-        Dim tisThing As RegistryKey = isThing.CreateSubKey("Software\ElviRa\X3Integration")
-        installpreprepped = tisThing.GetValue("InitialisedAlready")
+        Dim x3IntegrationRoot As RegistryKey = Registry.CurrentUser
+        Dim x3IntegrationKey As RegistryKey = x3IntegrationRoot.CreateSubKey("Software\ElviRa\X3Integration")
+        installpreprepped = x3IntegrationKey.GetValue("InitialisedAlready")
 
-        Dim thisThing As RegistryKey = Registry.CurrentUser
-        Dim tthisThing As RegistryKey = thisThing.CreateSubKey("Software\ElviRa\Style")
-        Dim oldX3skin As String = tthisThing.GetValue("Style")
+        Dim styleRoot As RegistryKey = Registry.CurrentUser
+        Dim styleKey As RegistryKey = styleRoot.CreateSubKey("Software\ElviRa\Style")
+        Dim oldX3skin As String = styleKey.GetValue("Style")
         restoreLocation = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ElviRa\Style", "Style", Nothing)
 
         spath.Text = oldX3skin
@@ -116,12 +116,12 @@ Public Class preconfig
 
                     Thread.Sleep(1000)
 
-                    Dim thisThign As RegistryKey = Registry.CurrentUser
-                    Dim tthisThign As RegistryKey = thisThing.CreateSubKey("Software\ElviRa\Style")
-                    tthisThign.SetValue("Style", "Current")
-                    Dim thisThignl As RegistryKey = Registry.CurrentUser
-                    Dim tthisThignl As RegistryKey = thisThing.CreateSubKey("Software\ElviRa\Style")
-                    tthisThignl.SetValue("StylePath", "C:\Program Files\Common Files\ElviRa Shared\Styles")
+                    Dim styleValueRoot As RegistryKey = Registry.CurrentUser
+                    Dim styleValueKey As RegistryKey = styleRoot.CreateSubKey("Software\ElviRa\Style")
+                    styleValueKey.SetValue("Style", "Current")
+                    Dim stylePathRoot As RegistryKey = Registry.CurrentUser
+                    Dim stylePathKey As RegistryKey = styleRoot.CreateSubKey("Software\ElviRa\Style")
+                    stylePathKey.SetValue("StylePath", "C:\Program Files\Common Files\ElviRa Shared\Styles")
 
                     ProgressBar1.Value = 60
                     Me.Update()
@@ -178,12 +178,12 @@ Public Class preconfig
 
                     Thread.Sleep(1000)
 
-                    Dim thisThign As RegistryKey = Registry.CurrentUser
-                    Dim tthisThign As RegistryKey = thisThing.CreateSubKey("Software\ElviRa\Style")
-                    tthisThign.SetValue("Style", "Current")
-                    Dim thisThignl As RegistryKey = Registry.CurrentUser
-                    Dim tthisThignl As RegistryKey = thisThing.CreateSubKey("Software\ElviRa\Style")
-                    tthisThignl.SetValue("StylePath", "C:\Program Files (x86)\Common Files\ElviRa Shared\Styles")
+                    Dim styleValueRoot As RegistryKey = Registry.CurrentUser
+                    Dim styleValueKey As RegistryKey = styleRoot.CreateSubKey("Software\ElviRa\Style")
+                    styleValueKey.SetValue("Style", "Current")
+                    Dim stylePathRoot As RegistryKey = Registry.CurrentUser
+                    Dim stylePathKey As RegistryKey = styleRoot.CreateSubKey("Software\ElviRa\Style")
+                    stylePathKey.SetValue("StylePath", "C:\Program Files (x86)\Common Files\ElviRa Shared\Styles")
 
                     ProgressBar1.Value = 60
 
