@@ -37,7 +37,7 @@ namespace DbScanner
 
             // Editing commands need exactly one selected row and a batch in the Open, Invalid or
             // Reviewed state.
-            bool enableMenu = ((gridMain.Selected.Rows.Count == 1) && (((int)(selectedBatch.State) == (int)(BatchState.Unchecked) ||
+            bool enableMenu = ((gridMain.Selected.Rows.Count == 1) && ((selectedBatch.State == BatchState.Unchecked ||
                (selectedBatch.State == BatchState.Invalid) || (selectedBatch.State == BatchState.Reviewed))));
             MenuItem menu;
 

@@ -106,7 +106,7 @@ namespace DbScanner
                         // first colon is compared with the DestinationType names. For example,
                         // "DbArchive:..." gets the archive icon. With no colon, IndexOf returns -1
                         // and Substring throws, so the empty catch leaves the row without an icon.
-                        string destinationId = (string)e.Row.Cells["DestinationId"].Text;
+                        string destinationId = e.Row.Cells["DestinationId"].Text;
                         int pos = destinationId.IndexOf(":");
                         string destinationType = destinationId.Substring(0, pos);
 

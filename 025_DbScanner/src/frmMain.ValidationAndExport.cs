@@ -81,7 +81,7 @@ namespace DbScanner
 
             }
 
-            newfrmChecking.lstSelectedBatch = (List<Batch>)DbScannerHelper.CopyList(this.lstSelectedBatch);
+            newfrmChecking.lstSelectedBatch = DbScannerHelper.CopyList(this.lstSelectedBatch);
             
             newfrmChecking.scanMode = this.scanMode;
 
@@ -240,7 +240,7 @@ namespace DbScanner
             List<Batch> validateBatches = new List<Batch>();
 
             List<string> lstTmpBatches = new List<string>();
-            List<object> selectionToConsider = (List<object>)DbScannerHelper.CopyList(m_SelectedObjects);
+            List<object> selectionToConsider = DbScannerHelper.CopyList(m_SelectedObjects);
             Batch parentBatch = null;
             // validateMode takes the kind of the last handled item. Pages count as documents in
             // the selection check, so a mixed set of documents and pages is possible here.
@@ -555,7 +555,7 @@ namespace DbScanner
                     lstSelectedBatch = new List<Batch>();
                     bool hasAddedDocument = false;
 
-                    List<object> viewingObjects = (List<object>)DbScannerHelper.CopyList(m_SelectedObjects);
+                    List<object> viewingObjects = DbScannerHelper.CopyList(m_SelectedObjects);
                     foreach(object oItem in viewingObjects)
                     {
                         Batch oBatch = oItem as Batch;
@@ -596,7 +596,7 @@ namespace DbScanner
                     }
                 }
                 List<Batch> validateBatches = new List<Batch>();
-                validateBatches = (List<Batch>)DbScannerHelper.CopyList(lstSelectedBatch);
+                validateBatches = DbScannerHelper.CopyList(lstSelectedBatch);
                 newfrmViewBatch.batches = validateBatches;
 
                 AssignRunningForm(newfrmViewBatch);
@@ -656,7 +656,7 @@ namespace DbScanner
             // batch once per selected item.
             if (batchesToConsider != null)
             {
-                currentBatches = (List<Batch>)DbScannerHelper.CopyList(batchesToConsider);
+                currentBatches = DbScannerHelper.CopyList(batchesToConsider);
             }
             else
             {
@@ -684,7 +684,7 @@ namespace DbScanner
                 }
                 else
                 {
-                    currentBatches = (List<Batch>)DbScannerHelper.CopyList(this.lstSelectedBatch);
+                    currentBatches = DbScannerHelper.CopyList(this.lstSelectedBatch);
                 }
             }
             if (currentBatches != null)

@@ -116,7 +116,7 @@ namespace DbScanner
             if (b != null)
             {
                 selectedBatches.Add(b);
-                batches = (List<Batch>)DbScannerHelper.CopyList(selectedBatches);
+                batches = DbScannerHelper.CopyList(selectedBatches);
                 _frmViewBatch.viewImageMode = ViewImageMode.Batch;
             }
 
@@ -124,7 +124,7 @@ namespace DbScanner
             if (document != null)
             {
                 selectedBatches.Add(document.ParentBatch);
-                batches = (List<Batch>)DbScannerHelper.CopyList(selectedBatches);
+                batches = DbScannerHelper.CopyList(selectedBatches);
                 // Documents are kept by name, not by reference, so every document sharing the
                 // selected name stays. For example, with documents A, B, A and A selected, both A
                 // entries remain.
@@ -138,7 +138,7 @@ namespace DbScanner
 
                 document = pages.ParentDocument;
                 selectedBatches.Add(document.ParentBatch);
-                batches = (List<Batch>)DbScannerHelper.CopyList(selectedBatches);
+                batches = DbScannerHelper.CopyList(selectedBatches);
                 batches[0].Documents.RemoveAll(item => item.Name != document.Name);
                 // Documents[0] is the first document left by the name filter above. Pages are then
                 // kept by name in the same way.
@@ -806,7 +806,7 @@ namespace DbScanner
             {
                 scanMode = ScanMode.OneClick;
 
-                String profileId = ((UltraToolbar)tbmMainToolbar.Toolbars["tbmOneClickToolbar"]).Tools[e.Tool.Key].SharedProps.Tag.ToString();
+                String profileId = tbmMainToolbar.Toolbars["tbmOneClickToolbar"].Tools[e.Tool.Key].SharedProps.Tag.ToString();
                 OneClickScan(profileId);
                 return;
             }

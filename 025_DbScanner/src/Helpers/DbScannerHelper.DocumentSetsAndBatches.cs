@@ -770,7 +770,7 @@ namespace DbScanner.Helpers
 
             newDoc.DestinationName = currDoc.DestinationName;
             newDoc.DestinationType = currDoc.DestinationType;
-            newDoc.DestinationFields = (List<DestinationField>)CopyList(currDoc.DestinationFields);
+            newDoc.DestinationFields = CopyList(currDoc.DestinationFields);
             // The new document goes directly after the current one, so document order in the batch
             // matches page order.
             currBatch.Documents.Insert(index + 1, newDoc);

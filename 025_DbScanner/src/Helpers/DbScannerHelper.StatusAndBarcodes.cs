@@ -434,7 +434,7 @@ namespace DbScanner.Helpers
         public static string GetUniqueBatchName(string batchName)
         {
             // The uniqueness check runs against a deep copy of Batches, not _batches.
-            List<Batch> existingBatches = (List<Batch>)CopyList(Batches);
+            List<Batch> existingBatches = CopyList(Batches);
             bool found = false;
             int serialNumber = 0;
             string name;
@@ -692,7 +692,7 @@ namespace DbScanner.Helpers
                 batches.Add(batch);
                 // The batch is cloned so that the RemoveAll calls below trim only the copy shown
                 // in the dialog, never the live batch.
-                copiedBatches = (List<Batch>)DbScannerHelper.CopyList(batches);
+                copiedBatches = DbScannerHelper.CopyList(batches);
                 batchDetail.viewImageMode = ViewImageMode.Batch;
             }
 
@@ -700,7 +700,7 @@ namespace DbScanner.Helpers
             if (document != null)
             {
                 batches.Add(document.ParentBatch);
-                copiedBatches = (List<Batch>)DbScannerHelper.CopyList(batches);
+                copiedBatches = DbScannerHelper.CopyList(batches);
                 copiedBatches[0].Documents.RemoveAll(item => item.Name != document.Name);
                 batchDetail.viewImageMode = ViewImageMode.Document;
             }
@@ -710,7 +710,7 @@ namespace DbScanner.Helpers
             {
                 document = page.ParentDocument;
                 batches.Add(document.ParentBatch);
-                copiedBatches = (List<Batch>)DbScannerHelper.CopyList(batches);
+                copiedBatches = DbScannerHelper.CopyList(batches);
                 copiedBatches[0].Documents.RemoveAll(item => item.Name != document.Name);
                 copiedBatches[0].Documents[0].Pages.RemoveAll(item => item.Name != page.Name);
                 batchDetail.viewImageMode = ViewImageMode.Page;
