@@ -219,8 +219,7 @@ namespace DbScanner
             int idx = DbScannerHelper.oneClickToolbars.FindIndex(item => item.Name == processedToolbarName);
             if (idx >= 0)
             {
-                OneClickToolbar nextToolbar = DbScannerHelper.oneClickToolbars[idx + 1];
-                return nextToolbar.Name;
+                return DbScannerHelper.oneClickToolbars[idx + 1].Name;
             }
             return "";
         }
@@ -249,8 +248,7 @@ namespace DbScanner
             int idx = DbScannerHelper.oneClickToolbars.FindIndex(item => item.Name == processedToolbarName);
             if (idx >= 0)
             {
-                OneClickToolbar preToolbar = DbScannerHelper.oneClickToolbars[idx - 1];
-                return preToolbar.Name;
+                return DbScannerHelper.oneClickToolbars[idx - 1].Name;
             }
             return "";
         }

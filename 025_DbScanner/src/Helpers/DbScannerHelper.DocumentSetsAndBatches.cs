@@ -378,8 +378,6 @@ namespace DbScanner.Helpers
         {
 			try
 			{
-				string XmlizedString = null;
-
 				System.IO.MemoryStream memoryStream = new MemoryStream();
 				System.Xml.Serialization.XmlSerializer xs = new XmlSerializer(pType);
 				System.Xml.XmlTextWriter xmlTextWriter = new XmlTextWriter(memoryStream, new UTF8Encoding(false));
@@ -388,9 +386,7 @@ namespace DbScanner.Helpers
 				memoryStream = (MemoryStream)xmlTextWriter.BaseStream;
 
 
-				XmlizedString = UTF8ByteArrayToString(memoryStream.ToArray());
-
-				return XmlizedString;
+				return UTF8ByteArrayToString(memoryStream.ToArray());
 			}
 			catch
 			{
@@ -401,15 +397,13 @@ namespace DbScanner.Helpers
         private static string UTF8ByteArrayToString(Byte[] characters)
         {
             System.Text.UTF8Encoding encoding = new System.Text.UTF8Encoding();
-            string constructedString = encoding.GetString(characters); 
-            return (constructedString);
+            return encoding.GetString(characters);
         }
 
         private static Byte[] StringToUTF8ByteArray(string pXmlString)
         {
             System.Text.UTF8Encoding encoding = new System.Text.UTF8Encoding();
-            Byte[] byteArray = encoding.GetBytes(pXmlString);
-            return byteArray;
+            return encoding.GetBytes(pXmlString);
         }
 
         public static object DeserializeObject(string pXmlizedString, System.Type pType)
@@ -891,9 +885,8 @@ namespace DbScanner.Helpers
 						// purging. An exception ends the whole pass silently, so the remaining
 						// folders wait for the next call.
 						int withinBy = (int)System.Math.Round(DateTime.Now.Subtract(batchDir.CreationTime).TotalDays, 0);
-						int daysInArchive = removeDays;
 
-                        if (withinBy > daysInArchive)
+                        if (withinBy > removeDays)
                         {
                             batchDir.Delete(true);
                         }
@@ -930,9 +923,8 @@ namespace DbScanner.Helpers
 						// Same rounding rule as for deleted batches. This folder shares
 						// DaysRemoveExportedBatch with the DbCapture export folder.
 						int withinBy = (int)System.Math.Round(DateTime.Now.Subtract(batchDir.CreationTime).TotalDays, 0);
-                        int daysInArchive = removeDays;
 
-                        if (withinBy > daysInArchive)
+                        if (withinBy > removeDays)
                         {
                             batchDir.Delete(true);
                         }
@@ -969,9 +961,8 @@ namespace DbScanner.Helpers
 						// Same rounding rule as for deleted batches, driven by the same
 						// DaysRemoveExportedBatch as the DbArchive export folder.
 						int withinBy = (int)System.Math.Round(DateTime.Now.Subtract(batchDir.CreationTime).TotalDays, 0);
-                        int daysInArchive = removeDays;
 
-                        if (withinBy > daysInArchive)
+                        if (withinBy > removeDays)
                         {
                             batchDir.Delete(true);
                         }

@@ -371,8 +371,7 @@ namespace DbScanner.Helpers
             {
                 // Each byte becomes the char with the same code, with no UTF-8 decoding, so a
                 // two-byte UTF-8 character such as 0xC3 0xA9 comes back as two chars.
-                string data = ByteArrayToString(File.ReadAllBytes(filename));
-                return data;
+                return ByteArrayToString(File.ReadAllBytes(filename));
             }
             catch (Exception)
             {

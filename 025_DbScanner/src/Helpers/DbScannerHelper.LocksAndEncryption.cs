@@ -99,14 +99,10 @@ namespace DbScanner.Helpers
         }
         public static bool BatchRecordEditingEvent(string batchId, string msg)
         {
-            bool retVal = false;
-
             EventsFile eventsFile = new EventsFile();
             eventsFile.LoadEventsFile(DbScannerSetting);
 
-            retVal = eventsFile.AddRecord(batchId, msg);
-
-            return retVal;
+            return eventsFile.AddRecord(batchId, msg);
         }
 
         public static bool BatchExists(string batchName)

@@ -732,9 +732,7 @@ namespace DbScanner.Helpers
         {
             get
             {
-                string target = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
-
-                return target;
+                return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
             }
         }
         #endregion
