@@ -259,7 +259,6 @@ namespace DbScanner
                     }
                     else
                     {
-                        oTmpDoc = (Document)oTmpDoc;
                         validateMode = ViewImageMode.Document;
                     }
                     // Batch names are collected once each. Later steps find each batch again by
