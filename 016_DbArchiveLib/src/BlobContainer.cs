@@ -133,10 +133,7 @@ namespace DbArchiveLib
 
         private int GetDLFile(int blob, string localname)
         {
-            int result = 0;
-
-            result = DbArchiveIF.DbCSGetContainerEntry(m_connection, blob, localname, 1);
-            return result;
+            return DbArchiveIF.DbCSGetContainerEntry(m_connection, blob, localname, 1);
         }
 
         /// <summary>
@@ -476,9 +473,7 @@ namespace DbArchiveLib
 
         private int GetBlobType(int blob)
         {
-            int  result = 0;
-            result = DbArchiveIF.DbCSGetBLOBType(m_connection, blob);
-            return result;
+            return DbArchiveIF.DbCSGetBLOBType(m_connection, blob);
         }
 
         /// <summary>

@@ -38,8 +38,7 @@ namespace DbArchiveLib
         public DocumentType SelectDocumentType(string name)
         {
             m_documenttype = null;
-            DocumentType dt = FindDocumentType(name);
-            m_documenttype = dt;
+            m_documenttype = FindDocumentType(name);
             // Fields are loaded lazily on first selection. A type with no fields is queried again
             // on every selection.
             if (m_documenttype != null && m_documenttype.Fields.Count == 0)
@@ -54,8 +53,7 @@ namespace DbArchiveLib
         public DocumentType SelectDocumentType(int index)
         {
             // Loads fields lazily, in the same way as selection by name.
-            DocumentType doctype = DocumentTypes[index];
-            m_documenttype = doctype;
+            m_documenttype = DocumentTypes[index];
             if (m_documenttype != null && m_documenttype.Fields.Count == 0)
                 m_documenttype.RemoteGetFields();
             return m_documenttype;

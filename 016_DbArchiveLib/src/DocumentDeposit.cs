@@ -447,8 +447,7 @@ namespace DbArchiveLib
 			}
 			try
 			{
-				String lookupcontents = ByteArrayToString(File.ReadAllBytes(filename));
-				return lookupcontents;
+				return ByteArrayToString(File.ReadAllBytes(filename));
 			}
 			catch (Exception ex)
 			{
