@@ -424,8 +424,7 @@ namespace DbTWAIN
 		{
 			if (!TWAINPresent())
 				return false;
-			bool success=tw.GetDefaultSource(ref name);
-			return success;
+			return tw.GetDefaultSource(ref name);
 		}
  
 		/// <summary>
@@ -439,8 +438,7 @@ namespace DbTWAIN
 			sources.Clear();
 			if (!TWAINPresent())
 				return false;
-			bool success=this.tw.GetSources(sources);
-			return success;
+			return this.tw.GetSources(sources);
 		}
 
 		#region IMessageFilter Members
@@ -855,7 +853,7 @@ namespace DbTWAIN
 
 			// Pixel data follows the header and then the palette. For example, a 40-byte header
 			// plus a 2-entry palette puts the pixels 48 bytes past the locked pointer.
-			int p=nColors*4 + bmi.biSize + (int)(IntPtr)bmpptr;
+			int p=nColors*4 + bmi.biSize + (int)bmpptr;
 			
 			return (IntPtr) p;
 		}
