@@ -685,8 +685,7 @@ namespace DbAcquire
         private string GetDbAcquireVersion()
         {
             System.Reflection.Assembly assembly = System.Reflection.Assembly.GetExecutingAssembly();
-            string version = assembly.GetName().Version.ToString();
-            return version;
+            return assembly.GetName().Version.ToString();
         }
 
         /// <summary>
@@ -1941,8 +1940,7 @@ namespace DbAcquire
 
         internal int kfxGetFileImportChannelCount()
         {
-            List<string> channelsfi = kfxGetChannels(true);
-            return channelsfi.Count;
+            return kfxGetChannels(true).Count;
         }
 
         internal string kfxGetFirstFileImportChannel()
@@ -2488,8 +2486,7 @@ namespace DbAcquire
 
             try
             {
-                bool capable = axKImgp1.BarcodeCap;
-                return capable;
+                return axKImgp1.BarcodeCap;
             }
             catch (System.Exception ex)
             {

@@ -17,7 +17,7 @@ namespace DbAcquire
         public frmPreview()
         {
             InitializeComponent();
-            ZALBEREN.Globalization.UIFactory.Instance.AddForm(this as Form);
+            ZALBEREN.Globalization.UIFactory.Instance.AddForm(this);
         }
 
         public void LoadFile(string filename)

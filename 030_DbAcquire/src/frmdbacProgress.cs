@@ -123,8 +123,7 @@ namespace DbAcquire
             // shows 75%.
             int complete = Convert.ToInt32( ((value )* 100) / this.m_maxvalue  );
             string mtxt = ZALBEREN.Globalization.MessageFactory.GetString("DbAcquire_Progress_Percent_Complete", "{0}% complete");
-            string desc = String.Format(mtxt, complete.ToString());
-            lblProgDescription.Text = desc;
+            lblProgDescription.Text = String.Format(mtxt, complete.ToString());
             progAcquisition.Value = pos;
             progAcquisition.Invalidate();
             m_value = value;

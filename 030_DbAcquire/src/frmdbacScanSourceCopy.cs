@@ -42,7 +42,7 @@ namespace DbAcquire
         public frmdbacScanSourceCopy(DbImageAcquire acquire, AcqSource acqsource)
         {
             InitializeComponent();
-            ZALBEREN.Globalization.UIFactory.Instance.AddForm(this as Form);
+            ZALBEREN.Globalization.UIFactory.Instance.AddForm(this);
             m_acqsource = acqsource;
             m_acquire = acquire;               
             txtSourceNameFrom.ReadOnly = true;

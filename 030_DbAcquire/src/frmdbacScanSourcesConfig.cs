@@ -82,7 +82,7 @@ namespace DbAcquire
         public frmdbacScanSourcesConfig(string sourcesfolder, DbImageAcquire acquire)
         {
             InitializeComponent();
-            ZALBEREN.Globalization.UIFactory.Instance.AddForm(this as Form);
+            ZALBEREN.Globalization.UIFactory.Instance.AddForm(this);
             errortitle = MessageFactory.GetString("DbAcquire_Title", "DbAcquire");
             m_sourcesfolder = sourcesfolder;
             m_acquire = acquire;
