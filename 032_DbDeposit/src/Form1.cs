@@ -1359,8 +1359,7 @@ namespace DbDeposit
 
                 // Remote connect and logon
                 connection = m_objdbarchive.RemoteConnect();
-                int sidmode = DbCSArchiveLib.DbCSSIDLogon(connection, dbLoginSID, ref retcode);
-                m_objdbarchive.SID = sidmode;
+                m_objdbarchive.SID = DbCSArchiveLib.DbCSSIDLogon(connection, dbLoginSID, ref retcode);
                 // A non-zero retcode from the SID logon ends here, before the server settings are
                 // stored.
                 if (retcode != 0)
@@ -1673,8 +1672,7 @@ namespace DbDeposit
                 row[0] = DbLoginIf.DeUTF8(row[0].ToString());
                 if (row[2].ToString().Contains("UTF-8"))
                 {
-                    string b = row[1].ToString();
-                    row[1] = b;
+                    row[1] = row[1].ToString();
                 }
             }
 
@@ -1982,7 +1980,7 @@ namespace DbDeposit
             try
             {
                 m_files.Clear();
-                m_blobtype = 0;
+                m_blobtype = (int)BLOBType.BLOB_TYPE_DEFINE;
                 m_email.Clear();
                 check_attachments.Visible = false;
                 // The handler is detached while unchecking because it indexes m_email, which was
@@ -3860,8 +3858,7 @@ namespace DbDeposit
         /// </summary>
         private void Form1_KeyDown(object sender, KeyEventArgs e)
         {
-            Keys key = (Keys)(e.KeyCode);
-            int keyval = (int)key;
+            int keyval = (int)e.KeyCode;
             System.Console.WriteLine("keyval = " + keyval);
 
             if ((ModifierKeys & Keys.Control) > 0 && (ModifierKeys & Keys.Alt) > 0)
