@@ -14,8 +14,7 @@ namespace DbCapComms
        public override ClientInteractiveDef CreateClientInteractive()
        {
            Globals.LogServerEvent("Client connecting..", true, (int) LogLevelEnum.LEVEL_STANDARD);
-           ClientInteractiveDef clientif = new ClientInteractive();
-           return clientif;
+           return new ClientInteractive();
        }
        /// <summary>
        /// Return errormessage if cannot instantiate
