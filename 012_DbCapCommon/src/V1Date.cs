@@ -37,8 +37,7 @@ namespace DbCapCommon
 
             TimeSpan spandate = new TimeSpan(longNanoSecs);
 
-            DateTime dtval = epoch.Add(spandate);
-            return dtval;
+            return epoch.Add(spandate);
         }
 
         public static bool TryCreate(int year, int month, int day, int hour, int min, int second, out DateTime objdate)
