@@ -427,8 +427,7 @@ namespace RalneMex
          byte[] utf8bytes = Encoding.UTF8.GetBytes(text);
          byte[] utf16bytes = Encoding.Convert(Encoding.UTF8, Encoding.Unicode, utf8bytes);
 
-         string result = Encoding.Unicode.GetString(utf16bytes);
-         return result;
+         return Encoding.Unicode.GetString(utf16bytes);
       }
 
       public static string UTF8toASCII(string text)
@@ -438,8 +437,7 @@ namespace RalneMex
 
          byte[] utf16bytes = Encoding.Convert(Encoding.UTF8, Encoding.Default, utf8bytes);
          Encoding ascii = Encoding.Default;
-         string tmp = ascii.GetString(utf16bytes);
-         return tmp;
+         return ascii.GetString(utf16bytes);
       }
 
       // Mapping function from later versions to 4.9 permissions scheme
@@ -527,8 +525,7 @@ namespace RalneMex
          if (!COMAvailable(ref strerrmsg))
             return -1;
 
-         int nrtn = EngineIf.dbcsGetRejectMessage(m_comengine, ref docid, ref strmsg, ref strerrmsg);
-         return nrtn;
+         return EngineIf.dbcsGetRejectMessage(m_comengine, ref docid, ref strmsg, ref strerrmsg);
       }
 
       private bool m_qslotsrequested = false;
@@ -2718,8 +2715,7 @@ namespace RalneMex
          Globals.LogServerEvent(m_username, "ClientDef.AddQueueEntryEx", true, 1);
          if (!COMAvailable(ref strerrmsg))
             return false;
-         bool bretv = EngineIf.dbcsAddQueueEntryEx(m_comengine, ref docid, ref scannerprofile, ref dbcprofile, ref pagecount, ref tags, ref priority, ref dbtype, ref password, ref strerrmsg);
-         return bretv;
+         return EngineIf.dbcsAddQueueEntryEx(m_comengine, ref docid, ref scannerprofile, ref dbcprofile, ref pagecount, ref tags, ref priority, ref dbtype, ref password, ref strerrmsg);
       }
 
 
@@ -3164,7 +3160,7 @@ namespace RalneMex
          }
          string lockowner = (m_username ?? "").Replace("'", "''");
          string squery = string.Format("UPDATE Queue SET locked_state = {0}, locked_owner = '{1}' WHERE (locked_state = {2} OR locked_state = {3}) AND doc_id = {4}", dbcuwrite, lockowner, dbcno, dbcreadable, docid);
-         nretv = (int)DBaseApi.SQLExecuteIntFunction(connectionString, squery, ref strerrmsg);
+         nretv = DBaseApi.SQLExecuteIntFunction(connectionString, squery, ref strerrmsg);
          if (nretv <= 0)
          {
             Globals.LogServerEvent("Unable to lock document " + strdocname, true, 1);
@@ -3175,7 +3171,7 @@ namespace RalneMex
             Globals.LogServerEvent(m_username, "ClientDef.UpdateDocumentAddTableTags sucessfully completed", true, 1);
 
          squery = string.Format("UPDATE Queue SET locked_state = {0}, locked_owner = '' WHERE (locked_state = {1} OR locked_state = {2}) AND doc_id = {3}", dbcno, dbcuwrite, dbcuaddtag, docid);
-         nretv = (int)DBaseApi.SQLExecuteIntFunction(connectionString, squery, ref strerrmsg);
+         nretv = DBaseApi.SQLExecuteIntFunction(connectionString, squery, ref strerrmsg);
          if (nretv <= 0)
          {
             Globals.LogServerEvent("Unable to unlock document " + strdocname, true, 1);

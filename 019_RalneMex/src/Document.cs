@@ -449,24 +449,21 @@ namespace RalneMex
                     objtag.OptionItems.Add(pr);
                 }
                 // add tag
-                m_tags.Add((object)objtag);
+                m_tags.Add(objtag);
             }
         }
 
         public DocumentPseudo COMCreateDocEndMark_DLLMethod()
         {
-            DocumentPseudo objpseudo = new DocumentPseudo();
-            return objpseudo;
+            return new DocumentPseudo();
         }
         public DocumentPseudo COMCreatePseudo_DLLMethod()
         {
-            DocumentPseudo objpseudo = new DocumentPseudo();
-            return objpseudo;
+            return new DocumentPseudo();
         }
         public DocumentPseudo COMCreateLinePseudo_DLLMethod()
         {
-            DocumentPseudo objpseudo = new DocumentPseudo();
-            return objpseudo;
+            return new DocumentPseudo();
         }
         public void RefreshFromCOM_DLLMethod(bool bincludelinedata)
         {

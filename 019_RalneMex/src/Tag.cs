@@ -180,8 +180,7 @@ namespace RalneMex
             if (m_document.Template.Extractions == null) return null;
             if (m_extractidx < 0) return null;
             if (m_extractidx >= m_document.Template.Extractions.Count) return null;
-            Extraction extraction = (Extraction)m_document.Template.Extractions[m_extractidx];
-            return extraction;
+            return m_document.Template.Extractions[m_extractidx];
         }
         /// <summary>
         /// -100 in an extraction means "no override, use the field's value". Without an extraction
@@ -288,8 +287,7 @@ namespace RalneMex
         {
             get 
             {
-                Extraction extraction = GetExtraction();
-                return extraction;
+                return GetExtraction();
             }
         }
         public List<KeyPair> OptionItems

@@ -709,8 +709,7 @@ namespace RalneMex
         /// </summary>
         public Extraction CreatePseudoExtraction_DLLMethod()
         {
-            Extraction e = new Extraction();
-            return e;
+            return new Extraction();
         }
 
         /// <summary>
