@@ -833,7 +833,7 @@ namespace TemplateManager
             bool retstructonly = true;
             UltraToolbarsManager tbsmgr = this.ultraToolbarsManager1;
             StateButtonTool tlRetStructOnly = tbsmgr.Tools["mniAlwaysRetStruct"] as StateButtonTool;
-            retstructonly = (bool)tlRetStructOnly.Checked;
+            retstructonly = tlRetStructOnly.Checked;
 
             // Search always assigns a new list to m_tplkeys through out, even when it returns
             // false.
