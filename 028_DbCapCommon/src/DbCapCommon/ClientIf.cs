@@ -1444,9 +1444,7 @@ namespace DbCapCommon
 
 			try
 			{
-			   bool success=clidef.GetQueue(ref queue,ref documents, ref profiles, ref strerrmsg);
-
-			   return success;
+			   return clidef.GetQueue(ref queue,ref documents, ref profiles, ref strerrmsg);
 
      }
             catch (System.Exception ex)
@@ -6240,9 +6238,7 @@ namespace DbCapCommon
 			   else
 			   {
 
-			       bool success=((IWCFClient)objclidef).wcfSaveProfile(profile, templatedection, ref strerrmsg);
-			       
-			       return success;
+			       return ((IWCFClient)objclidef).wcfSaveProfile(profile, templatedection, ref strerrmsg);
      }
 
 
@@ -6283,9 +6279,7 @@ namespace DbCapCommon
 			   else
 			   {
 
-			       bool success=((IWCFClient)objclidef).wcfSaveProfile2(profile, templatedection, bforcesavetplconfig, ref strerrmsg);
-			       
-			       return success;
+			       return ((IWCFClient)objclidef).wcfSaveProfile2(profile, templatedection, bforcesavetplconfig, ref strerrmsg);
      }
 
 
@@ -6326,9 +6320,7 @@ namespace DbCapCommon
 			   else
 			   {
 
-			       bool success=((IWCFClient)objclidef).wcfDeleteProfile(profile, ref strerrmsg);
-			       
-			       return success;
+			       return ((IWCFClient)objclidef).wcfDeleteProfile(profile, ref strerrmsg);
      }
 
 

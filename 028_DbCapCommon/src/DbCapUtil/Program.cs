@@ -769,8 +769,7 @@ namespace DbCapUtil
         static private string GetVersion()
         {
             Assembly assembly = Assembly.GetExecutingAssembly();
-            string strversion = assembly.GetName().Version.ToString();
-            return strversion;
+            return assembly.GetName().Version.ToString();
         }
         private static void Help()
         {
@@ -1147,8 +1146,7 @@ namespace DbCapUtil
         }
         static private string GetRemotePath(object objsession, ref string strerrmsg)
         {
-            string remotepath = ClientIf.TryGetRemotePath(objsession, ref strerrmsg);
-            return remotepath;
+            return ClientIf.TryGetRemotePath(objsession, ref strerrmsg);
         }
         private static bool SelectProfile(object session, string name, ref string[] arrstrprofiledata, ref string strerrmsg)
         {
