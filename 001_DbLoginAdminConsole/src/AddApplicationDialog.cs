@@ -524,8 +524,7 @@ namespace DbLogin.AdminConsole
         {
             // ApplicationToAdd must be non-null here, so this is only valid once an application is
             // selected.
-            string newAppName = new ServerBC().GetApplicationNameFromSchema(this.ApplicationToAdd.Name, this.ApplicationToAdd.Version);
-            return newAppName;
+            return new ServerBC().GetApplicationNameFromSchema(this.ApplicationToAdd.Name, this.ApplicationToAdd.Version);
         }
 
         private void uceApplicationToAdd_SelectionChanged(object sender, EventArgs e)

@@ -393,8 +393,7 @@ namespace DbLogin.AdminConsole
         private DbLogin.BusinessEntities.ApplicationInfoList GetApplicationWithinUserByEnvironment(string userName, string sourceEnvName, string targetEnvName)
         {
             DbLogin.BusinessEntities.ApplicationInfoList applicationsOfUser = new ServerBC().GetApplicationsByUserAndEnvName(userName, sourceEnvName);
-            DbLogin.BusinessEntities.ApplicationInfoList applicationsOfTargetEnv = new ServerBC().GetApplicationsWithMasterContraints(targetEnvName, applicationsOfUser);
-            return applicationsOfTargetEnv;
+            return new ServerBC().GetApplicationsWithMasterContraints(targetEnvName, applicationsOfUser);
         }
 
         private void AddEnvironmentProcessByExistingEnv(string targetEnvName, string sourceEnvName, DbLogin.BusinessEntities.ApplicationInfoList sourceApps)

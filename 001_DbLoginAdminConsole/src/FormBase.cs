@@ -17,8 +17,7 @@ namespace DbLogin.AdminConsole
                 // A missing setting, missing file or unreadable icon leaves the default icon.
                 if (File.Exists(applicationIconFile))
                 {
-                    Icon newApplicationIcon = new Icon(applicationIconFile);
-                    this.Icon = newApplicationIcon;
+                    this.Icon = new Icon(applicationIconFile);
                 }
             }
             catch

@@ -406,8 +406,7 @@ namespace DbLogin.AdminConsole
             this.Width = SyriRia.RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\LUSForm", "Width", 840);
             this.Height = SyriRia.RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\LUSForm", "Height", 637);
             // The stored state is an int; the default 0 is FormWindowState.Normal.
-            FormWindowState fws = (FormWindowState)SyriRia.RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\LUSForm", "State", 0);
-            this.WindowState = fws;
+            this.WindowState = (FormWindowState)SyriRia.RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\LUSForm", "State", 0);
 
             // Must run before DataSource is set, because dt is created inside the table build.
             RefreshTable();

@@ -1336,8 +1336,7 @@ namespace DbLogin.AdminConsole
             this.Top = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbLogin\MainForm", "Top", 100);
             this.Width = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbLogin\MainForm", "Width", 840);
             this.Height = RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbLogin\MainForm", "Height", 637);
-            FormWindowState ws = (FormWindowState)RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbLogin\MainForm", "State", (int)FormWindowState.Normal);
-            this.WindowState = ws;
+            this.WindowState = (FormWindowState)RegEdit.GetSetting(@"HKEY_CURRENT_USER\Software\ElviRa\DbLogin\MainForm", "State", (int)FormWindowState.Normal);
         }
         #endregion
 

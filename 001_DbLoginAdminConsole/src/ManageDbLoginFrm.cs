@@ -165,12 +165,12 @@ namespace DbLogin.AdminConsole
             // On code 13 the call is repeated once with a buffer of the size buffsize then holds.
             // Any other nonzero result, including one from the retry, is reported and yields an
             // empty string.
-            if (ret == 13)
+            if (ret == DbErrCodes.ERR_NOT_ENOUGH_BFR_SPACE)
             {
                 appxmlbuff = new StringBuilder(buffsize);
                 ret = DbLoginIf.DbCSGetEnvAppXML(DBLOGIN_ENVIROVMENT, DBLOGIN_APPCODE, appxmlbuff, ref buffsize);
             }
-            if (ret != 0)
+            if (ret != DbErrCodes.ERR_SUCCESS)
             {
                 MessageBoxEx.ShowErrorMessage(string.Format(MessageFactory.GetString("ERR_GETTING_XML", "Error {0} getting XML from DbLogin server"), ret));
                 return "";
@@ -349,7 +349,7 @@ namespace DbLogin.AdminConsole
                 // The dialog closes only if the server accepts the write. On failure it stays open
                 // so the user can retry or cancel.
                 int ret = DbLoginIf.DbCSSetEnvAppXML(DBLOGIN_ENVIROVMENT, DBLOGIN_APPCODE, appXML);
-                if (ret == 0)
+                if (ret == DbErrCodes.ERR_SUCCESS)
                 {
                     this.Close();
                 }

@@ -165,8 +165,7 @@ namespace DbLogin.AdminConsole
             Top = RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\MGForm", "Top", 100);
             Width = RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\MGForm", "Width", 840);
             Height = RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\MGForm", "Height", 637);
-            FormWindowState state = (FormWindowState)RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\MGForm", "State", (int)FormWindowState.Normal);
-            this.WindowState = state;
+            this.WindowState = (FormWindowState)RegEdit.GetSetting("HKEY_CURRENT_USER\\Software\\ElviRa\\DbLogin\\MGForm", "State", (int)FormWindowState.Normal);
 
             // SetDirty builds the caption from title, so title must be captured before any edit
             // can call SetDirty.

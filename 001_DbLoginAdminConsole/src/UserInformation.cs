@@ -82,7 +82,7 @@ namespace DbLogin.AdminConsole
                 // For account type 1, forename and surname are locked. E-mail stays editable only
                 // while it is empty, so a missing address can be added but an existing one not
                 // changed.
-                if (UserData.AccountType == 1)
+                if (UserData.AccountType == ZALBEREN.Data.Enums.AccountType.Windows)
                 {
                     tbxForename.Enabled = false;
                     tbxSurname.Enabled = false;

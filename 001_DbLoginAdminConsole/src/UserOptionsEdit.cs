@@ -273,8 +273,7 @@ namespace DbLogin.AdminConsole {
 
         private List<string> GetDisplayedEnvironments()
         {
-            List<string> returnValue = new List<string>();
-            return returnValue;
+            return new List<string>();
         }
         /// <summary>
         /// Get Application to ride the dialog box
@@ -336,8 +335,7 @@ namespace DbLogin.AdminConsole {
         /// </summary>
         private void RebuildCommnonUser()
         {
-            UserDataInfo user= new UserBC().GetCommonUserInformation(_selectedUsers);
-            _commonUser = user;
+            _commonUser = new UserBC().GetCommonUserInformation(_selectedUsers);
         }
 
         private List<ApplicationInfo> GetApplicationToChoose(string envName)
@@ -718,9 +716,7 @@ namespace DbLogin.AdminConsole {
         {
             
             ApplicationInfoList allocatedAppInTarget = new ServerBC().GetApplicationsByUserAndEnvName(userName, sourceEnvName);
-            ApplicationInfoList dependedListApps = new ServerBC().GetApplicationsWithMasterContraints(targetEnvName, allocatedAppInTarget);
-
-            return dependedListApps;
+            return new ServerBC().GetApplicationsWithMasterContraints(targetEnvName, allocatedAppInTarget);
         }
 
         private bool IsValidEnvironmentCopyData(string sourceEnvName, string targetEnvName)
@@ -2265,7 +2261,7 @@ namespace DbLogin.AdminConsole {
                         return;
                     }
 
-                    Object cellText = (Object)e.Cell.Text;
+                    Object cellText = e.Cell.Text;
                     string errorMessage = string.Empty;
 
                     // External-list values are checked against the list the extension returns now;
@@ -2479,7 +2475,7 @@ namespace DbLogin.AdminConsole {
         {
             if (e.KeyCode == Keys.F1)
             {
-                string str = ((Keys)e.KeyCode).ToString();
+                string str = e.KeyCode.ToString();
                 // F1 opens this form's help topic.
                 HelpFile.GetHelp(this, "18", "", str);
                 e.Handled = true;
