@@ -122,8 +122,7 @@ namespace DbLogin.DataAccess
         /// <returns></returns>
         public int InternalLogon(string userName, string password)
         {
-            int errorCode = DbLoginIf.DbCSInternalLogon(userName,password);
-            return errorCode;
+            return DbLoginIf.DbCSInternalLogon(userName,password);
         }
 
         /// <summary>
@@ -330,8 +329,7 @@ namespace DbLogin.DataAccess
 
         public int DbCSDeleteEnvironment(string envName)
         {
-            int ret = DbLoginIf.DbCSDeleteEnvironment(envName);
-            return ret;
+            return DbLoginIf.DbCSDeleteEnvironment(envName);
         }
 
         public string GetEnvironmentDescription(string envName)
