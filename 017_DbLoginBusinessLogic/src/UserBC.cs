@@ -1439,9 +1439,7 @@ namespace DbLogin.BusinessLogic
 
 		public int SetUserAppSettingsXML(string userName, string envName, string appName, string xml)
 		{
-			int serverRes = _dac.SetUserAppSettingsXML(userName, envName, appName, xml);
-
-			return serverRes;
+			return _dac.SetUserAppSettingsXML(userName, envName, appName, xml);
 		}
 
 		public Dictionary<string, string> GetOptions(string userName, string envName, string appName)

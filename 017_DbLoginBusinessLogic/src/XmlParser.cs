@@ -33,9 +33,7 @@ namespace DbLogin.BusinessLogic
 		/// <returns>Empty UserDataInfo object</returns>
 		public static UserDataInfo ParseUserElement(string userName)
 		{
-			UserDataInfo user = new UserDataInfo();
-
-			return user;
+			return new UserDataInfo();
 		}
 
 		/// <summary>
@@ -44,9 +42,7 @@ namespace DbLogin.BusinessLogic
 		/// <returns></returns>
 		public static List<UserDataInfo> ParseAllUsers()
 		{
-			List<UserDataInfo> users = new List<UserDataInfo>();
-
-			return users;
+			return new List<UserDataInfo>();
 		}
 	}
 }
