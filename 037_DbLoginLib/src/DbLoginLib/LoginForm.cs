@@ -161,8 +161,7 @@ namespace DbLoginLib
             Assembly a = Assembly.GetEntryAssembly();
             if (null != a)
             {
-                Icon ia = Icon.ExtractAssociatedIcon(a.Location);
-                this.Icon = ia;
+                this.Icon = Icon.ExtractAssociatedIcon(a.Location);
             }
             // Without a configured registry path, both parts stay empty and Path.Combine yields an
             // empty folder, which skips the logo and icon loads below.
@@ -184,8 +183,7 @@ namespace DbLoginLib
                 {
                     try
                     {
-                        Bitmap bmpLogo = new Bitmap(temppath);
-                        this.pbLogo.Image = bmpLogo;
+                        this.pbLogo.Image = new Bitmap(temppath);
                     }
                     catch { };
                 }
@@ -202,8 +200,7 @@ namespace DbLoginLib
                 {
                     try
                     {
-                        Icon iLogo = new Icon(temppath2);
-                        this.Icon = iLogo;
+                        this.Icon = new Icon(temppath2);
                     }
                     catch { };
                 }

@@ -1074,17 +1074,17 @@ namespace DbLoginLib
 					{
 						if(alEnv.Count==1)
 						{
-							DialogResult dl = MessageBox.Show(String.Format(MessageStrings.GetString("NotAuthoriseToRunApplication1"), (string) alEnv[0]), MessageStrings.GetString("LoginLib_AuthenticateFail_Title","DbLogin Authenticate"),MessageBoxButtons.OKCancel,  MessageBoxIcon.Exclamation);
+							DialogResult dl = MessageBox.Show(String.Format(MessageStrings.GetString("NotAuthoriseToRunApplication1"), alEnv[0]), MessageStrings.GetString("LoginLib_AuthenticateFail_Title","DbLogin Authenticate"),MessageBoxButtons.OKCancel,  MessageBoxIcon.Exclamation);
 							if(dl==DialogResult.OK)
 							{
 								// Switches the server's current environment before recording it
 								// locally.
-								nRetCode = DbLoginIf.DbCSSetCurEnvironment((string) alEnv[0]);
+								nRetCode = DbLoginIf.DbCSSetCurEnvironment(alEnv[0]);
 								if(nRetCode!=0)
 								{//get error:
 									throw(new Exception(DbLoginIf.ConvertErrorToString(nRetCode)));
 								}
-								ChangeEnvironment((string) alEnv[0]);
+								ChangeEnvironment(alEnv[0]);
 								nReturnCode = 1;
 							}
 							else
@@ -1099,7 +1099,7 @@ namespace DbLoginLib
 							Hashtable ht = new Hashtable();
 
 							ht.Add("UserName", userName);
-							ht.Add("CurrEnv",(string) alEnv[0]);
+							ht.Add("CurrEnv",alEnv[0]);
 							ht.Add("DefaultEnv", curEvn);
 							ht.Add("AppName", Application.ProductName);
 							ht.Add("CurrLanguage", m_CurrLanguage);

@@ -44,8 +44,7 @@ namespace DbLoginLib
             System.Reflection.Assembly assembly = System.Reflection.Assembly.GetEntryAssembly();
             if (null != assembly)
             {
-                System.Drawing.Icon icon = System.Drawing.Icon.ExtractAssociatedIcon(assembly.Location);
-                this.Icon = icon;
+                this.Icon = System.Drawing.Icon.ExtractAssociatedIcon(assembly.Location);
             }
 
             m_hasParam = hasParam;
@@ -302,14 +301,14 @@ namespace DbLoginLib
 
             StringBuilder stbUserInfo = new StringBuilder(32000);
             int nBufferlen = stbUserInfo.Capacity;
-            nRet = (int)DbLoginIf.DbCSGetUserXML(userName, stbUserInfo, ref nBufferlen);
+            nRet = DbLoginIf.DbCSGetUserXML(userName, stbUserInfo, ref nBufferlen);
             // Code 13 comes with the needed length in nBufferlen. The call is retried once with a
             // buffer of that size.
             if (nRet == 13)
             {
                 // get correct length and re-allocate buffer
                 stbUserInfo = new StringBuilder(nBufferlen);
-                nRet = (int)DbLoginIf.DbCSGetUserXML(userName, stbUserInfo, ref nBufferlen);
+                nRet = DbLoginIf.DbCSGetUserXML(userName, stbUserInfo, ref nBufferlen);
             }
 
             try

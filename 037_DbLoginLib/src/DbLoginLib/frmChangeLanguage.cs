@@ -52,8 +52,7 @@ namespace DbLoginLib
 			Assembly runningAssembly = System.Reflection.Assembly.GetEntryAssembly();
 			if(runningAssembly!=null)	
 			{
-				System.Drawing.Icon iconForForm = System.Drawing.Icon.ExtractAssociatedIcon(runningAssembly.Location);
-				this.Icon = iconForForm;
+				this.Icon = System.Drawing.Icon.ExtractAssociatedIcon(runningAssembly.Location);
 			}			
 
 			this.m_hasParam = hasParam;	

@@ -41,8 +41,7 @@ namespace DbLoginLib
             UIStrings.Instance.ApplyCulture(new System.Globalization.CultureInfo(hasParam["CurrLanguage"].ToString()));
 
             System.Reflection.Assembly assembly = System.Reflection.Assembly.GetEntryAssembly();
-            System.Drawing.Icon appIcon = System.Drawing.Icon.ExtractAssociatedIcon(assembly.Location);
-            this.Icon = appIcon;
+            this.Icon = System.Drawing.Icon.ExtractAssociatedIcon(assembly.Location);
             this.m_hasParam = hasParam;
         }
 

@@ -23,9 +23,7 @@ namespace SyriRia
             if (ercode != 0)
                 LogError("GetSID failed with error code " + ercode);
 
-            string ssid = sid.ToString();
-
-            return ssid;
+            return sid.ToString();
         }
         
         // Check if current user is a guest user
@@ -102,7 +100,7 @@ namespace SyriRia
             string t = currentdate + " " + currenttime + " " + msg;
 
             // Log to Windows event 
-            WriteWindowsEvent(t, (int)0, (int)EventLogEntryType.Warning);
+            WriteWindowsEvent(t, 0, (int)EventLogEntryType.Warning);
             // Log to Console
             System.Console.WriteLine(t);
         }
