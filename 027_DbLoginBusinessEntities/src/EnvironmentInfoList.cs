@@ -121,8 +121,7 @@ namespace DbLogin.BusinessEntities
                 temp.Description = env.Description;
                 foreach (ApplicationInfo app in env.Applications)
                 {
-                    ApplicationInfo appCopy = app.Copy();
-                    temp.Applications.Add(appCopy);
+                    temp.Applications.Add(app.Copy());
                 }
                 list.Add(temp);
             }
