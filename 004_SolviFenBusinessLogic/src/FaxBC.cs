@@ -447,9 +447,7 @@ namespace SolviFen.BusinessLogic
                 }
             } while (i < len);
 
-            value = rStr;
-
-            return value;
+            return rStr;
         }
 
         /// <summary>

@@ -235,9 +235,7 @@ namespace SolviFen.BusinessLogic
 
             // Directory.GetFiles returns full paths, not bare names, and searches only the top
             // directory.
-            string[] coverFiles = Directory.GetFiles(coverDirPath, "COV*.*");
-
-            return coverFiles;
+            return Directory.GetFiles(coverDirPath, "COV*.*");
         }
 
         /// <summary>
@@ -253,9 +251,7 @@ namespace SolviFen.BusinessLogic
                 return null;
             }
 
-            string[] coverFiles = Directory.GetFiles(coverDirPath, "OBM*.*,OPX*.*");
-
-            return coverFiles;
+            return Directory.GetFiles(coverDirPath, "OBM*.*,OPX*.*");
         }
 
         /// <summary>
