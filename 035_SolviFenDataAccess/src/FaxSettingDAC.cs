@@ -336,13 +336,10 @@ namespace SolviFen.DataAccess
 
         public int DbCSFaxGetIniFile(Int32 connection, Int32 iniType, ref string iniFile)
         {
-            int faxIni = -1;
             string fileName = SystemSettingHelper.GetTemporaryFile(1, "INI");
             iniFile = fileName;
 
-            faxIni = DbCSFaxLib.DbCSFaxGetIniFile(connection, iniType, fileName);
-
-            return faxIni;
+            return DbCSFaxLib.DbCSFaxGetIniFile(connection, iniType, fileName);
         }
 
         public bool DbCSFaxPutIniFile(Int32 connection, Int32 iniType, string iniFile)
