@@ -246,7 +246,7 @@ namespace SolviFen.Presentation
 		private void ProcessAuditMaintenance()
 		{
 			string tempFile;
-			tempFile = _faxSettingBC.GetTemporaryConfigFilePath(1, "AUR");
+			tempFile = _faxSettingBC.GetTemporaryConfigFilePath((int)FileFolderType.MAIN, "AUR");
 
 			ExecuteFaxAuditTrail(tempFile);
 		}
@@ -256,7 +256,7 @@ namespace SolviFen.Presentation
 			string auditStatusFile = string.Empty;
 			int ret = 0;
 
-			auditStatusFile = _faxSettingBC.GetTemporaryConfigFilePath(1, "AUS");
+			auditStatusFile = _faxSettingBC.GetTemporaryConfigFilePath((int)FileFolderType.MAIN, "AUS");
 
 			ret = _faxBC.DbCSFaxRunDbAudit(SolviFenConstants.hServer, auditStatusFile);
 			// A negative result means the server was not detected. Zero means the audit did not

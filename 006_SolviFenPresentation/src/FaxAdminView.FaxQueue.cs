@@ -334,7 +334,7 @@ namespace SolviFen.Presentation
             allFax.Checked = true;
             clientFax.Checked = false;
             myFax.Checked = false;
-            _faxBC.SetDisplayFilter(4);
+            _faxBC.SetDisplayFilter((int)FilterFaxType.AllFaxes);
             RefreshFaxQueue();
             SelectFirstListItem();
             evntMgr.SetEnabled(ToolbarEventIds.StateButtonChecked, true);
@@ -354,7 +354,7 @@ namespace SolviFen.Presentation
             clientFax.Checked = true;
             myFax.Checked = false;
             allFax.Checked = false;
-            _faxBC.SetDisplayFilter(2);
+            _faxBC.SetDisplayFilter((int)FilterFaxType.ClientFaxes);
             RefreshFaxQueue();
             SelectFirstListItem();
             evntMgr.SetEnabled(ToolbarEventIds.StateButtonChecked, true);
@@ -374,7 +374,7 @@ namespace SolviFen.Presentation
             myFax.Checked = true;
             clientFax.Checked = false;
             allFax.Checked = false;
-            _faxBC.SetDisplayFilter(1);
+            _faxBC.SetDisplayFilter((int)FilterFaxType.MyFaxes);
             RefreshFaxQueue();
             SelectFirstListItem();
             evntMgr.SetEnabled(ToolbarEventIds.StateButtonChecked, true);

@@ -189,7 +189,7 @@ namespace SolviFen.Presentation {
                 // The server status is written to a temporary file and then read back as text. The
                 // file is only read when the status call returns a positive value; otherwise Start
                 // and Stop keep whatever enabled state they already had.
-                string path = _faxSettingBC.GetTemporaryConfigFilePath(1, "SS");
+                string path = _faxSettingBC.GetTemporaryConfigFilePath((int)FileFolderType.MAIN, "SS");
                 int ssStatus = _faxBC.DbCSFaxStatus(SolviFenConstants.hServer, path);
                 
                 if(ssStatus > 0) {

@@ -1135,8 +1135,7 @@ namespace SolviFen.Presentation
       Top = SyriRia.RegEdit.GetSetting(KEY, "Top", 150);
       Width = SyriRia.RegEdit.GetSetting(KEY, "Width", 958);
       Height = SyriRia.RegEdit.GetSetting(KEY, "Height", 517);
-      FormWindowState settingWindowState = (FormWindowState)SyriRia.RegEdit.GetSetting(KEY, "State", (int)FormWindowState.Normal);
-      WindowState = settingWindowState;
+      WindowState = (FormWindowState)SyriRia.RegEdit.GetSetting(KEY, "State", (int)FormWindowState.Normal);
     }
     #endregion
     /// <summary>

@@ -461,7 +461,7 @@ namespace SolviFen.Presentation.Helpers
         public static void ConfigureModem(int connection, bool isViewModem)
         {
             string configurationOutputFile = _faxSettingBC.GetTemporaryConfigFilePath(
-                1,
+                (int)FileFolderType.MAIN,
                 "MOL");
 
             if (!string.IsNullOrEmpty(configurationOutputFile))
@@ -496,7 +496,7 @@ namespace SolviFen.Presentation.Helpers
         private static void RetrieveAndViewModemStatus(int hServer)
         {
             string statusOutputFile = _faxSettingBC.GetTemporaryConfigFilePath(
-                1,
+                (int)FileFolderType.MAIN,
                 "MOC");
 
             if (!string.IsNullOrEmpty(statusOutputFile))
