@@ -31,8 +31,7 @@ namespace DbMailAdmin.Forms
         /// </summary>
         private MailInfo GetMailInfo()
         {
-            MailInfo mailInfo = new MailInfo();
-            return mailInfo;
+            return new MailInfo();
         } 
 
         /// <summary>

@@ -94,8 +94,7 @@ namespace DbMailAdmin.Forms
             // The stored state is cast back from an int. The last argument of each call is the
             // value used when nothing is stored yet. The saved values are written back in
             // MainFrom_FormClosing.
-            FormWindowState state = (FormWindowState)SyriRia.RegEdit.GetSetting(m_mainFormSettings, "State", (int)FormWindowState.Normal);
-            this.WindowState = state;
+            this.WindowState = (FormWindowState)SyriRia.RegEdit.GetSetting(m_mainFormSettings, "State", (int)FormWindowState.Normal);
             this.Left = SyriRia.RegEdit.GetSetting(m_mainFormSettings, "Left", 239);
             this.Top = SyriRia.RegEdit.GetSetting(m_mainFormSettings, "Top", 121);
             this.Width = SyriRia.RegEdit.GetSetting(m_mainFormSettings, "Width", 962);
