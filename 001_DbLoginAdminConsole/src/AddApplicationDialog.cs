@@ -386,10 +386,10 @@ namespace DbLogin.AdminConsole
                     // the UID bound as the value.
                     existingUserName = uceExistingUser.SelectedItem.DisplayText;
                     existingEnv = uceExistingEnv.SelectedItem.DisplayText;
-                    // Copied options are read by the application's own Name, while the new entry
-                    // is named from the schema lookup.
+                    // Copied options are read by the schema application name, the same name the
+                    // new entry is given.
                     Dictionary<string, string> options
-                        = new UserBC().GetOptions(existingUserName, existingEnv, _appToAdd.Name);
+                        = new UserBC().GetOptions(existingUserName, existingEnv, newAppName);
 
                     NewApplication = new ApplicationInfo();
                     NewApplication.Name = newAppName;
@@ -407,13 +407,14 @@ namespace DbLogin.AdminConsole
                     {
                         // this is odd case, since IsNew should ideally be true, but since this is 
                         // updation scenario it doesnt make sense. if Save/Transact consider this as create scenario
-                        // it is going to fail. Hence setting it false
-                        NewApplication.IsNew = false;
-                        NewApplication.IsDirty = true;
+                        // it is going to fail. Hence setting it false on a copy for this user
+                        ApplicationInfo updatedApp = NewApplication.Copy();
+                        updatedApp.IsNew = false;
+                        updatedApp.IsDirty = true;
                         // When the box is checked, users who already have the application keep
                         // their entry and only users without it receive the new one.
                         if (!chkLeaveExisting.Checked)
-                            user.Environments[TargetEnvironment].Applications[NewApplication.Name] = NewApplication;
+                            user.Environments[TargetEnvironment].Applications[NewApplication.Name] = updatedApp;
                     }
                 }
                 // The user the dialog was opened for is handled separately from SelectedUsers,
@@ -423,10 +424,11 @@ namespace DbLogin.AdminConsole
                 else
                 {
                     // similar for a comment above
-                    NewApplication.IsNew = false;
-                    NewApplication.IsDirty = true;
+                    ApplicationInfo updatedApp = NewApplication.Copy();
+                    updatedApp.IsNew = false;
+                    updatedApp.IsDirty = true;
                     if (!chkLeaveExisting.Checked)
-                        _selectedUser.Environments[TargetEnvironment].Applications[NewApplication.Name] = NewApplication;
+                        _selectedUser.Environments[TargetEnvironment].Applications[NewApplication.Name] = updatedApp;
                 }
                 // Set only when every user was processed without an exception. On failure the
                 // dialog still closes with OK, so callers should test IsDirty rather than
