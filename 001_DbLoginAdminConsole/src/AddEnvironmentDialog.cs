@@ -302,6 +302,7 @@ namespace DbLogin.AdminConsole
 
         private void btnAdd_Click(object sender, EventArgs e)
         {
+            if (uceEnvironmentToAdd.SelectedItem == null) return;
             string environmentToAdd = uceEnvironmentToAdd.SelectedItem.DisplayText;
             DbLogin.BusinessEntities.ApplicationInfoList applicationsToAdd = new DbLogin.BusinessEntities.ApplicationInfoList();
             string selectedUser = string.Empty;
@@ -338,6 +339,11 @@ namespace DbLogin.AdminConsole
                     {
                         foreach (DbLogin.BusinessEntities.UserDataInfo user in this.SelectedUsers)
                         {
+                            if (user.Environments[environmentToAdd] != null)
+                            {
+                                user.Environments[environmentToAdd].IsDeleted = false;
+                                continue;
+                            }
                             DbLogin.BusinessEntities.EnvironmentInfo environmentInfo = new DbLogin.BusinessEntities.EnvironmentInfo();
                             environmentInfo.Name = environmentToAdd;
                             environmentInfo.IsNew = true;
@@ -349,7 +355,7 @@ namespace DbLogin.AdminConsole
                         environmentInfoUser.IsNew = true;
                         environmentInfoUser.IsDeleted = false;
                         environmentInfoUser.Name = environmentToAdd;
-                        this.SelectedUserInfo.Environments.Add(environmentInfoUser);
+                        this.SelectedUserInfo.Environments[environmentToAdd] = environmentInfoUser;
                     }
                 }
                 else if ("CopyFromUser".Equals(this._selectedType)) //copy from another user in selected Environment
