@@ -347,6 +347,8 @@ namespace DbLogin.AdminConsole
         {
             if (_isDirty)
             {
+                // The button's Cancel result would close the dialog whatever the answer.
+                this.DialogResult = DialogResult.None;
                 DialogResult dialogResult =
                     MessageBox.Show(Constants.SAVE_CHANGE_CONFIRM, Constants.DBLOGIN_TITLE, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
 
@@ -723,9 +725,9 @@ namespace DbLogin.AdminConsole
                     break;
                 case UltraGridAction.PrevRow:
                     e.Cancel = true;
-                    if (grid.ActiveRow.HasNextSibling())
+                    if (grid.ActiveRow.HasPrevSibling())
                     {
-                        UltraGridRow nextSibling = grid.ActiveRow.GetSibling(SiblingRow.Next);
+                        UltraGridRow nextSibling = grid.ActiveRow.GetSibling(SiblingRow.Previous);
                         grid.ActiveCell = nextSibling.Cells[1];
                         grid.PerformAction(UltraGridAction.EnterEditMode, false, false);
                     }

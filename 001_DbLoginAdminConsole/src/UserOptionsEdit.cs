@@ -1737,6 +1737,8 @@ namespace DbLogin.AdminConsole {
         {
             if (_isDirty)
             {
+                // The button's Cancel result would close the form whatever the answer.
+                this.DialogResult = DialogResult.None;
                 DialogResult result = System.Windows.Forms.MessageBox.Show(Constants.SAVE_CHANGE_CONFIRM,
                                                            Constants.DBLOGIN_TITLE,
                                                            MessageBoxButtons.YesNoCancel,

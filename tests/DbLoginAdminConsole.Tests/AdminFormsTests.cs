@@ -75,7 +75,7 @@ namespace DbLoginAdminConsole.Tests
         public void Tokens_LicensedNamedLimit_TwoAllocated_OneMoreRefused()
         {
             Assert.Equal(new[] { "allocate=OK", "box=No more than 2 tokens can be allocated.", "box=Do you want to save your changes?",
-                "one more=Cancel", "stored=admin 1024 1", "stored=jdoe 1024 1" }, Run("AdminJobs.NamedTokens").ToArray());
+                "kept=None", "box=Do you want to save your changes?", "one more=Cancel", "stored=admin 1024 1", "stored=jdoe 1024 1" }, Run("AdminJobs.NamedTokens").ToArray());
         }
 
         [Fact]

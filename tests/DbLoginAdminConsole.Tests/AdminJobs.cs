@@ -295,6 +295,9 @@ namespace DbLoginAdminConsole.Tests
                 users.SelectedItems.Add(users.Items["clerk"]);
                 Click(f, "btnCopyLeft");
                 Click(f, "btnSave");
+                BoxAnswer = "Cancel";
+                Click(f, "btnCancel");
+                Print("kept", f.DialogResult);
                 BoxAnswer = "No";
                 Click(f, "btnCancel");
             });
