@@ -506,7 +506,7 @@ namespace DbLogin.AdminConsole
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-            this.CancelButton = this.btnUpdate;
+            this.CancelButton = this.btnCancel;
             this.ClientSize = new System.Drawing.Size(751, 391);
             this.Controls.Add(this.ApplicationManagement_Fill_Panel);
             this.Controls.Add(this._ApplicationManagement_Toolbars_Dock_Area_Left);
