@@ -347,7 +347,10 @@ namespace DbLogin.AdminConsole
                     // handed to the dialog.
                     foreach (UltraTreeNode child in currentNode.Nodes)
                     {
-                        selectedEnv.Applications.Add(child.Tag as ApplicationInfo);
+                        if (!selectedEnv.Applications.Contains(child.Tag as ApplicationInfo))
+                        {
+                            selectedEnv.Applications.Add(child.Tag as ApplicationInfo);
+                        }
                     }
                 }
 
@@ -500,11 +503,15 @@ namespace DbLogin.AdminConsole
 
             _selectedNode = utApplications.SelectedNodes[0];
 
-            // _selectedApp keeps its last value when an environment node is selected.
+            // _selectedApp is cleared when an environment node is selected.
             if (_selectedNode.Level == 1)
             {
                 _selectedApp = _selectedNode.Tag as ApplicationInfo;
 
+            }
+            else
+            {
+                _selectedApp = null;
             }
             UpdateCommandStatus();
             UpdateAppliationDetailsText();
@@ -603,7 +610,7 @@ namespace DbLogin.AdminConsole
 
         private void UpdateApplicationSchema()
         {
-            // An application node must have been selected in the tree at some point.
+            // An application node must be selected in the tree.
             if (_selectedApp == null)
             {
                 MessageBoxEx.ShowErrorMessage(Constants.NO_ITEM_SELECTED);
