@@ -370,8 +370,8 @@ namespace DbLogin.AdminConsole
                         k = i / bytesPerLine;
                         // Before a new line starts, the previous line's bytes are written as text.
                         // Bytes above 0x7F appear as '?'.
-                        sb.AppendFormat("   {0}", Encoding.ASCII.GetString(ba, ((k - 1) * 16), 16));
-                        sb.AppendFormat("{0}{1:d6}: ", Environment.NewLine, (k * 16));
+                        sb.AppendFormat("   {0}", Encoding.ASCII.GetString(ba, ((k - 1) * bytesPerLine), bytesPerLine));
+                        sb.AppendFormat("{0}{1:d6}: ", Environment.NewLine, (k * bytesPerLine));
                     }
                 }
                 // Append the current Hex byte.
@@ -390,12 +390,12 @@ namespace DbLogin.AdminConsole
                 int n = 0;
                 // m counts the byte slots left unused on the last line. For example, m is 12 when
                 // 4 of 16 slots are used, giving m*4+6 spaces.
-                m = (16 - (ba.Length - (k * 16)));
+                m = (bytesPerLine - (ba.Length - (k * bytesPerLine)));
                 for (n = 0; n <= ((m * 4) + 5); n++)
                 {
                     sb.AppendFormat("{0}", " ");
                 }
-                sb.AppendFormat("   {0}", Encoding.ASCII.GetString(ba, (k * 16), (ba.Length - (k * 16))));
+                sb.AppendFormat("   {0}", Encoding.ASCII.GetString(ba, (k * bytesPerLine), (ba.Length - (k * bytesPerLine))));
             }
 
             // Displays the final output string.
