@@ -122,14 +122,14 @@ namespace DbLogin.AdminConsole
         {
             if (dirty)
             {
+                // The button's Cancel result would close the form whatever the answer.
+                DialogResult = DialogResult.None;
                 DialogResult r = MessageBox.Show(Constants.SAVE_CHANGE_CONFIRM, Constants.DBLOGIN_TITLE,
                                                 MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
                 if (DialogResult.Yes == r)
                 {
-                    // Yes saves through the update handler before the form is closed with OK.
+                    // Yes saves through the update handler, which closes the form with OK only if it succeeded.
                     btnUpdate_Click(sender, e);
-                    this.DialogResult = DialogResult.OK;
-                    this.Close();
                 }
                 else
                     if (DialogResult.No == r)
@@ -184,6 +184,7 @@ namespace DbLogin.AdminConsole
                 ExceptionHelper.ProcessException(ex, "Presentation");
 
                 MessageBoxEx.ShowErrorMessage(Constants.DATA_UPDATE_ERROR);
+                return;
             }
 
             DialogResult = DialogResult.OK;
@@ -353,8 +354,8 @@ namespace DbLogin.AdminConsole
         #region Method: UserInformation_FormClosed
         private void UserInformation_FormClosed(object sender, FormClosedEventArgs e)
         {
-            // While dirty, any close reports OK to the caller, overriding a Cancel set earlier.
-            if (dirty)
+            // While dirty, a close that was not cancelled reports OK to the caller.
+            if (dirty && DialogResult != DialogResult.Cancel)
             {
                 DialogResult = DialogResult.OK;
             }
