@@ -715,7 +715,19 @@ namespace DbLogin.AdminConsole {
         private ApplicationInfoList GetApplicationWithinUserByEnvironment(string userName, string sourceEnvName, string targetEnvName)
         {
             
-            ApplicationInfoList allocatedAppInTarget = new ServerBC().GetApplicationsByUserAndEnvName(userName, sourceEnvName);
+            // The user's applications as edited here; GetApplicationsWithMasterContraints copies them.
+            ApplicationInfoList allocatedAppInTarget = null;
+            foreach (UserDataInfo user in _selectedUsers)
+            {
+                if (user.UserName == userName && user.Environments[sourceEnvName] != null)
+                {
+                    allocatedAppInTarget = user.Environments[sourceEnvName].Applications;
+                }
+            }
+            if (allocatedAppInTarget == null)
+            {
+                allocatedAppInTarget = new ServerBC().GetApplicationsByUserAndEnvName(userName, sourceEnvName);
+            }
             return new ServerBC().GetApplicationsWithMasterContraints(targetEnvName, allocatedAppInTarget);
         }
 
@@ -923,6 +935,7 @@ namespace DbLogin.AdminConsole {
             {
                 ExceptionHelper.ProcessException(exception, "Presentation");
                 MessageBoxEx.ShowErrorMessage(Constants.SAVEDATA_ERROR);
+                return false;
             }
 
            
@@ -2325,10 +2338,10 @@ namespace DbLogin.AdminConsole {
                     if (optionName == "DefaultLanguage")
                     {
                         // For DefaultLanguage the cell value is the LanguageDict key, such as
-                        // "fr-FR", not the shown text. An empty key means "UseWindowsDefault", and
-                        // a key missing from LanguageDict throws KeyNotFoundException.
+                        // "fr-FR", not the shown text. The "UseWindowsDefault" key is stored as an
+                        // empty value.
                         value = (e.Cell.Value + string.Empty).Replace("\n", "");
-                        _commonUser.Environments[envName].Applications[appName].Options[optionName] = this.LanguageDict[(value == "") ? "UseWindowsDefault" : value];
+                        _commonUser.Environments[envName].Applications[appName].Options[optionName] = (value == "UseWindowsDefault") ? "" : value;
                     }
                     else
                     {
@@ -2349,7 +2362,7 @@ namespace DbLogin.AdminConsole {
                     if (optionName == "DefaultLanguage")
                     {
                         value = (e.Cell.Value + string.Empty).Replace("\n", "");
-                        user.Environments[envName].Applications[appName].Options[optionName] = this.LanguageDict[(value == "") ? "UseWindowsDefault" : value];
+                        user.Environments[envName].Applications[appName].Options[optionName] = (value == "UseWindowsDefault") ? "" : value;
                     }
                     else
                     {

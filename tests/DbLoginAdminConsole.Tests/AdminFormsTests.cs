@@ -63,6 +63,12 @@ namespace DbLoginAdminConsole.Tests
         }
 
         [Fact]
+        public void UserSettings_DefaultLanguagePicked_TreeShowsItAndItIsStored()
+        {
+            Assert.Equal(new[] { "node=DefaultLanguage - French", "stored=fr-FR" }, Run("AdminJobs.Language").ToArray());
+        }
+
+        [Fact]
         public void Tokens_NoLicensedNamedTokens_AllocationRefused_LoggedOnUsersListed()
         {
             List<string> lines = Run("AdminJobs.Tokens");

@@ -237,6 +237,33 @@ namespace DbLoginAdminConsole.Tests
             Directory.Delete(folder, true);
         }
 
+        /// <summary>The settings editor: French is picked for admin's DefaultLanguage, then the tree is rebuilt.</summary>
+        public static void Language(string[] args)
+        {
+            SignIn();
+            DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Live", "DbLogin", "<DbLogin><DefaultLanguage>en-GB</DefaultLanguage></DbLogin>");
+            On("UserOptionsEdit", f =>
+            {
+                UltraGrid grid = Get<UltraGrid>(f, "gvOptions");
+                foreach (UltraGridRow row in grid.Rows)
+                    if (row.Cells["Name"].Value + "" == "DefaultLanguage")
+                    {
+                        grid.ActiveCell = row.Cells["Value"];
+                        row.Cells["Value"].Value = "fr-FR";
+                    }
+                Call(f, "BuildTree");
+                Print("node", Get<UltraTree>(f, "tvSettings").GetNodeByKey("tRoot_Live_DbLogin_DefaultLanguage").Text);
+                Click(f, "btnSave");
+            });
+            using (UserOptionsEdit edit = new UserOptionsEdit())
+            {
+                edit.UserNames = new List<string> { "admin" };
+                edit.SelectedUsers = new UserBC().GetFullUserDataFromUserList(edit.UserNames);
+                edit.ShowDialog();
+            }
+            Print("stored", new UserBC().GetOptions("admin", "Live", "DbLogin")["DefaultLanguage"]);
+        }
+
         public static void Tokens(string[] args)
         {
             SignIn();
