@@ -32,14 +32,14 @@ namespace DbLogin.AdminConsole.ViewUtils
             RegistryKey registryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(regPath,
                 RegistryKeyPermissionCheck.ReadWriteSubTree);
 
-            // CreateSubKey creates an empty key when it is absent, so both values can come back
-            // null.
-            _stylePath = (string)registryKey.GetValue("StylePath");
-            _styleName = (string)registryKey.GetValue("Style");
+            // CreateSubKey creates an empty key when it is absent, so both values can be missing
+            // and then read as empty.
+            _stylePath = (string)registryKey.GetValue("StylePath", string.Empty);
+            _styleName = (string)registryKey.GetValue("Style", string.Empty);
 
             // The theme folder becomes the base folder joined with the theme name. For example,
-            // "C:\Themes" and "Blue" give "C:\Themes\Blue". Path.Combine throws if either registry
-            // value is missing.
+            // "C:\Themes" and "Blue" give "C:\Themes\Blue". When both registry values are missing,
+            // the path stays empty.
             _stylePath=Path.Combine(_stylePath,_styleName);
         }
 
