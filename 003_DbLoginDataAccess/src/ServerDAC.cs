@@ -249,8 +249,16 @@ namespace DbLogin.DataAccess
             try
 			{
 				// The environment is added first and its description set second, both by name.
-				DbLoginIf.DbCSAddEnvironment(envName);
-				DbLoginIf.DbCSSetEnvDescription(envName, description);
+				int ret = DbLoginIf.DbCSAddEnvironment(envName);
+				if (ret != Errors.DBLOGIN_S_OK)
+				{
+					return ret;
+				}
+				ret = DbLoginIf.DbCSSetEnvDescription(envName, description);
+				if (ret != Errors.DBLOGIN_S_OK)
+				{
+					return ret;
+				}
 			}
 			catch(Exception serviceException)
 			{
@@ -260,8 +268,8 @@ namespace DbLogin.DataAccess
 					throw serviceException;
 				}
 			}
-			// Returns DBLOGIN_S_OK whenever no exception propagates; the return codes of the two
-			// native calls are not inspected.
+			// Returns DBLOGIN_S_OK when both native calls succeed or an exception is not
+			// propagated; a non-OK code from either call is returned above.
 			return Errors.DBLOGIN_S_OK;
 
 		}
@@ -301,9 +309,13 @@ namespace DbLogin.DataAccess
             int length = MasterEnvXML.Capacity;
             try
             {
-                // The native return code is not kept, so the buffer's contents are returned
-                // whatever the result.
-                DbLoginIf.DbCSGetMasterEnvXML(MasterEnvXML, ref length);
+                // A non-OK code is turned into an exception carrying the error text, so it goes
+                // through the same ProcessException handling as a thrown call.
+                int ret = DbLoginIf.DbCSGetMasterEnvXML(MasterEnvXML, ref length);
+                if (ret != Errors.DBLOGIN_S_OK)
+                {
+                    throw new Exception(DbLoginIf.ConvertErrorToString(ret));
+                }
             }
             catch (Exception remoting)
             {
