@@ -116,6 +116,10 @@ namespace DbAcqCommon
             element.InnerText = m_fileimport.ToString();
             root.AppendChild(element);
 
+            element = doc.CreateElement("BarcodeDefer");
+            element.InnerText = m_barcodedefer.ToString();
+            root.AppendChild(element);
+
             element = doc.CreateElement("KofaxChannelName");
             if (!string.IsNullOrEmpty(m_kofaxchannelname))
                 element.InnerText = m_kofaxchannelname;
