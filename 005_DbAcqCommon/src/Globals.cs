@@ -71,6 +71,7 @@ namespace DbAcqCommon
             
             // File names are appended straight to dirto below, so it needs the trailing backslash.
             Globals.AppendTrailingDirSeparators(ref dirto);
+            bool existed = System.IO.Directory.Exists(dirto);
 
             try
             {
@@ -101,6 +102,7 @@ namespace DbAcqCommon
 
             int itemp;
             string strtemp;
+            System.Collections.Generic.List<string> copied = new System.Collections.Generic.List<string>();
 
             foreach (string filename in filenames)
             {
@@ -118,12 +120,17 @@ namespace DbAcqCommon
                     // File.Copy does not overwrite here, so a name already in dirto fails the
                     // whole copy and triggers the rollback.
                     System.IO.File.Copy(filename, strtemp);
+                    copied.Add(strtemp);
                 }
                 catch (System.Exception exs)
                 {
                     exc = exs;
                     Globals.LogErrorMessage(exc.ToString());
-                    PurgeFolder(dirto);
+                    if (!existed)
+                        PurgeFolder(dirto);
+                    else
+                        foreach (string copiedfile in copied)
+                            DeleteFile(copiedfile);
                     return false;
                 }
             }
@@ -191,6 +198,9 @@ namespace DbAcqCommon
             return digit;
         }
 
+        [ThreadStatic]
+        private static bool inTempFileLog;
+
         /**********************************/
         public static string GetTempFileName(string strprefix, string extn, string strtitle)
         {
@@ -209,7 +219,18 @@ namespace DbAcqCommon
             }
             catch(System.Exception exc)
             {
-                Globals.LogErrorMessage(exc.ToString());
+                if (!inTempFileLog)
+                {
+                    inTempFileLog = true;
+                    try
+                    {
+                        Globals.LogErrorMessage(exc.ToString());
+                    }
+                    finally
+                    {
+                        inTempFileLog = false;
+                    }
+                }
                 return null;
             }
         }

@@ -82,6 +82,16 @@ namespace DbAcquire.Tests
         private static string Name(string path) { return path.Substring(path.LastIndexOfAny(new[] { '\\', '/' }) + 1); }
 
         [Fact]
+        public void ErrorLogFolderThatCannotBeMadeGivesNoLogFile()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "DbAcquire"), aside = folder + Guid.NewGuid().ToString("N");
+            if (Directory.Exists(folder)) Directory.Move(folder, aside);
+            File.WriteAllText(folder, "");
+            try { Assert.Null(Globals.GetTempFileName("Error", ".log", "DbAcquire")); }
+            finally { File.Delete(folder); if (Directory.Exists(aside)) Directory.Move(aside, folder); }
+        }
+
+        [Fact]
         public void FileImportSplitsMultiPageTiffsIntoNumberedPagesAndDropsBlankOnes()
         {
             string inbox = Path.Combine(m_dir, "inbox"), done = Path.Combine(m_dir, "done");
