@@ -335,6 +335,9 @@ namespace SolviFen.Presentation
             {
                 FaxMessageView faxMessage = new FaxMessageView(WindowFaxMessageType.EDITCONFIGURATIONFILE, DisplayMode.DisplayConfirm, file, file);
                 faxMessage.ShowDialog();
+
+                if (faxMessage.IsOKProcess)
+                    _faxSettingBC.DbCSFaxPutIniFile(server.Handle, FaxSetting.FaxIniType, faxMessage.ConfigFileSave);
             }
             else
             {

@@ -177,6 +177,30 @@ namespace SolviFen.Tests
         }
     
 
+        /// <summary>The server's fax ini edited from the comms list's context menu and confirmed.</summary>
+        public static void CommsJob(string[] args)
+        {
+            Host.Connect();
+            new ServerBC().UpdateServerList(new List<Server> { new Server("localhost", SolviFenConstants.DEFAULT_PORT) });
+            On<FaxMessageView>(f => { Field<RichTextBox>(f, "rtxtTextDisplay").Text = "[general]\nretries=3\n"; Press(f, "btnOK_Click"); });
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                CommsConfigView view = new CommsConfigView();
+                view.Shown += delegate { Call(view, "EditFaxIni"); view.Close(); };
+                view.ShowDialog();
+                Boxes(boxes);
+            }
+            string file = "";
+            new FaxSettingBC().DbCSFaxGetIniFile(SolviFenConstants.hServer, FaxSetting.FaxIniType, ref file);
+            Host.Print("fax ini", File.ReadAllText(file).Trim().Replace("\n", "|"));
+        }
+
+        [Fact]
+        public void CommsView_SavesTheEditedFaxIni()
+        {
+            Assert.Equal(new[] { "fax ini=[general]|retries=3" }, Host.Run("ViewTests.CommsJob"));
+        }
+
         /// <summary>
         /// The command line as Main reads it: RQ:, FE: and TI: send the request file as the print
         /// driver's job (service mode); RQ: alone with a missing file reports it and opens the console.
