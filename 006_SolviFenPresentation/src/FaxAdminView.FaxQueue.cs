@@ -82,7 +82,10 @@ namespace SolviFen.Presentation
             {
                 printPreview = false;
                 faxFile = _faxBC.DbCSFaxGetImageFile(SolviFenConstants.hServer, faxId, i, ref printPreview);
-                printFaxes.Add(faxFile);
+                if (printPreview && !string.IsNullOrEmpty(faxFile))
+                {
+                    printFaxes.Add(faxFile);
+                }
             }
 
         }
@@ -386,9 +389,10 @@ namespace SolviFen.Presentation
         private void ViewFaxDetails()
         {
             // The active row is used only when no fax is currently selected.
-            if ((_selectedFax == null) && (gv_FaxQueue.ActiveRow.ListObject as Fax != null))
+            if ((_selectedFax == null) && (gv_FaxQueue.ActiveRow != null) && (gv_FaxQueue.ActiveRow.ListObject as Fax != null))
                 _selectedFax = gv_FaxQueue.ActiveRow.ListObject as Fax;
-            // _selectedFax can still be null here if the active row holds no Fax.
+            // _selectedFax can still be null here if there is no active row or it holds no Fax.
+            if (_selectedFax == null) { return; }
             FaxPropertiesView faxPropertiesForm = new FaxPropertiesView(_selectedFax);
             faxPropertiesForm.ShowDialog();
         }
@@ -405,7 +409,14 @@ namespace SolviFen.Presentation
 
             List<Fax> selectedFaxes = GetSelectedFaxes();
             // An empty selection returns before any dialog opens.
-            if (selectedFaxes.Count == 0) { return; }  
+            if (selectedFaxes.Count == 0)
+            {
+                if (enableRefreshUpdate)
+                {
+                    SetRefreshRate();
+                }
+                return;
+            }
 
             FaxSendView faxSendForm = new FaxSendView(selectedFaxes);
             faxSendForm.FaxSendMode = FaxSendMode.REQUEUE;
@@ -742,9 +753,8 @@ namespace SolviFen.Presentation
                 onlyDisplay = false;
             }
 
-            // The search filter is applied to _faxQueue, but DisplayFaxQueue binds
-            // _filterFaxQueue.
-            _faxBC.FilterQueue(_searchParameter, _columnCompare, ref _faxQueue);
+            // The search filter is applied to _filterFaxQueue, which DisplayFaxQueue binds.
+            _faxBC.FilterQueue(_searchParameter, _columnCompare, ref _filterFaxQueue);
 
             DisplayFaxQueue();
         }
