@@ -332,7 +332,7 @@ namespace SolviFen.Presentation
             {
                 // A failed disconnect switches the window to the disconnected state, but the
                 // connection attempt below still goes ahead.
-                if (!SolviFenViewHelper.ServerDisconnect(server))
+                if (!SolviFenViewHelper.ServerDisconnect(SolviFenConstants.DefaultServer))
                 {
                     SetServerDisconnectedEnvironment();
                     SetEnableControls(false);
