@@ -314,7 +314,7 @@ namespace SolviFen.Presentation {
         /// <summary>
         /// With no selected fax, all three commands are disabled. Incomplete allows Cancel and
         /// Requeue. Queued, Retrying and Processing allow only Cancel. OK and Cancelled allow Retry
-        /// and Requeue. Any other status disables all three.
+        /// and Requeue. Failed allows all three. Any other status disables all three.
         /// </summary>
         private void SetVisibilityForToolMenuItems() {
             Boolean isCancelEnable = false;
@@ -325,7 +325,10 @@ namespace SolviFen.Presentation {
                 isRetryEnable = true;
                 isRequeueEnable = true;
 
-                if(_selectedFax.FaxStatus == MessageFactory.GetString("Faxed_Incomplete")) {
+                if(_selectedFax.FaxStatus == MessageFactory.GetString("Faxed_Failed")) {
+                    //Leave the default values so all options are available
+                }
+                else if(_selectedFax.FaxStatus == MessageFactory.GetString("Faxed_Incomplete")) {
                     isRetryEnable = false;
                 }
                 else if(_selectedFax.FaxStatus == MessageFactory.GetString("Faxed_Queued") ||
