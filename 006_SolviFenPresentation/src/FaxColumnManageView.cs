@@ -218,7 +218,7 @@ namespace SolviFen.Presentation
             {
                 // Required columns cannot be removed; the break stops the whole loop, so selected
                 // items before the required one have already moved and stay moved.
-                if (IsFixedColumns((itemToRemove.Tag as UltraGridColumn).Key))
+                if ((itemToRemove.Tag is ColumnProperty) ? IsFixedColumns((ColumnProperty)itemToRemove.Tag) : IsFixedColumns((itemToRemove.Tag as UltraGridColumn).Key))
                 {
                     MessageBoxEx.ShowInformationMessage(string.Format(MessageFactory.GetString("Unable_Remove_Column"), itemToRemove.Value.ToString()));
                     break;
