@@ -622,7 +622,7 @@ namespace SolviFen.Presentation
         
         private void Cut()
         {
-            if (Clipboard.GetDataObject().GetDataPresent(DataFormats.Text))
+            if (CanCut())
             {
                 rtxtTextDisplay.Cut();
             }
