@@ -55,7 +55,7 @@ namespace SolviFen.Presentation.Helpers
                     // false return and no entry is written.
                     if (!EventLog.SourceExists(strEventSource))
                     {
-                        EventLog.CreateEventSource(objException.Message, strEventSource);
+                        EventLog.CreateEventSource(strEventSource, "Application");
                     }
 
                     EventLog logError = new EventLog();
@@ -157,6 +157,7 @@ namespace SolviFen.Presentation.Helpers
             }
             catch (Exception)
             {
+                if (sw != null) sw.Close();
                 bRet = false;
             }
 
