@@ -201,6 +201,20 @@ namespace SolviFen.Tests
             Assert.Equal(new[] { "fax ini=[general]|retries=3" }, Host.Run("ViewTests.CommsJob"));
         }
 
+        /// <summary>A letter above U+7FFF, as Hangul, typed into a name field.</summary>
+        public static void KeyJob(string[] args)
+        {
+            KeyPressEventArgs e = new KeyPressEventArgs('\uAC00');
+            ValidationHelper.Name_KeyPress(null, e);
+            Host.Print("taken", !e.Handled);
+        }
+
+        [Fact]
+        public void NameField_TakesAHangulLetter()
+        {
+            Assert.Equal(new[] { "taken=True" }, Host.Run("ViewTests.KeyJob"));
+        }
+
         /// <summary>
         /// The command line as Main reads it: RQ:, FE: and TI: send the request file as the print
         /// driver's job (service mode); RQ: alone with a missing file reports it and opens the console.

@@ -46,9 +46,9 @@ namespace SolviFen.Presentation.Helpers
         /// <param name="e">The <see cref="System.Windows.Forms.KeyPressEventArgs"/> instance containing the event data.</param>
         public static void Number_KeyPress(Object sender, KeyPressEventArgs e)
         {
-            // Convert.ToInt16 gives the character code, e.g. '7' is 55. Setting Handled to true
+            // Convert.ToInt32 gives the character code, e.g. '7' is 55. Setting Handled to true
             // discards the key.
-            int keyValue = Convert.ToInt16(e.KeyChar);
+            int keyValue = Convert.ToInt32(e.KeyChar);
 
             // Lets through 48–57 ('0'–'9'), 8 (backspace) and 127. Ctrl+V arrives as 22 and is
             // discarded here.
@@ -65,7 +65,7 @@ namespace SolviFen.Presentation.Helpers
         /// <param name="e">The <see cref="System.Windows.Forms.KeyPressEventArgs"/> instance containing the event data.</param>
         public static void Nickname_KeyPress(Object sender, KeyPressEventArgs e)
         {
-            int keyValue = Convert.ToInt16(e.KeyChar);
+            int keyValue = Convert.ToInt32(e.KeyChar);
 
             // Lets through codes 8–13, digits, A–Z and a–z. Space, punctuation and Ctrl+V (22) are
             // discarded.
@@ -83,7 +83,7 @@ namespace SolviFen.Presentation.Helpers
         /// <param name="e">The <see cref="System.Windows.Forms.KeyPressEventArgs"/> instance containing the event data.</param>
         public static void Name_KeyPress(Object sender, KeyPressEventArgs e)
         {
-            int keyValue = Convert.ToInt16(e.KeyChar);
+            int keyValue = Convert.ToInt32(e.KeyChar);
             // 44 is a comma and 45 a hyphen. Every other character, including control keys,
             // passes.
             if (keyValue == 44 || keyValue == 45)
@@ -101,7 +101,7 @@ namespace SolviFen.Presentation.Helpers
         public static void Company_KeyPress(Object sender, KeyPressEventArgs e)
         {
             // Same rule as Name_KeyPress.
-            int keyValue = Convert.ToInt16(e.KeyChar);
+            int keyValue = Convert.ToInt32(e.KeyChar);
             if (keyValue == 44 || keyValue == 45)
                 e.Handled = true;
             else
@@ -116,7 +116,7 @@ namespace SolviFen.Presentation.Helpers
         /// <param name="e">The <see cref="System.Windows.Forms.KeyPressEventArgs"/> instance containing the event data.</param>
         public static void FaxNumber_KeyPress(Object sender, KeyPressEventArgs e)
         {
-            int keyValue = Convert.ToInt16(e.KeyChar);
+            int keyValue = Convert.ToInt32(e.KeyChar);
 
             // Lets through 8–13, space (32), Ctrl+V (22), '(' and ')' (40, 41), '+' (43), '-'
             // (45), digits, 'X' (88) and 'x' (120). Pasted text is not filtered here, so
@@ -136,7 +136,7 @@ namespace SolviFen.Presentation.Helpers
         /// <param name="e">The <see cref="System.Windows.Forms.KeyPressEventArgs"/> instance containing the event data.</param>
         public static void PhoneNumber_KeyPress(Object sender, KeyPressEventArgs e)
         {
-            int keyValue = Convert.ToInt16(e.KeyChar);
+            int keyValue = Convert.ToInt32(e.KeyChar);
 
             // Same character set as FaxNumber_KeyPress.
             if ((keyValue >= 8 && keyValue <= 13) || keyValue == 32 || keyValue == 22 || keyValue == 40 || keyValue == 41 ||
