@@ -820,6 +820,7 @@ namespace SolviFen.Presentation
 
         private void GotoFirstPage()
         {
+            if (_pageList.Count == 0) return;
             _pageIndex = 0; 
                         
             //Update the image file reference        
@@ -933,7 +934,7 @@ namespace SolviFen.Presentation
         /// </summary>
         private void GotoLastPage()
         {
-            if (_viewpageidx > 0)
+            if (_viewpageidx > 0 && _pageList.Count > 0)
             {                
 		        _viewfileindex = _pageList.Count;
                 string currentFilePath = GetCurrentFile(_viewfileindex);
