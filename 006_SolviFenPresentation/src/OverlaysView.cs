@@ -254,7 +254,7 @@ namespace SolviFen.Presentation
 
         private void chkEdit_CheckedValueChanged(object sender, EventArgs e)
         {
-	        // Stored as "1" or "0"; SetEditOption checks the box for any non-empty stored value.
+	        // Stored as "1" or "0"; SetEditOption checks the box for any non-empty stored value other than "0".
 	        string state = "0";
 
 	        if(chkEdit.Checked)
@@ -448,7 +448,7 @@ namespace SolviFen.Presentation
 
                 chkEdit.Enabled = true;
 		        string val = _faxSettingBC.GetEditOverlayEditorPath();
-		        chkEdit.Checked = string.IsNullOrEmpty(val)?false:true;
+		        chkEdit.Checked = !string.IsNullOrEmpty(val) && val != "0";
 		        return;
 	        }
 

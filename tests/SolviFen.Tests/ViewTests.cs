@@ -215,6 +215,35 @@ namespace SolviFen.Tests
             Assert.Equal(new[] { "taken=True" }, Host.Run("ViewTests.KeyJob"));
         }
 
+        /// <summary>The overlays screen of an administrator with a graphics editor: Edit ticked, then unticked, each seen on reopening.</summary>
+        public static void OverlayJob(string[] args)
+        {
+            Host.Connect();
+            string folder = Path.Combine(Environment.GetEnvironmentVariable("DBCSFAX_STORE"), "overlays");
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, "logo.tif"), "");
+            SolviFenConstants.AdministrationMode = true;
+            new FaxSettingBC().UpdateGraphicsEditorPath("editor");
+            for (int i = 0; i < 3; i++)
+            {
+                OverlaysView view = OverlaysView.CreateInst;
+                view.Shown += delegate
+                {
+                    Infragistics.Win.UltraWinEditors.UltraCheckEditor edit = Field<Infragistics.Win.UltraWinEditors.UltraCheckEditor>(view, "chkEdit");
+                    if (i > 0) Host.Print("edit", edit.Checked);
+                    edit.Checked = i == 0;
+                    view.Close();
+                };
+                view.ShowDialog();
+            }
+        }
+
+        [Fact]
+        public void OverlaysView_KeepsTheEditChoice()
+        {
+            Assert.Equal(new[] { "edit=True", "edit=False" }, Host.Run("ViewTests.OverlayJob"));
+        }
+
         /// <summary>
         /// The command line as Main reads it: RQ:, FE: and TI: send the request file as the print
         /// driver's job (service mode); RQ: alone with a missing file reports it and opens the console.
