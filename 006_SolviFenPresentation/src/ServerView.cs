@@ -63,6 +63,11 @@ namespace SolviFen.Presentation
             // event. Both fields must be non-empty.
             if ((this._mode == EditMode.Insert) && (!string.IsNullOrEmpty(this.txtName.Text) && !string.IsNullOrEmpty(this.txtPort.Text)))
             {
+                if (!ValidationHelper.IsNumberValid(this.txtPort.Text.Trim()))
+                {
+                    this.errorProvider.SetError(this.txtPort, ValidationHelper.INVALID_FORMAT);
+                    return;
+                }
                 this._workingServer.ServerName = this.txtName.Text.Trim();
                 // txtPort allows at most 8 characters, so the largest value, 99999999, still fits
                 // in an Int32.
