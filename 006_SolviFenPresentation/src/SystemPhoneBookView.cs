@@ -655,8 +655,8 @@ namespace SolviFen.Presentation
 			// not the column names.
 			gvContacts.DisplayLayout.Bands[0].Columns[0].Header.Caption = MessageFactory.GetString("Nickname_Caption");
 			gvContacts.DisplayLayout.Bands[0].Columns[1].Header.Caption = MessageFactory.GetString("Name_Caption");
-			gvContacts.DisplayLayout.Bands[0].Columns[2].Header.Caption = MessageFactory.GetString("FaxNumber_Caption");
-			gvContacts.DisplayLayout.Bands[0].Columns[3].Header.Caption = MessageFactory.GetString("Company_Caption");
+			gvContacts.DisplayLayout.Bands[0].Columns[2].Header.Caption = MessageFactory.GetString("Company_Caption");
+			gvContacts.DisplayLayout.Bands[0].Columns[3].Header.Caption = MessageFactory.GetString("FaxNumber_Caption");
 		}
 
 		/// <summary>
