@@ -63,7 +63,7 @@ namespace ZALBEREN.Globalization
                 if (strValue == null)
                 {
                     Configuration config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None);
-                    strValue = config.AppSettings.Settings[strKey].Value;
+                    strValue = config.AppSettings.Settings[strKey] != null ? config.AppSettings.Settings[strKey].Value : null;
                     return strValue;
                     
                 }
@@ -159,7 +159,7 @@ namespace ZALBEREN.Globalization
                 string[] arValue = value.Split('/');
                 string strMusk = "0000";
                 string strSch = Thread.CurrentThread.CurrentCulture.DateTimeFormat.DateSeparator;
-                string[] arFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern.Split(Convert.ToChar(strSch));
+                string[] arFormat = Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortDatePattern.Split(new string[] { strSch }, StringSplitOptions.None);
                 // If the pattern or the input has fewer than three parts, this throws, and the
                 // value comes back with its separators already changed to '/'.
                 try
@@ -449,6 +449,7 @@ namespace ZALBEREN.Globalization
                     // instance, even one with the same name, drops the cached manager.
                     if (cultureInfo != Thread.CurrentThread.CurrentUICulture)
                     {
+                        cultureInfo = Thread.CurrentThread.CurrentUICulture;
                         resourceManager = null;
                     }
                 }
@@ -492,6 +493,7 @@ namespace ZALBEREN.Globalization
         {
 
             LoadResource(Thread.CurrentThread.CurrentUICulture);
+            if (null == resourceManager) return;
             for (int i = 0; i < forms.Count; i++)
             {
                 ApplyCultureToForm(forms[i]);
