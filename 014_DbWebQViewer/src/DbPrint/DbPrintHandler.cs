@@ -263,6 +263,7 @@ namespace DbPrint
                 catch (System.Exception objexc)
                 {
                     MessageAlert(objexc.ToString(), "Print");
+                    return false;
                 }
             }
             return true;
@@ -323,7 +324,14 @@ namespace DbPrint
                 }
                 try
                 {
-                    image = Image.FromStream(stream);
+                    // The image keeps reading from its source stream, so it is given its own copy.
+                    MemoryStream memstream = new MemoryStream();
+                    byte[] buffer = new byte[2048];
+                    int bytesRead;
+                    while ((bytesRead = stream.Read(buffer, 0, buffer.Length)) > 0)
+                        memstream.Write(buffer, 0, bytesRead);
+                    memstream.Position = 0;
+                    image = Image.FromStream(memstream);
                 }
                 catch (System.Exception objexc)
                 {
