@@ -132,6 +132,15 @@ namespace DbWebQViewer.Tests
         }
 
         [Fact]
+        public void ReadsUtf8TextWhoseCharacterStraddlesTwoReads()
+        {
+            string text = new string('a', 2047) + "\u00e9";
+            using (uctlViewer viewer = new uctlViewer())
+                Assert.Equal(text, typeof(uctlViewer).GetMethod("ReadURLStream", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(viewer, new object[] { new MemoryStream(System.Text.Encoding.UTF8.GetBytes(text)), "", "UTF-8" }));
+        }
+
+        [Fact]
         public void EmailsTheDocumentToTheMailDropWithItsPagesAttached()
         {
             using (MessageBoxWatcher boxes = new MessageBoxWatcher())

@@ -250,6 +250,7 @@ namespace DbWebQViewer
             Byte[] stbuff = new Byte[BuffSize];
             string strHTTPStream = "";
             string strChunk = "";
+            Decoder decoder = null;
 
             try
             {
@@ -258,9 +259,12 @@ namespace DbWebQViewer
                     // Every value other than "UTF-8", compared in any case, falls back to the
                     // system default ANSI code page.
                     if (enc.ToUpper() == "UTF-8")
-                        strChunk = System.Text.Encoding.UTF8.GetString(stbuff, 0, iBytesRead);
+                        decoder = decoder ?? System.Text.Encoding.UTF8.GetDecoder();
                     else
-                        strChunk = System.Text.Encoding.Default.GetString(stbuff, 0, iBytesRead);
+                        decoder = decoder ?? System.Text.Encoding.Default.GetDecoder();
+                    char[] chars = new char[decoder.GetCharCount(stbuff, 0, iBytesRead)];
+                    decoder.GetChars(stbuff, 0, iBytesRead, chars, 0);
+                    strChunk = new string(chars);
                     strHTTPStream += strChunk;
                 }
                 return strHTTPStream;
