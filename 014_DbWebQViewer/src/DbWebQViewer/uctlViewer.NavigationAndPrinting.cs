@@ -698,6 +698,7 @@ namespace DbWebQViewer
                         e = exit;
                         strerrmsg = "Document unpacking failed, no error message provided in unpack return XML";
                     }
+                    return false;
                 }
 
                 return true;
