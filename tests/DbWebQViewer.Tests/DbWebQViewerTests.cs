@@ -132,6 +132,23 @@ namespace DbWebQViewer.Tests
         }
 
         [Fact]
+        public void ANewAnnotationIsSavedWhileADeletionWithoutItsRightStaysUnsent()
+        {
+            Directory.CreateDirectory(Path.Combine(m_root, "DBWEBQ_STORE"));
+            File.WriteAllText(Path.Combine(m_root, "DBWEBQ_STORE", "permissions.txt"), "*=6112"); // all but delete (2048)
+            using (Form host = Show())
+                Call(host, "dbBlobDisplay1_AnnotationCreated", new DbImageViewer.Annotation { Text = "A" }, 0);
+            using (Form host = Show())
+            {
+                Call(host, "Viewer_AnnotationDeleted", ((DocumentAnnotation)((DocumentAnnotations)Field(host, "m_annotations")).Annotations[0]).GraphicalData, 0);
+                Call(host, "dbBlobDisplay1_AnnotationCreated", new DbImageViewer.Annotation { Text = "B" }, 0);
+                Assert.Equal(2, ((DocumentAnnotations)Field(host, "m_annotations")).Annotations.Count);
+            }
+            using (Form host = Show())
+                Assert.Equal(2, ((DocumentAnnotations)Field(host, "m_annotations")).Annotations.Count);
+        }
+
+        [Fact]
         public void ReadsUtf8TextWhoseCharacterStraddlesTwoReads()
         {
             string text = new string('a', 2047) + "\u00e9";

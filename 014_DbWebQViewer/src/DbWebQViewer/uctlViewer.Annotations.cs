@@ -681,9 +681,9 @@ namespace DbWebQViewer
 
             if (!IsServerProcessError(strret, "Save New Annotation"))
             {
-                // This clears the flags of every dirty annotation in the list, not just this one,
-                // and removes the ones marked deleted.
-                ResetAnnotationChanges();
+                // Only this annotation's flags are cleared; other dirty items stay for the batch.
+                objdocannot.IsDirty = false;
+                objdocannot.IsNew = false;
             }
 
             DbHTTPCloseHttpRequest(ref response, ref resStream, ref reader, ref msg);
@@ -704,7 +704,10 @@ namespace DbWebQViewer
                 {
                     if (docannot.IsDeleted)
                     {
-                        m_annotations.Annotations.Remove(docannot);
+                        if (((m_perms & 512) > 0) && ((m_perms & 2048) > 0))
+                        {
+                            m_annotations.Annotations.Remove(docannot);
+                        }
                     }
                     else
                     {
