@@ -66,6 +66,7 @@ namespace DbLogin.CommonUtils
                         }
                     }
                 }
+                resultCollection.Dispose();
                 directorySearcher.Dispose();
             }
             catch (Exception ex)
