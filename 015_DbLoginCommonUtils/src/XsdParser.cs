@@ -10,6 +10,9 @@ namespace DbLogin.CommonUtils
     /// </summary>
     public class XsdParser
     {
+        // Complex types being expanded on the current path, so recursive types stop.
+        [ThreadStatic]
+        private static Hashtable typesInProgress;
         /// <summary>
         /// The read schema is returned, not the set. Compiling it fills ElementSchemaType,
         /// AttributeUses and ContentTypeParticle, which ProcessElement relies on and which stay
@@ -72,7 +75,11 @@ namespace DbLogin.CommonUtils
             if (elem.ElementSchemaType is XmlSchemaComplexType)
             {
                 XmlSchemaComplexType complexType = elem.ElementSchemaType as XmlSchemaComplexType;
-
+                if (typesInProgress == null) typesInProgress = new Hashtable();
+                if (typesInProgress.Contains(complexType)) return;
+                typesInProgress.Add(complexType, null);
+                try
+                {
                 foreach (DictionaryEntry dictEntry in complexType.AttributeUses)
                 {
                     // FixedValue is null unless the attribute declares a fixed value.
@@ -82,6 +89,11 @@ namespace DbLogin.CommonUtils
                 }
                 //process the Content Type Particle
                 ProcessSchemaObject(complexType.ContentTypeParticle);
+                }
+                finally
+                {
+                    typesInProgress.Remove(complexType);
+                }
             }
         }
         /// <summary>
