@@ -791,7 +791,7 @@ namespace DbArchiveLib
         }
 
         /// <summary>
-        /// Deletes every file in the DbQuery temp folder matching "&lt;blob&gt;*", such as
+        /// Deletes every file in the DbQuery temp folder matching "&lt;blob&gt;_*", such as
         /// "42_0.tif" or "42_3(1).tif", whichever page it belongs to. The first call for a blob
         /// therefore removes the files of all its pages, and later calls find none. An error
         /// listing the folder is written to the console and leaves the result true.
@@ -807,7 +807,7 @@ namespace DbArchiveLib
 
             path = Path.GetTempPath() + "DbQuery";
 
-            filename =  blob.ToString() + "*";
+            filename =  blob.ToString() + "_*";
 
             if (back == false) pos = objpage.FrontPosition;
             else pos = objpage.BackPosition;
