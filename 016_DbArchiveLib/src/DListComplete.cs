@@ -73,7 +73,7 @@ namespace DbArchiveLib
 
             foreach (string strfull in LLS)
             {
-                if (result != null) result += "\n";
+                if (result != null) result += strdelim;
                 result += strfull;
             }
 
