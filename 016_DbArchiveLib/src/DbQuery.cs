@@ -108,6 +108,10 @@ namespace DbArchiveLib
                 filenames = Directory.GetFiles(FilePath, SearchPattern);
                 foreach (string filename in filenames)
                 {
+                    // "42*" also matches "420_0.tif": a digit after the id means another blob.
+                    string name = Path.GetFileName(filename);
+                    if (name.Length > blob.ToString().Length && Char.IsDigit(name[blob.ToString().Length]))
+                        continue;
                     // A failed delete does not stop the loop. It only keeps the "~blob" file in
                     // place.
                     ok = FileHandler.DeleteFile(filename);
