@@ -392,7 +392,7 @@ namespace DbArchiveLib
 
 			// A form feed at the start means the answer holds status lines only.
 			if(idx==0)
-				strvdnlookupout = mesg;
+				strvdnlookupout = mesg.Substring(1).TrimStart(null);
 			else if(idx>0 && idx<mesg.Length)
 			{
 				strlookupout=mesg.Substring(0,idx-1);
