@@ -158,15 +158,15 @@ namespace DbArchiveLib
                return false;
            RemoteGetDocumentTypeName(hdoctype);
            if (m_Name == null)
-               return false;
+           { RemoteReleaseDocumentType(hdoctype); return false; }
            else if (m_Name.Length == 0)
-               return false;
+           { RemoteReleaseDocumentType(hdoctype); return false; }
            else if (m_Name.Substring(0, 1) == "_")
-               return false;
+           { RemoteReleaseDocumentType(hdoctype); return false; }
            RemoteGetPermissions(hdoctype);
            // Tests bit value 1 only. For example, flags 5 reject the type and flags 4 accept it.
            if (Convert.ToBoolean(m_Permissions & 1)) // virtual document type
-               return false;
+           { RemoteReleaseDocumentType(hdoctype); return false; }
            RemoteGetDocumentTypeDisplayName(hdoctype);
            // Position, handle and client are stored only when every check passes. Until then
            // DbArchive stays null.
