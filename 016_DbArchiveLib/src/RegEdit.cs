@@ -52,12 +52,12 @@ namespace DbArchiveLib
       public static string GetSetting(string key, string ValueName, string defaultval)
       {
           try {
-              // Registry.GetValue returns null when the key is absent, and that case gives ""
-              // here, not the default. A value that is not a string throws on the cast, and the
+              // Registry.GetValue returns null when the key is absent, and that case gives the
+              // default here. A value that is not a string throws on the cast, and the
               // default is returned.
               string nval = (string)Registry.GetValue(key, ValueName, defaultval);
               if (nval == null)
-                  nval = "";
+                  nval = defaultval;
               return nval;
           } catch (Exception e) {
               Console.WriteLine("The process failed: {0}", e.ToString());
