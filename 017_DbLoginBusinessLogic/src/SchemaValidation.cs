@@ -73,8 +73,8 @@ namespace DbLogin.BusinessLogic
                         // entities, DTDs or other URIs.
                         textReader.XmlResolver = null;
                         // Read and Compile are given no event handler, so schema errors throw. A
-                        // schema that reads but fails to compile stays non-null with IsCompiled
-                        // false. ValidateSchema then finds no fields and accepts every pair.
+                        // schema that reads but fails to compile is dropped, so ValidateSchema
+                        // rejects every pair.
                         _applicationSchema = XmlSchema.Read(textReader, null);
                         // Compiling fills the post-compilation members read later (Elements,
                         // ElementType, ElementSchemaType, BaseXmlSchemaType). Without it, those
@@ -83,6 +83,7 @@ namespace DbLogin.BusinessLogic
                     }
                     catch
                     {
+                        _applicationSchema = null;
                     }
                     finally
                     {
@@ -161,7 +162,7 @@ namespace DbLogin.BusinessLogic
                 return false;
             }
 
-            // Exceptions are swallowed, so a failure before a check assigns isValid returns true.
+            // Exceptions are swallowed and the pair is then rejected.
             // For example, a null optionValue reaching ValidateField makes value.Equals throw.
             try
             {
@@ -190,6 +191,7 @@ namespace DbLogin.BusinessLogic
             }
             catch
             {
+                isValid = false;
             }
             return isValid;
         }
@@ -316,7 +318,7 @@ namespace DbLogin.BusinessLogic
                         // TypeName comes from the primitive ancestor found by GetBaseType. For
                         // example, a base chain ColorType → xs:string gives "String".
                         XmlSchemaDatatype baseType = GetBaseType(xsct);
-                        field.TypeName = baseType.TypeCode.ToString();
+                        field.TypeName = baseType != null ? baseType.TypeCode.ToString() : null;
 
                         if (xsct.BaseXmlSchemaType is XmlSchemaSimpleType)
                         {
@@ -325,12 +327,15 @@ namespace DbLogin.BusinessLogic
                             XmlSchemaSimpleTypeRestriction restriction = (xsct.BaseXmlSchemaType as XmlSchemaSimpleType).Content as XmlSchemaSimpleTypeRestriction;
                             if (restriction != null)
                             {
-                                // Each facet's Value is listed whatever the facet kind. For
-                                // xs:enumeration facets these are the permitted literals.
+                                // Only xs:enumeration facets are listed. Their values are the
+                                // permitted literals.
                                 foreach (XmlSchemaObject item in restriction.Facets)
                                 {
                                     XmlSchemaFacet facet = item as XmlSchemaFacet;
-                                    field.FieldValues.Add(facet.Value);
+                                    if (facet is XmlSchemaEnumerationFacet)
+                                    {
+                                        field.FieldValues.Add(facet.Value);
+                                    }
                                 }
                             }
                         }
@@ -520,9 +525,10 @@ namespace DbLogin.BusinessLogic
         {
             XmlSchemaType baseType = ctc.BaseXmlSchemaType;
             // Climbs until the parent is anyAtomicType, which is the primitive type (xs:string,
-            // xs:decimal, ...), or until the current type is anonymous. Derived built-ins climb
+            // xs:decimal, ...), until the current type is anonymous, or until there is no parent
+            // (anyType). Derived built-ins climb
             // too: xs:int → xs:long → xs:integer → xs:decimal gives Decimal.
-            while (baseType.BaseXmlSchemaType.TypeCode != XmlTypeCode.AnyAtomicType && baseType.Name != null)
+            while (baseType.BaseXmlSchemaType != null && baseType.BaseXmlSchemaType.TypeCode != XmlTypeCode.AnyAtomicType && baseType.Name != null)
             {
                 baseType = baseType.BaseXmlSchemaType;
             }

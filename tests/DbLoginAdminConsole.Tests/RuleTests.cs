@@ -15,14 +15,15 @@ namespace DbLoginAdminConsole.Tests
     public class RuleTests
     {
         // Option values are elements of simple content (with the option's attributes), as the
-        // validation reads them: an int, a string and a list of allowed colours.
+        // validation reads them: an int, a string, a list of allowed colours and a length-limited code.
         private static readonly string Schema =
             "<xs:schema xmlns:xs=\"http://www.w3.org/2001/XMLSchema\">" +
             "<xs:simpleType name=\"ColourType\"><xs:restriction base=\"xs:string\">" +
             "<xs:enumeration value=\"Red\" /><xs:enumeration value=\"Blue\" /></xs:restriction></xs:simpleType>" +
+            "<xs:simpleType name=\"CodeType\"><xs:restriction base=\"xs:string\"><xs:maxLength value=\"8\" /></xs:restriction></xs:simpleType>" +
             "<xs:element name=\"Demo\"><xs:complexType><xs:sequence>" +
             "<xs:element name=\"USERDATA\"><xs:complexType><xs:sequence>" +
-            Option("Pages", "xs:int") + Option("Title", "xs:string") + Option("Colour", "ColourType") +
+            Option("Pages", "xs:int") + Option("Title", "xs:string") + Option("Colour", "ColourType") + Option("Code", "CodeType") +
             "</xs:sequence></xs:complexType></xs:element></xs:sequence></xs:complexType></xs:element></xs:schema>";
 
         private static string Option(string name, string type)
@@ -46,6 +47,7 @@ namespace DbLoginAdminConsole.Tests
                 Assert.False(rules.ValidateSchema("Pages", "twelve"));
                 Assert.True(rules.ValidateSchema("Colour", "Blue"));
                 Assert.False(rules.ValidateSchema("Colour", "Green"));
+                Assert.True(rules.ValidateSchema("Code", "AB12"));
                 Assert.True(rules.ValidateSchema("Title", "anything"));
                 Assert.True(rules.ValidateSchema("NotInSchema", "x"));
                 Assert.False(new SchemaValidation("Missing", "1").ValidateSchema("Pages", "12"));
