@@ -603,7 +603,7 @@ namespace DbLogin.BusinessLogic
 
         public void CopyEnvironment(EnvironmentInfo sourceEnv, EnvironmentInfo envInfo)
         {
-            _dac.AddEnvironment(envInfo.Name, envInfo.Description);
+            AddEnvironment(envInfo.Name, envInfo.Description);
             // Versions are taken as they stand on sourceEnv. An entry built by
             // GetEnvironmentInfoList has empty versions until it is refreshed. The target
             // environment is created before any schema is set on it.
