@@ -1189,6 +1189,10 @@ namespace DbLogin.BusinessLogic
 
 			string app = string.Empty;
 			app = GetApplicaitonLimiter(envToAdd);
+			if (string.IsNullOrEmpty(app))
+			{
+				return ret;
+			}
 
 			// Selects USERDATA nodes holding any of the applications in any environment. Names in
 			// userNames are then excluded by exact match.
@@ -1219,6 +1223,10 @@ namespace DbLogin.BusinessLogic
 
 			string app = string.Empty;
 			app = GetApplicaitonLimiter(envToAdd);
+			if (string.IsNullOrEmpty(app))
+			{
+				return ret;
+			}
 
 			XmlNodeList nodes = xmlDoc.DocumentElement.SelectNodes("USER/USERDATA[" + app + "]");
 			UserDataInfoList full = GetFullUserDataFromNodesNew(nodes);
