@@ -42,6 +42,7 @@ namespace DbMailAdmin.Tests
             try
             {
                 using (Process p = Process.Start(psi))
+                using (new Timer(_ => { try { p.Kill(); } catch (Exception) { } }, null, 60000, Timeout.Infinite)) // a dialog left open
                 {
                     for (string line; (line = p.StandardOutput.ReadLine()) != null; )
                         if (line.Contains("="))
@@ -127,12 +128,14 @@ namespace DbMailAdmin.Tests
             Assert.Contains("AuthUsername=B64:bWFpbGVy\r\nAuthPassword=B64:bjN3IHBhc3M=\r\n", written);
         }
 
-        [Fact]
-        public void EditIni_OverFtp_DownloadsAndUploadsTheIni()
+        [Theory]
+        [InlineData("dbmail.ini", "elradfmw")]
+        [InlineData("db mail.ini", "elradfmw")]
+        public void EditIni_OverFtp_DownloadsAndUploadsTheIni(string name, string perm)
         {
             string home = TempFolder();
             Directory.CreateDirectory(Path.Combine(home, "etc"));
-            File.WriteAllText(Path.Combine(home, "etc", "dbmail.ini"), Ini);
+            File.WriteAllText(Path.Combine(home, "etc", name), Ini);
             TcpListener free = new TcpListener(IPAddress.Loopback, 0);
             free.Start();
             int port = ((IPEndPoint)free.LocalEndpoint).Port;
@@ -140,7 +143,7 @@ namespace DbMailAdmin.Tests
             // Debian's python3-pyftpdlib: user mail / pw with the temp folder as its root.
             ProcessStartInfo psi = new ProcessStartInfo("/usr/bin/python3", "-c \"from pyftpdlib.authorizers import DummyAuthorizer as A; " +
                 "from pyftpdlib.handlers import FTPHandler as H; from pyftpdlib.servers import FTPServer as S; a = A(); " +
-                "a.add_user('mail', 'pw', '" + home + "', perm='elradfmw'); H.authorizer = a; S(('127.0.0.1', " + port + "), H).serve_forever()\"");
+                "a.add_user('mail', 'pw', '" + home + "', perm='" + perm + "'); H.authorizer = a; S(('127.0.0.1', " + port + "), H).serve_forever()\"");
             psi.UseShellExecute = false;
             psi.RedirectStandardError = true;
             using (Process ftp = Process.Start(psi))
@@ -149,9 +152,9 @@ namespace DbMailAdmin.Tests
                 {
                     for (int i = 0; i < 50 && !Listening(port); i++)
                         Thread.Sleep(100);
-                    List<string> lines = Run("ftp|/etc/dbmail.ini|localhost:" + port + "|mail|pw");
+                    List<string> lines = Run("ftp|/etc/" + name + "|localhost:" + port + "|mail|pw");
                     Assert.Equal(new[] { "txtHostname=smtp.example.org", "txtUsername=mailer", "txtPassword=s3cret", "cbStore=True" }, lines.GetRange(0, 4));
-                    Assert.Contains("AuthPassword=B64:bjN3IHBhc3M=\r\n", File.ReadAllText(Path.Combine(home, "etc", "dbmail.ini")));
+                    Assert.Contains("AuthPassword=B64:bjN3IHBhc3M=\r\n", File.ReadAllText(Path.Combine(home, "etc", name)));
                 }
                 finally
                 {

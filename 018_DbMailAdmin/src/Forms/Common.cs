@@ -44,9 +44,9 @@ namespace DbMailAdmin.Forms
                 if (!FTPAddress.StartsWith(ConstantData.FTP))
                     FTPAddress = ConstantData.FTP + FTPAddress;
                 string fileName1 = fileName;
-                // UrlEncode turns a space into "+" and "/" into "%2F", so "my file.ini" is sent as
-                // "my+file.ini".
-                string URI = string.Format("{0}/{1}", FTPAddress, HttpUtility.UrlEncode(fileName));
+                // UrlPathEncode turns a space into "%20" and keeps "/" as a path separator, so
+                // "my file.ini" is sent as "my%20file.ini".
+                string URI = string.Format("{0}/{1}", FTPAddress, HttpUtility.UrlPathEncode(fileName));
                 // True keeps the already-encoded text from being escaped a second time.
                 Uri firstURI = new Uri(URI, true);
 
@@ -92,7 +92,7 @@ namespace DbMailAdmin.Forms
             {
                 if (!FTPAddress.StartsWith(ConstantData.FTP))
                     FTPAddress = ConstantData.FTP + FTPAddress;
-                string URI = string.Format("{0}/{1}", FTPAddress, HttpUtility.UrlEncode(filename));
+                string URI = string.Format("{0}/{1}", FTPAddress, HttpUtility.UrlPathEncode(filename));
                 Uri firstURI = new Uri(URI, true);
 
                 // Create FtpWebRequest object from the Uri provided
@@ -154,7 +154,7 @@ namespace DbMailAdmin.Forms
                 if (!FTPAddress.StartsWith(ConstantData.FTP))
                     FTPAddress = ConstantData.FTP + FTPAddress;
                 // URL of FTP service
-                string URI = string.Format("{0}/{1}", FTPAddress, HttpUtility.UrlEncode(filename));
+                string URI = string.Format("{0}/{1}", FTPAddress, HttpUtility.UrlPathEncode(filename));
 
                 Uri firstURI = new Uri(URI, true);
 
