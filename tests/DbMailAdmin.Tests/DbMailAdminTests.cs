@@ -131,6 +131,7 @@ namespace DbMailAdmin.Tests
         [Theory]
         [InlineData("dbmail.ini", "elradfmw")]
         [InlineData("db mail.ini", "elradfmw")]
+        [InlineData("dbmail.ini", "elr")] // upload refused: reported, not taken as saved
         public void EditIni_OverFtp_DownloadsAndUploadsTheIni(string name, string perm)
         {
             string home = TempFolder();
@@ -154,7 +155,8 @@ namespace DbMailAdmin.Tests
                         Thread.Sleep(100);
                     List<string> lines = Run("ftp|/etc/" + name + "|localhost:" + port + "|mail|pw");
                     Assert.Equal(new[] { "txtHostname=smtp.example.org", "txtUsername=mailer", "txtPassword=s3cret", "cbStore=True" }, lines.GetRange(0, 4));
-                    Assert.Contains("AuthPassword=B64:bjN3IHBhc3M=\r\n", File.ReadAllText(Path.Combine(home, "etc", name)));
+                    Assert.Equal(perm == "elr", lines.Contains("box=The INI file could not be created."));
+                    Assert.Equal(perm != "elr", File.ReadAllText(Path.Combine(home, "etc", name)).Contains("AuthPassword=B64:bjN3IHBhc3M=\r\n"));
                 }
                 finally
                 {

@@ -1410,8 +1410,8 @@ namespace DbMailAdmin.Forms
                     if (existsINIFile)
                     {
                         // The download is loaded only when exitCode is still -1 and some bytes
-                        // came back. Otherwise the controls keep their designer values and no
-                        // defaults are applied.
+                        // came back. Otherwise the defaults for a new file are applied, after a
+                        // warning when the download failed.
                         int exitCode = -1;
                         byte[] arrTemp = Common.DownloadFile(serverUnix, pathDbMailINI, username, password, ref exitCode);
                         if (exitCode == -1 && arrTemp != null && arrTemp.Length > 0)
@@ -1423,6 +1423,16 @@ namespace DbMailAdmin.Forms
                             fileDbMail.Write(arrTemp, 0, arrTemp.Length);
                             fileDbMail.Close();
                             LoadINIFile(string.Format("{0}\\dbmail.ini", Path.GetTempPath()));
+                        }
+                        else
+                        {
+                            if (arrTemp == null)
+                                MessageBox.Show(ZALBEREN.Globalization.MessageFactory.GetString("WarningAccessINIFile"), "DbMailAdmin", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                            txtLogFile.Text = "c:\\dbmail.log";
+                            cboAuthorisation.Items.Add("NONE");
+                            cboAuthorisation.Items.Add("LOGIN");
+                            cboAuthorisation.Value = "NONE";
+                            txtDefaultMime.Text = "application/octet-stream";
                         }
 
                         // The temp copy is removed whether or not the load ran. Attributes are
@@ -1653,13 +1663,15 @@ namespace DbMailAdmin.Forms
                 {
                     File.WriteAllText(string.Format("{0}\\dbmail.ini", Path.GetTempPath()), dbMailInis.ToString());
                     int exitCode = -1;
-                    Common.UploadFile(serverUnix, string.Format("{0}\\dbmail.ini", Path.GetTempPath()), username, password, pathDbMailINI, ref exitCode);
+                    bool uploaded = Common.UploadFile(serverUnix, string.Format("{0}\\dbmail.ini", Path.GetTempPath()), username, password, pathDbMailINI, ref exitCode);
 
                     FileInfo fIfileDbMail = new FileInfo(string.Format("{0}\\dbmail.ini", Path.GetTempPath()));
                     // The read-only flag is cleared so the File.Delete below does not throw.
                     if (fIfileDbMail.IsReadOnly)
                         fIfileDbMail.Attributes = FileAttributes.Normal;
                     File.Delete(string.Format("{0}\\dbmail.ini", Path.GetTempPath()));                                     
+                    if (!uploaded)
+                        return false;
                 }
                 else
                 {
