@@ -27,6 +27,7 @@ namespace DbMailAdmin.Forms
         private string m_runningLanguage;
         private string m_runningUser;
         public static string strerrmsg = "";
+        private bool m_logSaved = false;
         #endregion
 		#region DateFilterCondition Class
 
@@ -184,6 +185,8 @@ namespace DbMailAdmin.Forms
                         if (!string.IsNullOrEmpty(this.sfSaveFile.FileName))
                         {
                             this.SaveLogFile(this.sfSaveFile.FileName);
+                            if (!m_logSaved)
+                                return;
                             string destination = this.sfSaveFile.FileName;
                             int index = destination.LastIndexOf(@"\");
                             // The title drops the folder and the last four characters, assuming a
@@ -204,6 +207,8 @@ namespace DbMailAdmin.Forms
                             if (this.sfSaveFile.ShowDialog(this) == DialogResult.OK)
                             {
                                 this.SaveLogFile(this.sfSaveFile.FileName);
+                                if (!m_logSaved)
+                                    return;
                                 string destination = this.sfSaveFile.FileName;
                                 int index = destination.LastIndexOf(@"\");
                                 if (index != -1)
@@ -212,17 +217,24 @@ namespace DbMailAdmin.Forms
                                 MessageBox.Show(string.Format(MessageFactory.GetString("ReportSaveLogFile"), this.sfSaveFile.FileName),
                                     "DbMailAdmin", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                             }
+                            else
+                            {
+                                this.sfSaveFile.FileName = string.Empty;
+                            }
                         }
 						return;
 					}
 				case "mniSaveAs":
 					{
+                        string previous = this.sfSaveFile.FileName;
                         this.sfSaveFile.InitialDirectory = GetDicLog(LogFilePath);
                         this.sfSaveFile.RestoreDirectory = true;
 						this.sfSaveFile.FileName = MessageFactory.GetString("NameLogDefaut");
 						if (this.sfSaveFile.ShowDialog(this) == DialogResult.OK)
 						{
 							this.SaveLogFile(this.sfSaveFile.FileName);
+							if (!m_logSaved)
+								return;
 							string destination = this.sfSaveFile.FileName;
 							int index = destination.LastIndexOf(@"\");
 							if (index != -1)
@@ -230,6 +242,10 @@ namespace DbMailAdmin.Forms
 							this.Text = string.Format("{0} - DbMailAdmin", destination);
                             MessageBox.Show(string.Format(MessageFactory.GetString("ReportSaveLogFile"), this.sfSaveFile.FileName),
                                     "DbMailAdmin", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+						}
+						else
+						{
+							this.sfSaveFile.FileName = previous;
 						}
 						return;
 					}
@@ -735,10 +751,11 @@ namespace DbMailAdmin.Forms
         }
 		/// <summary>
 		/// Clears the read-only attribute so an existing file can be overwritten. Exceptions are
-		/// caught here, so callers go on as if the write succeeded.
+		/// caught and shown here, and m_logSaved tells callers whether the write succeeded.
 		/// </summary>
 		private void SaveLogFile(string path)
 		{
+			m_logSaved = false;
 			try
 			{
 				if (!File.Exists(path))
@@ -752,9 +769,11 @@ namespace DbMailAdmin.Forms
 						info.Attributes = System.IO.FileAttributes.Normal;
 					File.WriteAllText(path, this.logFileInfos.ToString());
 				}
+				m_logSaved = true;
 			}
-			catch (Exception)
+			catch (Exception ex)
 			{
+				MessageBox.Show(ex.Message, "DbMailAdmin", MessageBoxButtons.OK, MessageBoxIcon.Error);
 			}
 		}
 
@@ -1059,11 +1078,12 @@ namespace DbMailAdmin.Forms
 
         private void MainFrom_FormClosing(object sender, FormClosingEventArgs e)
         {
-            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "State", (int)this.WindowState);
-            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Left", this.Left);
-            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Top", this.Top);
-            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Width", this.Width);
-            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Height", this.Height);
+            bool minimized = this.WindowState == FormWindowState.Minimized;
+            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "State", (int)(minimized ? FormWindowState.Normal : this.WindowState));
+            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Left", minimized ? this.RestoreBounds.Left : this.Left);
+            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Top", minimized ? this.RestoreBounds.Top : this.Top);
+            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Width", minimized ? this.RestoreBounds.Width : this.Width);
+            SyriRia.RegEdit.SaveSetting(m_mainFormSettings, "Height", minimized ? this.RestoreBounds.Height : this.Height);
             // The login session is ended on every close, including the one forced by a failed
             // login.
             m_dblilogon.EndSession();
