@@ -3167,6 +3167,8 @@ namespace RalneMex
             return nretv;
          }
          nretv = DataMaint.UpdateDocumentToNewTagsTable(objprofile, strdocname, ref strerrmsg);
+         int nupdateretv = nretv;
+         string strupdateerrmsg = strerrmsg;
          if (nretv > 0)
             Globals.LogServerEvent(m_username, "ClientDef.UpdateDocumentAddTableTags sucessfully completed", true, 1);
 
@@ -3176,6 +3178,11 @@ namespace RalneMex
          {
             Globals.LogServerEvent("Unable to unlock document " + strdocname, true, 1);
             return nretv;
+         }
+         if (nupdateretv <= 0)
+         {
+            strerrmsg = strupdateerrmsg;
+            return nupdateretv;
          }
          return nretv;
       }
