@@ -9,8 +9,8 @@ namespace RalneMex
 	{
 		public static bool SQLExecuteCreateDatabase(string connectionstring, string dbasename, ref string strerrmsg)
 		{
-			string strsql = string.Format("CREATE DATABASE {0}", dbasename);
-			strsql += ";" + string.Format("ALTER DATABASE [{0}] SET AUTO_CLOSE OFF", dbasename);
+			string strsql = string.Format("CREATE DATABASE {0}", SQLQuoteName(dbasename));
+			strsql += ";" + string.Format("ALTER DATABASE {0} SET AUTO_CLOSE OFF", SQLQuoteName(dbasename));
 
 			return DBaseApi.SQLExecuteStatement(connectionstring, strsql, ref strerrmsg);
 		}
@@ -126,7 +126,7 @@ namespace RalneMex
 
 			conn.Open();
 
-			cmd.ExecuteReader();
+			cmd.ExecuteReader().Close();
 
 			return (int)parameterReturnValue.Value;
 
@@ -305,9 +305,9 @@ namespace RalneMex
 			strsqldeclare = "DECLARE @retval AS INT";
 			strsqlsetvaliable = "SET @retval = 0";
 
-			strsql = string.Format("INSERT INTO {1}_Tags ({2}, doc_id) VALUES ({3}, '{0}')",
+			strsql = string.Format("INSERT INTO {1} ({2}, doc_id) VALUES ({3}, '{0}')",
 								   SQLEncode(docid),
-								   profile,
+								   SQLQuoteName(profile + "_Tags"),
 								   strparamnames,
 								   strparamvalues);
 
@@ -458,9 +458,9 @@ namespace RalneMex
 										   SQLEncode(deposittype));
 			}
 
-			strsqltags = string.Format("INSERT INTO {1}_Tags ({2}, doc_id) VALUES ({3}, '{0}')",
+			strsqltags = string.Format("INSERT INTO {1} ({2}, doc_id) VALUES ({3}, '{0}')",
 								   SQLEncode(docid),
-								   profile,
+								   SQLQuoteName(profile + "_Tags"),
 								   strparamnames,
 								   strparamvalues);
 
@@ -481,6 +481,7 @@ namespace RalneMex
 			SqlConnection conn = null;
 			SqlCommand cmd = null;
 
+			SqlTransaction tx = null;
 			string strsqlprechk = string.Format("SELECT doc_id FROM Queue WHERE doc_id = '{0}'", SQLEncode(docid));
 
 			try
@@ -501,14 +502,28 @@ namespace RalneMex
 				}
 				else
 				{
+					tx = conn.BeginTransaction();
+					cmd.Transaction = tx;
 					cmd.CommandText = strsqlreturn;
 					nret = (int)cmd.ExecuteScalar();
+					tx.Commit();
+					tx = null;
 				}
 			}
 			catch (System.Exception e)
 			{
 				strerrmsg = e.ToString();
 				nret = 0;
+				if (tx != null)
+				{
+					try
+					{
+						tx.Rollback();
+					}
+					catch (System.Exception)
+					{
+					}
+				}
 			}
 			finally
 			{
@@ -537,7 +552,7 @@ namespace RalneMex
 			{
 				if (!string.IsNullOrEmpty(sqlparamnames))
 					sqlparamnames += ", ";
-				sqlparamnames += arrparamnames[n];
+				sqlparamnames += SQLQuoteName(arrparamnames[n]);
 
 				if (!string.IsNullOrEmpty(sqlparamvalues))
 					sqlparamvalues += ", ";
@@ -545,6 +560,13 @@ namespace RalneMex
 			}
 
 			return true;
+		}
+		private static string SQLQuoteName(string strin)
+		{
+			if (strin == null)
+				return "[]";
+
+			return "[" + strin.Replace("]", "]]") + "]";
 		}
 		static string SQLEncode(string strin)
 		{
