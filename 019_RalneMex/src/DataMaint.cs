@@ -403,7 +403,11 @@ namespace RalneMex
 
                 if(queueupdate)
                 {
-                    UpdateDatabaseTables(strconnectiontodatabase, colProfiles);
+                    if (!UpdateDatabaseTables(strconnectiontodatabase, colProfiles))
+                    {
+                        DeleteLockFile(strqueuedir + "queue.lck");
+                        return;
+                    }
                     bupdate = UpdateDatabase(strconnectiontodatabase,strqueuedir,colProfiles,ref strerrmsg);
                 }
 
