@@ -429,23 +429,24 @@ namespace RalneMex
 	        else arrdata[x++] = m_name;
 	
             string strsrc;
+            string strvalue = m_value;
             if ((m_datatype == Globals.DBCS_DT_DATE_DEFAULT) ||
                 (m_datatype == Globals.DBCS_DT_DATE_DDMMYYYY) || (m_datatype == Globals.DBCS_DT_DATE_MMDDYYYY) || (m_datatype == Globals.DBCS_DT_DATE_YYYYMMDD) || 
                 (m_datatype == Globals.DBCS_DT_DATE_FR) || (m_datatype == Globals.DBCS_DT_DATE_PT) || (m_datatype == Globals.DBCS_DT_DATE_ES) || (m_datatype == Globals.DBCS_DT_DATE_DE) || (m_datatype == Globals.DBCS_DT_DATE_IT))
             {
-                // For legacy clients this writes the absolute date back into m_value itself, not
-                // only into the array. The stored value changes and the engine is not told.
+                // For legacy clients the absolute date is written into the array only. The stored
+                // m_value is left as it is.
                 if (m_clientversion < Globals.CLIENT_VERSION_SUPPRESS_DATE_SERVER_CONVERSION)  // Legacy clients relied on server date conversion to perform date formatting, 
                 {
                     strsrc = m_value;
-                    Globals.DateFormattedToAbsoluteServer(strsrc, ref m_value);
+                    Globals.DateFormattedToAbsoluteServer(strsrc, ref strvalue);
                 }
             }
             else if ((m_datatype == Globals.DBCS_DT_NUMERIC) || (m_datatype == Globals.DBCS_DT_NUMERIC_1000EURO) || (m_datatype == Globals.DBCS_DT_AMOUNT_EURO) || (m_datatype == Globals.DBCS_DT_NUMERIC_XXYY))
             {
                 strsrc = m_value;
             }
-            arrdata[x++] = m_value;
+            arrdata[x++] = strvalue;
 	
 	        arrdata[x++] = m_status.ToString();
 	        arrdata[x++] = m_statusmessage;
@@ -517,7 +518,8 @@ namespace RalneMex
 	        arrdata[x++] = ndebugcatagory.ToString();
 	        arrdata[x++] = FlagDescription();
 	        arrdata[x++] = TypeDescription();
-	        arrdata[x++] = m_field.Hidden.ToString();
+	        if (m_field != null) arrdata[x++] = m_field.Hidden.ToString();
+	        else arrdata[x++] = false.ToString();
             // The option item count comes before the pairs, so a client can read the
             // variable-length tail.
             arrdata[x++] = m_optionitems.Count.ToString();
@@ -583,7 +585,7 @@ namespace RalneMex
         /// </summary>
         private bool CyclicCondition(Tag objtag)  // returns true if this tag is anchored to 'objtag' (objtag has cyclic dependancy on this object to be compared)
         {
-            if (objtag.Extraction.AnchorRef != null) // test for cyclic condition that would trigger infinite recursion 
+            if ((objtag.Extraction != null) && (objtag.Extraction.AnchorRef != null)) // test for cyclic condition that would trigger infinite recursion 
             {
                 if (objtag.Extraction.AnchorRef.Name.ToUpper() == m_name.ToUpper())
                 {
@@ -846,7 +848,8 @@ namespace RalneMex
 	                    nlastsidepage = m_document.GetDocPage(m_document.LastSheetIndex-1,true);
 				        // Relative codes become real pages. An explicit page below 1 or above the
 				        // last side page becomes -1.
-				        datalocation = extractiondeveloped.DataLocation;
+				        if (extractiondeveloped != null) datalocation = extractiondeveloped.DataLocation;
+				        else datalocation = objpseudo.DataLocation;
 				        if (datalocation == 0)  datalocation = nfirstpage;
 				        else if (datalocation == -1) datalocation = nlastpage;
 				        else if (datalocation == -10) datalocation = nfirstsidepage;
@@ -1290,6 +1293,8 @@ namespace RalneMex
             // extraction keeps deferring to the field.
             if (pattern == m_field.Pattern) m_document.Template.Extractions[m_extractidx].Pattern = "##USE_DEFAULT_PROPERTY##";
             else m_document.Template.Extractions[m_extractidx].Pattern = pattern;
+            if (patternmode == m_field.Patternmode) m_document.Template.Extractions[m_extractidx].PatternMode = -100;
+            else m_document.Template.Extractions[m_extractidx].PatternMode = patternmode;
             m_document.Template.UpdateToCOM_DLLMethod();
             m_document.SetTemplateIsDirty(true);
             return 1;
