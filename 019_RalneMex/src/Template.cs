@@ -1443,7 +1443,7 @@ namespace RalneMex
                     numtableextracts = Common.ReadExpectedSingleNumber(sr);
                     for (int i = 0; i < numtableextracts; i++)
                     {
-                        TableExtract tbl = new TableExtract(this, i);
+                        TableExtract tbl = new TableExtract(this, i + 1);
                         ReadTableExtraction(sr, tbl, version);
                         m_tableextractions.Add(tbl);
                     }

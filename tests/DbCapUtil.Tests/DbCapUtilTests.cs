@@ -231,6 +231,22 @@ namespace DbCapUtil.Tests
         }
 
         [Fact]
+        public void Template_ReadFromItsFile_PutsEachTableInItsEngineSlot()
+        {
+            string err = "", file = Path.Combine(m_root, "templates", "t.000");
+            RalneMex.Template written = new RalneMex.Template();
+            written.TableExtractions.Add(new RalneMex.TableExtract(written, 1) { Left = 10, Top = 20, Width = 300, Height = 40 });
+            Assert.True(written.Write(file, ref err), err);
+            RalneMex.Template read = new RalneMex.Template();
+            Assert.True(read.Read(file, ref err), err);
+            read.COMEngine = new DbCaptureVB.Engine();
+            read.UpdateTableExtractsToCOM_DLLMethod();
+            read.RefreshTableExtractsFromCOM_DLLMethod();
+            RalneMex.TableExtract table = Assert.Single(read.TableExtractions);
+            Assert.Equal(new[] { 10, 20, 300, 40 }, new[] { table.Left, table.Top, table.Width, table.Height });
+        }
+
+        [Fact]
         public void FileChannel_AtPortPlusOne_OnlyWithUseSeparateChannel()
         {
             const string CLIENT = @"HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture\Settings";
