@@ -44,8 +44,8 @@ namespace RalneMex
                 for (int i = 0; i < m_references.Count; i++)
                 {
                     // The detection string is escaped so that commas and quotes cannot change the
-                    // six-field split. The reference is written as it is, so Read only accepts it
-                    // back if it holds no comma.
+                    // six-field split. The reference is written as it is, and Read joins any
+                    // fields after the fifth back into it.
                     psw.WriteLine("\"" + EncodeToFile(m_references[i].DetectionString) + "\"" + "," +
                                   m_references[i].Left + "," +
                                   m_references[i].Top + "," +
@@ -113,12 +113,12 @@ namespace RalneMex
                 {
                     TemplateIdentifier tr = new TemplateIdentifier();
                   
-                    // Exactly six fields are required. A raw comma in either text field gives more
-                    // than six, and the line is rejected.
+                    // At least six fields are required. The detection string is escaped, so any
+                    // extra fields come from commas in the reference, which is written last.
                     String []strlist = strline.Split(',');
 
                     //Make sure each has all elements
-                    if (strlist.Length != 6)
+                    if (strlist.Length < 6)
                     {
                         strerrmsg = "Illegal file format.";
                         return false;
@@ -182,7 +182,7 @@ namespace RalneMex
 
                     tr.Height = i;
 
-                    String strref = strlist[5];
+                    String strref = String.Join(",", strlist, 5, strlist.Length - 5);
                     // An empty sixth field makes strref[0] throw. The catch below turns that into
                     // a false return with the exception message.
                     if (strref[0] != '"' || strref[strref.Length - 1] != '"')
