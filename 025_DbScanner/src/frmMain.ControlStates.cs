@@ -247,6 +247,7 @@ namespace DbScanner
             tbmMainToolbar.Tools["tbiChangeUser"].SharedProps.Enabled = true;
             tbmMainToolbar.Tools["mniChangePassword"].SharedProps.Enabled = true;
             tbmMainToolbar.Tools["tbiChangePassword"].SharedProps.Enabled = true;
+            EnableChangePassword();
             tbmMainToolbar.Tools["mniChangeLanguage"].SharedProps.Enabled = true;
             tbmMainToolbar.Tools["tbiChangeLanguage"].SharedProps.Enabled = true;
             tbmMainToolbar.Tools["mniEnterSupportMode"].SharedProps.Enabled = true;
