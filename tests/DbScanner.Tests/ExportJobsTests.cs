@@ -29,7 +29,7 @@ namespace DbScanner.Tests
         public ExportJobsTests()
         {
             Directory.CreateDirectory(Path.Combine(folder, "Batches"));
-            Directory.CreateDirectory(Path.Combine(folder, "Exported"));
+            Directory.CreateDirectory(Path.Combine(folder, "Exported.Docs"));
             string store = Environment.GetEnvironmentVariable("DBLOGIN_STORE");
             Environment.SetEnvironmentVariable("DBLOGIN_STORE", Path.Combine(folder, "login"));
             SyriRia.DbLoginIf.ConnectToDbLoginServer("localhost", "32000");
@@ -45,7 +45,7 @@ namespace DbScanner.Tests
             Set("DbArchivePort", 31417);
             Set("BatchExportToDbArchiveFolder", Path.Combine(folder, "Export"));
             Set("BatchExportToDbCaptureFolder", Path.Combine(folder, "Export"));
-            Set("BatchExportedToDbArchiveFolder", Path.Combine(folder, "Exported"));
+            Set("BatchExportedToDbArchiveFolder", Path.Combine(folder, "Exported.Docs"));
             Set("BatchScanningFolder", Path.Combine(folder, "Batches"));
         }
 
@@ -184,9 +184,10 @@ namespace DbScanner.Tests
 
             // A compound document: its document list and its one image.
             Assert.Equal("INVOICE INVOICE_NO=A-100 SUPPLIER=Acme Ltd INVOICE_DATE=05/03/2024 AMOUNT=125.50 pages=2", string.Join("|", Archive()));
-            // The exported folder leaves the export folder: moved to the exported folder, or purged where that path has a dot.
+            // The exported folder leaves the export folder for the exported folder, a dot in its path notwithstanding.
             Assert.False(Directory.Exists(Path.Combine(Path.Combine(Path.Combine(folder, "config"), "ExportTemp"), "B1")));
-            Assert.Equal(!folder.Contains("."), File.Exists(Path.Combine(Path.Combine(Path.Combine(folder, "Exported"), "B1"), "D1.DL")));
+            foreach (string file in new[] { "D1.DL", "P1.TIF" })
+                Assert.True(File.Exists(Path.Combine(Path.Combine(Path.Combine(folder, "Exported.Docs"), "B1"), file)), file);
             // The batch left the scanning folder, its lock with it.
             Assert.False(Directory.Exists(Path.Combine(Path.Combine(folder, "Batches"), "B1")));
         }

@@ -113,7 +113,7 @@ namespace DbArchiveExport
                             sPathDest = DbScannerHelper.BatchExportedToDbArchiveFolder;
                         }
 
-                        if (string.IsNullOrEmpty(sPathDest) || sPathDest.Contains("..") || sPathDest.Contains(".") || !Directory.Exists(sPathDest))
+                        if (string.IsNullOrEmpty(sPathDest) || sPathDest.Contains("..") || !Directory.Exists(sPathDest))
                         {
                             Directory.Delete(folder, true);
                         }
@@ -172,7 +172,7 @@ namespace DbArchiveExport
             // success.
             if (!string.IsNullOrEmpty(sExportDir))
             {
-                if (string.IsNullOrEmpty(sExportedDir) || sExportedDir.Contains("..") || sExportedDir.Contains(".") || !Directory.Exists(sExportedDir))
+                if (string.IsNullOrEmpty(sExportedDir) || sExportedDir.Contains("..") || !Directory.Exists(sExportedDir))
                 {
                     if (File.Exists(doc.PathDocName_DL))
                     {
@@ -260,10 +260,11 @@ namespace DbArchiveExport
                 p.StartInfo.Arguments = arguments;
                 p.Start();
 
-                // Both redirected streams are read to the end before WaitForExit. The tool's
-                // output is discarded; only the exit code decides the outcome.
+                // Standard output is drained asynchronously while standard error is read to the
+                // end, so neither pipe can fill and block the tool. The tool's output is
+                // discarded; only the exit code decides the outcome.
+                p.BeginOutputReadLine();
                 p.StandardError.ReadToEnd();
-                p.StandardOutput.ReadToEnd();
 
                 p.WaitForExit();
 
