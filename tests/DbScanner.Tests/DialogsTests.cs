@@ -143,6 +143,19 @@ namespace DbScanner.Tests
         }
 
         [Fact]
+        public void GlobalDocumentSets_AfterADelete_TheOthersLoadBack()
+        {
+            SyriRia.DbLoginIf.DbCSSetEnvAppXML("Live", "DbScanner", "<DbScanner><CONFIGURATION><DocumentSets /></CONFIGURATION></DbScanner>");
+            DocumentSet gone = new DocumentSet { DocumentSetId = "2", Name = "Gone", IsGlobal = true };
+            DbScannerHelper.AddDocumentSet(new DocumentSet { DocumentSetId = "1", Name = "Kept", IsGlobal = true });
+            DbScannerHelper.AddDocumentSet(gone);
+            DbScannerHelper.DeleteDocumentSet(gone);
+            // Read again from the environment, as the next start reads them.
+            DocumentSets read = (DocumentSets)typeof(DbScannerHelper).GetMethod("LoadGlobalDocumentSets", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+            Assert.Equal(new[] { "Kept" }, read.ConvertAll(set => set.Name));
+        }
+
+        [Fact]
         public void ConfigureServerSetUp_RefusesAPortThatIsNoNumber_ThenSavesTheServers()
         {
             // The program's settings key is moved aside so that the test leaves the user's own alone.

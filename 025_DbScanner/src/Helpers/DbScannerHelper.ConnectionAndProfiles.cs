@@ -820,6 +820,12 @@ namespace DbScanner.Helpers
                         rv = SyriRia.DbLoginIf.DbCSGetEnvAppXML(m_currEnvironment, ApplicationName, envXML, ref envXMLsize);
                     }
 
+                    if (rv != 0)
+                    {
+                        MessageBoxEx.ShowErrorMessage(SyriRia.DbLoginIf.ConvertErrorToString(rv), Application.ProductName);
+                        return null;
+                    }
+
                     XmlDocument appXmlDoc = new XmlDocument { XmlResolver = null };
                     string branchName = "DbScanner//CONFIGURATION//ScanProfiles";
                     string xmlstr = envXML.ToString();
@@ -1054,6 +1060,12 @@ namespace DbScanner.Helpers
                         {
                             envXML = new StringBuilder(envXMLsize);
                             rv = SyriRia.DbLoginIf.DbCSGetEnvAppXML(m_currEnvironment, ApplicationName, envXML, ref envXMLsize);
+                        }
+
+                        if (rv != 0)
+                        {
+                            MessageBoxEx.ShowErrorMessage(SyriRia.DbLoginIf.ConvertErrorToString(rv), Application.ProductName);
+                            return null;
                         }
 
                         XmlDocument appXmlDoc = new XmlDocument { XmlResolver = null };

@@ -120,6 +120,12 @@ namespace DbScanner.Helpers
                         retVal = SyriRia.DbLoginIf.DbCSGetEnvAppXML(m_currEnvironment, DbScannerHelper.ApplicationName, sb, ref size);
                     }
 
+                    if (retVal != SyriRia.DbLoginIf.DBLIB_NO_ERR)
+                    {
+                        MessageBoxEx.ShowErrorMessage(SyriRia.DbLoginIf.ConvertErrorToString(retVal), Application.ProductName);
+                        return null;
+                    }
+
                     XmlDocument xmlDoc = new XmlDocument();
                     xmlDoc.XmlResolver = null;
                     xmlDoc.LoadXml(sb.ToString());
@@ -256,6 +262,12 @@ namespace DbScanner.Helpers
                         retVal = SyriRia.DbLoginIf.DbCSGetEnvAppXML(m_currEnvironment, DbScannerHelper.ApplicationName, sb, ref size);
                     }
 
+                    if (retVal != SyriRia.DbLoginIf.DBLIB_NO_ERR)
+                    {
+                        MessageBoxEx.ShowErrorMessage(SyriRia.DbLoginIf.ConvertErrorToString(retVal), Application.ProductName);
+                        return null;
+                    }
+
                     XmlDocument xmlDoc = new XmlDocument();
                     xmlDoc.XmlResolver = null;
                     xmlDoc.LoadXml(sb.ToString());
@@ -333,6 +345,12 @@ namespace DbScanner.Helpers
                             retVal = SyriRia.DbLoginIf.DbCSGetEnvAppXML(m_currEnvironment, DbScannerHelper.ApplicationName, sb, ref size);
                         }
 
+                        if (retVal != SyriRia.DbLoginIf.DBLIB_NO_ERR)
+                        {
+                            MessageBoxEx.ShowErrorMessage(SyriRia.DbLoginIf.ConvertErrorToString(retVal), Application.ProductName);
+                            return null;
+                        }
+
                         XmlDocument xmlDoc = new XmlDocument();
                         xmlDoc.XmlResolver = null;
                         xmlDoc.LoadXml(sb.ToString());
@@ -340,7 +358,7 @@ namespace DbScanner.Helpers
 
                         if (xmlNode != null)
                         {
-                            strXML	= string.Format("<DocumentSets>{0}</DocumentSets>", currXmlNode.InnerXml);
+                            strXML	= currXmlNode.InnerXml;
                             xmlNode.InnerXml = strXML;
                         }
 
@@ -598,7 +616,7 @@ namespace DbScanner.Helpers
         public static Batch PromoteToBatch(Page page, string strBatchName)
         {
             Batch newBatch = null;
-            string batchName = string.Empty;
+            string batchName = strBatchName;
             // if we are not given the batchname to create, display the promote to batch dialog
             if (string.IsNullOrEmpty(strBatchName))
             {
@@ -668,7 +686,7 @@ namespace DbScanner.Helpers
 
             newDoc.DestinationName = page.ParentDocument.DestinationName;
             newDoc.DestinationType = page.ParentDocument.DestinationType;
-            newDoc.DestinationFields = page.ParentDocument.DestinationFields;
+            newDoc.DestinationFields = CopyList(page.ParentDocument.DestinationFields);
             newDoc.ScanImage = page.ScanImage;
 
             newBatch.Documents.Add(newDoc);
@@ -724,7 +742,7 @@ namespace DbScanner.Helpers
         public static Document PromoteToDocument(Page page, string strDocName)
         {
             Document newDoc = null;
-            string docName = string.Empty;
+            string docName = strDocName;
             // if we are not given the docname to create, display the promote to doc dialog
             if (string.IsNullOrEmpty(strDocName))
             {
