@@ -100,5 +100,23 @@ namespace DbScanner.Tests
             Assert.Equal(new[] { "A1", "Acme" }, fields);
             Assert.Equal("", ds);
         }
+
+        [Fact]
+        public void PagesDroppedOnAPage_GoBeforeIt_AndLeaveTheirDocument()
+        {
+            Batch batch = new Batch { Name = "B1", Path = Path.GetTempPath() };
+            Document a = new Document(batch) { Name = "A" }, b = new Document(batch) { Name = "B" };
+            foreach (string name in new[] { "a1", "a2", "a3", "b1" })
+            {
+                Document doc = name[0] == 'a' ? a : b;
+                doc.Pages.Add(new Page(doc) { Name = name });
+            }
+            // A's first two pages dropped on its third, then B's page on A's first.
+            DbScannerHelper.MovePagesToPage(new List<object>(a.Pages.GetRange(0, 2)), a.Pages[2]);
+            DbScannerHelper.MovePagesToPage(new List<object>(b.Pages), a.Pages[0]);
+            Assert.Equal(new[] { "b1", "a1", "a2", "a3" }, a.Pages.ConvertAll(p => p.Name));
+            Assert.Empty(b.Pages);
+            Assert.Same(a, a.Pages[0].ParentDocument);
+        }
     }
 }

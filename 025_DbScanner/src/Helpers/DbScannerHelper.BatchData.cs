@@ -536,10 +536,14 @@ namespace DbScanner.Helpers
                 return;
             }
             Document dropDocument = dropPage.ParentDocument;
-            // The insert position is taken before the dragged pages leave this document.
+            // The insert position is taken before the dragged pages leave this document, and moves
+            // back by one for each dragged page that sat ahead of it.
             int insertIndex = dropDocument.Pages.IndexOf(dropPage); ;
             foreach (Page d in dragPages)
             {
+                int index = dropDocument.Pages.IndexOf(d);
+                if (index >= 0 && index < insertIndex)
+                    insertIndex--;
                 // Removing a page that is not in this document does nothing.
                 dropDocument.Pages.Remove(d);
             }
@@ -549,6 +553,8 @@ namespace DbScanner.Helpers
                 foreach (Page d in dragPages)
                 {
                     sourcePath = d.ParentDocument.ParentBatch.Path;
+                    d.ParentDocument.Pages.Remove(d);
+                    d.ParentDocument = dropDocument;
                     MoveImages(d.ScanImage, sourcePath, destPath);
                     // Pages go in one after another from the drop position, so their drag order is
                     // kept.
