@@ -315,7 +315,7 @@ namespace DbScanner.Helpers
                 newLog.Id = profLog.Id;
                 newLog.PageSide = profLog.PageSide;
                 newLog.InvalidBatches = profLog.InvalidBatches;
-                newLog.DiscardedPage = newLog.DiscardedPage + actPageSides;
+                newLog.DiscardedPage = profLog.DiscardedPage + actDiscardPageSides;
 
                 List<string> batchNames = new List<string>();
                 foreach (var item in profLog.InvalidBatches)
