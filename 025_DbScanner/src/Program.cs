@@ -45,23 +45,23 @@ namespace DbScanner
                     // arguments are ignored, and a repeated option keeps its last value.
                     if (args[i].StartsWith("-s"))
                     {
-                        server = args[i].Replace("-s", "");
+                        server = args[i].Substring(2);
                     }
                     else if (args[i].StartsWith("-o"))
                     {
-                        office = args[i].Replace("-o", "");
+                        office = args[i].Substring(2);
                     }
                     else if (args[i].StartsWith("-u"))
                     {
-                        username = args[i].Replace("-u", "");
+                        username = args[i].Substring(2);
                     }
                     else if (args[i].StartsWith("-p"))
                     {
-                        password = args[i].Replace("-p", "");
+                        password = args[i].Substring(2);
                     }
                     else if (args[i].StartsWith("-b"))
                     {
-                        batchsdir = args[i].Replace("-b", "");
+                        batchsdir = args[i].Substring(2);
                     }
                 }
                 DbLoginLib.Session tsession = new DbLoginLib.Session();
