@@ -107,7 +107,7 @@ namespace DbScanner
 				// The removed item keeps its old Order, which is used below to pick the next row.
 				// Removing Order 1 from 0..3 turns 2 and 3 into 1 and 2.
 				AdjustOrderAfterRemove(m_selectedItem.Order);
-				gvItemList.Refresh();
+				gvItemList.Rows.Refresh(RefreshRow.ReloadData);
 				if(m_ItemList.Count > 0)
 				{
 					if(m_selectedItem.Order < m_ItemList.Count - 1)
