@@ -143,6 +143,7 @@ namespace DbScanner
                         if (oBatch.Profile.ProfileId != profileId)
                             return false;
                     }
+                    profileId = oBatch.Profile.ProfileId;
                 }
             }
             return true;
@@ -281,11 +282,24 @@ namespace DbScanner
                         }
                         else
                         {
-                            validateBatches.Add(oTmpDoc.ParentBatch);
-                            // The parent batch itself goes into validateBatches, so this narrows
-                            // that batch's document list to documents whose Name matches the
-                            // selected one.
-                            validateBatches[validateBatches.Count - 1].Documents.RemoveAll(delegate(Document doc) { return doc.Name != oTmpDoc.Name; });
+                            Batch vBatch = oTmpDoc.ParentBatch;
+                            if (validateBatches.IndexOf(vBatch) < 0)
+                            {
+                                validateBatches.Add(vBatch);
+                                // The parent batch itself goes into validateBatches, so this narrows
+                                // that batch's document list to the selected documents of that batch
+                                // that are still to be reviewed.
+                                vBatch.Documents.RemoveAll(delegate(Document doc)
+                                {
+                                    return !selectionToConsider.Exists(delegate(object sel)
+                                    {
+                                        Document selDoc = sel as Document;
+                                        DbScanner.BusinessEntities.Page selPage = sel as DbScanner.BusinessEntities.Page;
+                                        if (selPage != null) selDoc = selPage.ParentDocument;
+                                        return selDoc != null && selDoc.ParentBatch == vBatch && selDoc.Name == doc.Name;
+                                    }) || doc.lDocVerified == 1 || doc.DestinationType == DestinationType.Indeterminate;
+                                });
+                            }
                         }
                     }
                 }

@@ -549,5 +549,38 @@ namespace DbScanner.Tests
                 "batch=ODC Unchecked Contracts:2", "batch=ODC Unchecked Doc1:5", "batch=Rec Unchecked Doc1:4",
                 "dialog=frmViewBatch", "dialog=frmViewBatch", "rescanned=True", "thumbs=True 8 Icons 140", "thumbs=False" }, lines);
         }
+
+        /// <summary>The scanned batch made two documents, both selected and sent to tag validation.</summary>
+        public static void ValidateTwo(Form main)
+        {
+            ScanFromKofax(main);
+            Host.Answer = form =>
+            {
+                if (form.GetType().Name == "frmInputBox")
+                    form.DialogResult = DialogResult.OK;
+                else if (form is frmViewBatch)
+                {
+                    Host.Print("review", string.Join(" ", ((frmViewBatch)form).batches.Select(b => b.Documents.Count + " of " + b.Name.Substring(0, 3))));
+                    form.Close();
+                }
+                else
+                    return false;
+                return true;
+            };
+            Menu(main, DbScannerHelper.Batches[0].Documents[0].Pages[2], "cmiConvertToDocument");
+            List<object> selected = Host.Get<List<object>>(main, "m_SelectedObjects");
+            selected.Clear();
+            selected.AddRange(DbScannerHelper.Batches[0].Documents);
+            Call(main, "ValidateImages");
+            // Ended here, as a review that failed would leave the program running.
+            Environment.Exit(0);
+        }
+
+        [Fact]
+        public void TwoDocumentsOfABatch_SentTogetherToTagValidation_AreBothReviewed()
+        {
+            List<string> lines = Run("ValidateTwo");
+            Assert.Equal("review=2 of ODC", lines[lines.Count - 1]);
+        }
     }
 }
