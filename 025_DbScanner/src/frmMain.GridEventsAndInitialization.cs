@@ -357,9 +357,10 @@ namespace DbScanner
         /// <summary>
         /// Start-up sequence. On the first run (registry FirstTimeInvoked is 0) the setup dialog
         /// runs, and the flag is saved only if setup succeeds. Later runs connect directly, and
-        /// missingServer records any failed connection.
+        /// missingServer records any failed connection. It returns false when a failed first-run
+        /// setup has asked the program to exit.
         /// </summary>
-        private void InitializeSettings()
+        private bool InitializeSettings()
         {
             InitialiseOCR();
 
@@ -377,6 +378,7 @@ namespace DbScanner
                 else
                 {
                     Application.Exit();
+                    return false;
                    
                 }
             }
@@ -643,6 +645,7 @@ namespace DbScanner
                     }
                 }
             }
+            return true;
         }
         private void InitialiseOCR()
         {

@@ -605,7 +605,8 @@ namespace DbScanner
 
             this.InitializeUI();
 
-            InitializeSettings();
+            if (!InitializeSettings())
+                return;
 
             (tbmMainToolbar.Tools["mniEnterSupportMode"]).SharedProps.Visible = false;
 

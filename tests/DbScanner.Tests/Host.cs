@@ -46,6 +46,10 @@ namespace DbScanner.Tests
             session.EndSession();
             RegEdit.SaveSetting(DbScanner.Helpers.DbScannerHelper.DbScannerSetting, "BatchScanningFolder", args[2]);
 
+            // A job's "<job>Before" method answers what the start shows before the main window.
+            MethodInfo before = typeof(Host).Assembly.GetType("DbScanner.Tests.MainWindowJobsTests").GetMethod(mode + "Before");
+            if (before != null)
+                before.Invoke(null, null);
             Application.Idle += Drive;
             Type program = typeof(DbScanner.frmMain).Assembly.GetType("DbScanner.Program");
             program.GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public).Invoke(null, new object[] { new string[0] });

@@ -576,11 +576,40 @@ namespace DbScanner.Tests
             Environment.Exit(0);
         }
 
+        /// <summary>Before a first start: its server setup names an archive server that does not answer.</summary>
+        public static void FirstStartBefore()
+        {
+            int port = SyriRia.RegEdit.GetSetting(DbScannerHelper.DbScannerSetting, "DbCapturePort", 0);
+            AppDomain.CurrentDomain.ProcessExit += delegate { SyriRia.RegEdit.SaveSetting(DbScannerHelper.DbScannerSetting, "DbCapturePort", port); };
+            AppDomain.CurrentDomain.UnhandledException += (sender, e) => Host.Print("error", e.ExceptionObject.GetType().Name);
+            SyriRia.RegEdit.SaveSetting(DbScannerHelper.DbScannerSetting, "FirstTimeInvoked", 0);
+            Host.Answer = form =>
+            {
+                if (form.GetType().Name != "frmConfigureServerSetUp") return false;
+                Host.Get<Control>(form, "txtArchiveServer").Text = "archive.invalid";
+                Host.Click(form, "btnOK");
+                return true;
+            };
+        }
+
+        /// <summary>Reached only when the main window comes up: said, and the program ended.</summary>
+        public static void FirstStart(Form main)
+        {
+            Host.Print("main", "shown");
+            Environment.Exit(0);
+        }
+
         [Fact]
         public void TwoDocumentsOfABatch_SentTogetherToTagValidation_AreBothReviewed()
         {
             List<string> lines = Run("ValidateTwo");
             Assert.Equal("review=2 of ODC", lines[lines.Count - 1]);
+        }
+
+        [Fact]
+        public void FirstStart_WhoseArchiveServerDoesNotAnswer_EndsAfterItsMessage()
+        {
+            Assert.Equal(new[] { "box=Unable to connect to the DbArchive server." }, Run("FirstStart"));
         }
     }
 }
