@@ -36,7 +36,8 @@ namespace DbScanner
 
             // The helper's source is cleared before the branches run. The source 1 branch always
             // sets it again from m_activeScanSource1 after any prompt. The source 2 branch sets it
-            // only inside the Yes branch.
+            // inside the Yes branch, and from m_activeScanSource2 after any prompt while source 2 is
+            // the active one.
             DbScannerHelper.ActiveScanSource = "";
 
             if (e.Tool.Key == "cboScanSources1")
@@ -119,6 +120,7 @@ namespace DbScanner
                     StateButtonTool tbiActiveScanSource2 = tbmMainToolbar.Tools["tbiActiveScanSource2"] as StateButtonTool;
                     if (tbiActiveScanSource2.Checked)
                     {
+                        DbScannerHelper.ActiveScanSource = m_activeScanSource2;
                         m_scanProfile = m_activeScanProfile2;
                     }
 
