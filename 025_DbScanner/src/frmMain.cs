@@ -655,6 +655,12 @@ namespace DbScanner
 				{
 					m_SelectedObject = null;
 				}
+				else if (DbScannerHelper.BatchLockedByCurrentUser(selectedBatch.Name))
+				{
+					LockFile fLock = new LockFile();
+					fLock.SetLockBatchId(DbScannerHelper.DbScannerSetting, selectedBatch.Name);
+					fLock.DeleteLockFile();
+				}
 			}
 
 			WaitCursorEnabled(false);
@@ -713,6 +719,12 @@ namespace DbScanner
 					// DeleteBatch may already have cleared the thumbnails before failing, so they
 					// are filled again for the current view.
 					FillThumbnailImagesData(m_ViewMode);
+					if (DbScannerHelper.BatchLockedByCurrentUser(selBatch.Name))
+					{
+						LockFile fLock = new LockFile();
+						fLock.SetLockBatchId(DbScannerHelper.DbScannerSetting, selBatch.Name);
+						fLock.DeleteLockFile();
+					}
 				}
 			}
 			WaitCursorEnabled(false);
@@ -807,7 +819,7 @@ namespace DbScanner
 					}
 					else
 					{
-						SW.WriteLine(batch.Name + "," + batch.ScanDate + "," + batch.ScanTime + "," + batch.ScanUser + "," + batch.Documents.Count.ToString() + "," + deleteDate + "," + deleteTime + "," + deleteUser + ",DELETED", deleteReason);
+						SW.WriteLine(batch.Name + "," + batch.ScanDate + "," + batch.ScanTime + "," + batch.ScanUser + "," + batch.Documents.Count.ToString() + "," + deleteDate + "," + deleteTime + "," + deleteUser + ",DELETED");
 					}
 					SW.Close();
 
