@@ -38,6 +38,7 @@ namespace DbScanner
 
         private void btnOK_Click(object sender, EventArgs e)
         {
+            if (cboTable.SelectedItem == null) return;
             tableName = cboTable.SelectedItem.DataValue.ToString();
             this.DialogResult = DialogResult.OK;
             this.Close();
