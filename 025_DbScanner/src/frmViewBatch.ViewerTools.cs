@@ -567,7 +567,7 @@ namespace DbScanner
             // Move to page 1 of the next batch when the current batch is empty or shows the last
             // page of its last document, unless this is already the last batch.
             if (batchIndex < batches.Count &&
-                ((batch.Documents.Count == 0) || (documentIndex == batch.Documents.Count && _pageIndex == _pageCount)))
+                ((batch.Documents.Count == 0) || (documentIndex == batch.Documents.Count && (_pageIndex == _pageCount || _pageCount == 0))))
             {
                 lookupDropDowns.Clear();
                 batchIndex++;
