@@ -80,6 +80,7 @@ namespace DbScanner
                 if (!String.IsNullOrEmpty(_scanImage.FrontFileName))
                 {
                     _frontName = batchDir + "\\" + batch.Name + "\\" + _scanImage.FrontFileName;
+                    imvFront.Visible = true;
                     imvFront.FileName = _frontName;
                     imvFront.Rotation = GetRotationEnumValue(_scanImage.FrontRotation);
                     imvFront.RefreshImage();
@@ -91,6 +92,8 @@ namespace DbScanner
                 if (!String.IsNullOrEmpty(_scanImage.BackFileName) )
                 {
                     _backName = batchDir + "\\" + batch.Name + "\\" + _scanImage.BackFileName;
+                    splitContainer1.Panel2Collapsed = false;
+                    imvBack.Visible = true;
                     imvBack.FileName = _backName;
                     imvBack.Rotation = GetRotationEnumValue(_scanImage.BackRotation);
                     imvBack.RefreshImage();
@@ -620,10 +623,10 @@ namespace DbScanner
                             ddf.DefaultValue = value[1];
 
                             AddDataRow(dt, value[1]);
+                            df = ddf;
+                            d[0] = value[0];
+                            d[1] = value[1];
                         }
-                        df = ddf;
-                        d[0] = value[0];
-                        d[1] = value[1];
                     }
                 }
                 else
@@ -680,9 +683,9 @@ namespace DbScanner
                         empty = false;
                         if (item.Cells["InputType"].Value.ToString() == "10")
                         {
-                            // Rows whose InputType is "10" send only the converted date, with no
+                            // Rows whose InputType is "10" send the converted date after the
                             // name prefix.
-                            content = content + "\r\n" + DbScannerHelper.ConvertLocalToUKDate(item.Cells["DefaultValue"].Value.ToString());
+                            content = content + "\r\n" + item.Cells["Name"].Value.ToString() + ":" + DbScannerHelper.ConvertLocalToUKDate(item.Cells["DefaultValue"].Value.ToString());
                         }
                         else if (f != null && f.FieldType == 15)
                         {
