@@ -127,6 +127,7 @@ namespace DbScanner
             if (b == null)
             {
                 this.Close();
+                return;
             }
             this.batch = b;
             this.batches[batchIndex - 1] = this.batch;            
@@ -333,6 +334,12 @@ namespace DbScanner
                 batch.Write(batch.Path + "\\" + batch.Name, ref errMsg);
                 DbScannerHelper.UpdateBatches(batch);
 
+                if (errMsg != "")
+                {
+                    MessageBoxEx.ShowErrorMessage(errMsg, System.Windows.Forms.Application.ProductName);
+                    return;
+                }
+
                 // Update lg file       
                 DbScannerHelper.UpdateLogBatch(this.batch.Name);
 
@@ -340,6 +347,7 @@ namespace DbScanner
                 if (this.viewImageMode != ViewImageMode.Batch)
                 {
                     this.Close();
+                    return;
                 }
 
                 // repopulate batches
@@ -382,7 +390,8 @@ namespace DbScanner
         {
             List<Batch> list = DbScannerHelper.CopyList(DbScannerHelper.Batches);
             Batch batch = list.Find((Batch item) => item.Name == b.Name);
-            SanityCheckParents(batch);
+            if (batch != null)
+                SanityCheckParents(batch);
             return batch;
         }
 
