@@ -105,6 +105,7 @@ namespace DbScanner
                             // Find destination field
                             DBQuery.BusinessEntity.Field docTypeField = instDocType.Fields.Find(
                                    item => item.FieldName == field.FieldName);
+                            if (docTypeField == null) { continue; }
 
                             row["DisplayName"] = docTypeField.FieldDisplayName;
                             row["InputType"] = docTypeField.FieldType;

@@ -159,6 +159,29 @@ namespace DbScanner.Tests
             // The date, typed in the user's format (day first under ./start and ./test), is kept in the batch file day first.
             Assert.Equal(new DateTime(2026, 11, 1), DateTime.Parse(saved.Documents[0].DestinationFields.Find(f => f.FieldName == "INVOICE_DATE").DefaultValue, new System.Globalization.CultureInfo("en-GB")));
         }
+
+        [Fact]
+        public void Review_OfADocumentWithATagItsTypeLacks_ShowsTheTypesTags()
+        {
+            Batch batch = WriteBatch();
+            batch.Documents[0].DestinationFields.Insert(0, new DestinationField { FieldName = "PO_REF", DefaultValue = "7" });
+            frmViewBatch review = new frmViewBatch { batches = new List<Batch> { batch }, m_ProfileList = new ScanProfiles { batch.Profile }, viewImageMode = ViewImageMode.Document, toolName = "tbiViewImage" };
+            List<string> names = new List<string>();
+            EventHandler idle = null;
+            idle = delegate
+            {
+                // Once the window is up and any message box it showed is answered.
+                if (!review.Visible || Application.OpenForms.Count > 1) return;
+                Application.Idle -= idle;
+                foreach (UltraGridRow row in Field<UltraGrid>(review, "gvwTableDetail").Rows)
+                    names.Add(row.Cells["Name"].Text);
+                review.Close();
+            };
+            Application.Idle += idle;
+            using (new TestSupport.MessageBoxWatcher())
+                review.ShowDialog();
+            Assert.Equal(new[] { "INVOICE_NO", "SUPPLIER", "INVOICE_DATE", "AMOUNT" }, names);
+        }
     
         [Fact]
         public void ScanWithAnArchiveProfile_NamesItsDocumentType_AndTheBatchStaysListed()
