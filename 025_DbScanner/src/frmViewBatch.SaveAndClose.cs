@@ -49,7 +49,7 @@ namespace DbScanner
       {
         // The third test covers the single-viewer case where the front viewer shows the back
         // image, so its rotation is compared with BackRotation.
-        if ((imvFront.FileName != "" && imvFront.Rotation != GetRotationEnumValue(_scanImage.FrontRotation)) || (imvBack.FileName != "" && imvBack.Rotation != GetRotationEnumValue(_scanImage.BackRotation))
+        if ((imvFront.FileName != "" && imvFront.FileName != _backName && imvFront.Rotation != GetRotationEnumValue(_scanImage.FrontRotation)) || (imvBack.FileName != "" && imvBack.Rotation != GetRotationEnumValue(_scanImage.BackRotation))
           || (imvFront.FileName != "" && imvFront.FileName == _backName && imvFront.Rotation != GetRotationEnumValue(_scanImage.BackRotation)))
         {
           // With both viewers visible each rotation maps directly. With one viewer, the shown file
@@ -170,6 +170,7 @@ namespace DbScanner
               {
                 MessageBox.Show(exc.ToString());
                 defaultValue = "";
+                continue;
               }
             }
             else
@@ -240,7 +241,7 @@ namespace DbScanner
           {
             DestinationField df = originalBatch.Documents[i].DestinationFields.Find(item => item.FieldName == dfProfile.FieldName);
             // Note that the field may not be there. This can happen when we have multiple document types in one batch.
-            if (df != null)
+            if (df != null && dfm != null)
             {
               df.DefaultValue = dfm.DefaultValue;
               string docName = originalBatch.Documents[i].Name;
