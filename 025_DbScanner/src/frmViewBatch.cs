@@ -322,7 +322,8 @@ namespace DbScanner
 
             if (batch.Profile.Destination != DestinationType.DbCapture)
                 ConnectDbArchive();
-            document.ParentBatch = batch;
+            if (document != null)
+                document.ParentBatch = batch;
             BuildGrid(document);
         }
 
