@@ -4249,7 +4249,7 @@ namespace DbCapCommon
 			   else
 			       success=((wcfDocumentProxy)objdocdef).SaveMainProperties(ocrallpages,flattenduplex,linelevel, ref strerrmsg);
 			   
-			   return true;
+			   return success;
 
      }
             catch (System.Exception ex)
