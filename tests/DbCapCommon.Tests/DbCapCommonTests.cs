@@ -24,10 +24,12 @@ namespace DbCapCommon.Tests
             profile.ValidateScript = "check.vbs";
             profile.ExportScript = "export.vbs";
             profile.TemplateConfig = "invoice_template.ini";
-            profile.Fields.Add(new Field { Name = "InvNo", DisplayName = "Invoice number", DataType = 1, DataLocation = 0, Hidden = 0, InternalValidateLevel = 2, Candidate = "Suppliers", Pattern = "N6", PatternAllowOverride = 1, DefaultValue = "000000" });
+            profile.Fields.Add(new Field { Name = "InvNo", DisplayName = "Invoice number", DataType = 1, DataLocation = 0, Hidden = 0, InternalValidateLevel = 2, Candidate = "Suppliers", Pattern = "N6", PatternAllowOverride = 1, Patternmode = 3, DefaultValue = "000000" });
             profile.Fields.Add(new Field { Name = "InvDate", DisplayName = "Date", DataType = Globals.DBCS_DT_DATE_DDMMYYYY, DataLocation = -2, Hidden = 1 });
             profile.LineHeaders.Add(new LineHeader { Name = "Qty", DisplayName = "Quantity", DataType = 2 });
             profile.DbcStates.Add(new dbcState { State = 103, TbcDisplayMessage = "To check", OnHoldDisplayMessage = "Held" });
+            profile.OnHoldReasons.Add("Awaiting PO");
+            profile.DeleteReasons.Add("Duplicate");
             return profile;
         }
 
@@ -45,11 +47,12 @@ namespace DbCapCommon.Tests
             Assert.Equal("tpl", read.TemplateDir);
             Assert.Equal(2, read.Fields.Count);
             Field f = read.Fields[0];
-            Assert.Equal(new object[] { "InvNo", "Invoice number", 1, 0, 0, 2, "Suppliers", "N6", 1, "000000" },
-                new object[] { f.Name, f.DisplayName, f.DataType, f.DataLocation, f.Hidden, f.InternalValidateLevel, f.Candidate, f.Pattern, f.PatternAllowOverride, f.DefaultValue });
+            Assert.Equal(new object[] { "InvNo", "Invoice number", 1, 0, 0, 2, "Suppliers", "N6", 1, 3, "000000" },
+                new object[] { f.Name, f.DisplayName, f.DataType, f.DataLocation, f.Hidden, f.InternalValidateLevel, f.Candidate, f.Pattern, f.PatternAllowOverride, f.Patternmode, f.DefaultValue });
             Assert.Equal(new object[] { "InvDate", 100, -2, 1 }, new object[] { read.Fields[1].Name, read.Fields[1].DataType, read.Fields[1].DataLocation, read.Fields[1].Hidden });
             Assert.Equal("Quantity", read.LineHeaders[0].DisplayName);
             Assert.Equal("To check", read.DbcStates[0].TbcDisplayMessage);
+            Assert.Equal(new[] { "Awaiting PO", "Duplicate" }, new[] { read.OnHoldReasons[0], read.DeleteReasons[0] });
         }
 
         [Fact]

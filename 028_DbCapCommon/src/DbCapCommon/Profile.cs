@@ -578,6 +578,7 @@ namespace DbCapCommon
             sw.WriteLine("Hidden:" + objlineheader.Hidden);
             sw.WriteLine("ReadOnly:" + objlineheader.ReadOnlyData);
             sw.WriteLine("InternalValidateLevel:" + objlineheader.InternalValidationLevel);
+            if (objlineheader.PatternMode == 3) sw.WriteLine("ApplyPatternMatch:1");
             // Pattern lines are written only for DataType 1; for other types they are dropped on
             // save.
             if (objlineheader.DataType == 1)
@@ -606,6 +607,7 @@ namespace DbCapCommon
             if (!String.IsNullOrEmpty(objfield.DefaultValue)) sw.WriteLine("Default:" + objfield.DefaultValue);
             sw.WriteLine("Hidden:" + objfield.Hidden);
             sw.WriteLine("InternalValidateLevel:" + objfield.InternalValidateLevel);
+            if (objfield.Patternmode == 3) sw.WriteLine("ApplyPatternMatch:1");
             // Candidate and Pattern are written only for locations -11, -10, -1 and 0 and above,
             // so other negative locations lose them on save. Pattern lines are written only for
             // DataType 1.
@@ -666,6 +668,22 @@ namespace DbCapCommon
                     sw.WriteLine("[States]");
                     WriteDBCStates(sw);
 
+                    sw.WriteLine("");
+                }
+
+                if (m_onholdreasons.Count > 0)
+                {
+                    sw.WriteLine("[HoldReasons]");
+                    foreach (String s in m_onholdreasons)
+                        sw.WriteLine(s);
+                    sw.WriteLine("");
+                }
+
+                if (m_deletereasons.Count > 0)
+                {
+                    sw.WriteLine("[DeleteReasons]");
+                    foreach (String s in m_deletereasons)
+                        sw.WriteLine(s);
                     sw.WriteLine("");
                 }
 
