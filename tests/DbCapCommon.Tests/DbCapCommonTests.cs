@@ -65,6 +65,20 @@ namespace DbCapCommon.Tests
             Assert.Equal("Data format error in field section.", err);
         }
 
+        [Fact]
+        public void TemplateDetectTypesKeepDistanceAndSkipSpaceOnlyLines()
+        {
+            string file = Path.Combine(m_dir, "detect.ini");
+            string err = "";
+            TemplateDetectTypes types = new TemplateDetectTypes();
+            types.TemplateDetecTypes.Add(new TemplateDetectType { TemplateType = "1", Format = "VAT", FloatingDistanceConst = 250 });
+            Assert.True(types.Write(file, ref err), err);
+            File.AppendAllText(file, "  \t\n");
+            TemplateDetectTypes read = new TemplateDetectTypes();
+            Assert.True(read.Read(file, ref err), err);
+            Assert.Equal(250, read.TemplateDetecTypes[0].FloatingDistanceConst);
+        }
+
         [Theory]
         [InlineData(104)]
         [InlineData(105)]

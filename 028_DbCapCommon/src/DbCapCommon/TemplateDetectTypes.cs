@@ -52,6 +52,7 @@ namespace DbCapCommon
             sw.WriteLine("Format:" + objtemplatedetecttype.Format);
             sw.WriteLine("DisplayName:" + objtemplatedetecttype.DisplayName);
             if (objtemplatedetecttype.Locate != 0) sw.WriteLine("Locate:" + objtemplatedetecttype.Locate);
+            sw.WriteLine("DistanceConst:" + objtemplatedetecttype.FloatingDistanceConst);
             // The Country line is omitted for type 256 and for format REG.
             if (objtemplatedetecttype.TemplateType != "256"
                 && objtemplatedetecttype.Format.ToUpper() != "REG")
@@ -381,9 +382,9 @@ namespace DbCapCommon
                 sr = new StreamReader(filename, System.Text.Encoding.Default);
                 while ((line = sr.ReadLine()) != null)
                 {
-                    // Blank lines are dropped here, before trimming.
-                    if (string.IsNullOrEmpty(line)) continue;
+                    // Blank lines are dropped here, after trimming.
                     line = line.Trim();
+                    if (string.IsNullOrEmpty(line)) continue;
                     int nlen = line.Length;
                     // "[Type1]" becomes the key "[TYPE1]". Lines before the first header stay in
                     // lstdata and join the first section. The version line has no ':' so the
