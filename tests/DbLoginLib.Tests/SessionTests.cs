@@ -119,7 +119,10 @@ namespace DbLoginLib.Tests
                 Assert.Equal("Unable to authenticate user, incorrect password", err);
                 Assert.True(DbLoginCmdClient.GrantSession("admin", "admin", null, ref err));
                 Assert.Equal("admin", DbLoginFcnWrap.GetUserName());
-                Assert.NotNull(DbLoginCmdClient.GetSID(ref err));
+                string sid = DbLoginCmdClient.GetSID(ref err);
+                Assert.NotNull(sid);
+                Assert.True(DbLoginCmdClient.GrantSession("admin", "", sid, ref err), err);
+                Assert.False(DbLoginCmdClient.GrantSession("admin", "", "no-such-sid", ref err));
                 DbLoginCmdClient.LogOff();
                 Assert.True(DbLoginCmdClient.Disconnect(ref err));
             }

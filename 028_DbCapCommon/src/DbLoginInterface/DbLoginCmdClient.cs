@@ -70,8 +70,8 @@ namespace DbLoginInterface
         }
 
         /// <summary>
-        /// Username and password take priority over sid. The sid is used only when username is
-        /// empty. With neither a full credential pair nor a sid the call fails before any logon is
+        /// Username and password take priority over sid. The sid is used when username or password
+        /// is empty. With neither a full credential pair nor a sid the call fails before any logon is
         /// attempted.
         /// </summary>
         public static bool GrantSession(string username, string password, string sid, ref string strerrmsg)
@@ -120,7 +120,7 @@ namespace DbLoginInterface
             }
             else
             {
-                if (string.IsNullOrEmpty(username) && !string.IsNullOrEmpty(sid))
+                if (!string.IsNullOrEmpty(sid))
                 {
                     nret = DbLoginIf.DbCSSIDStrLogon(sid);
                     if (nret != 0)
