@@ -1731,6 +1731,8 @@ namespace DbAcquire
                     MessageBox.Show(MessageFactory.GetString("DbAcquire_Err_PaperJam", "Paper jam"), errortitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     break;
                 }
+
+                break;
             }
 
             bool preaquirestatus = false;
