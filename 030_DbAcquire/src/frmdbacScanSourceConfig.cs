@@ -2300,12 +2300,16 @@ namespace DbAcquire
         }
 
         /// <summary>
-        /// Saves in either mode and clears the dirty flag, which disables Save Settings until the
-        /// next device change.
+        /// Saves in either mode and, when the save succeeds, clears the dirty flag, which disables
+        /// Save Settings until the next device change.
         /// </summary>
         private void cmdSave_Click(object sender, System.EventArgs e)
         {
-            m_acquire.SaveProperties(m_acqsource, m_twainprops, m_fimpprops, m_bibarcodeprops, m_abfrbarcodeprops);
+            if (!m_acquire.SaveProperties(m_acqsource, m_twainprops, m_fimpprops, m_bibarcodeprops, m_abfrbarcodeprops))
+            {
+                MessageBox.Show(ZALBEREN.Globalization.MessageFactory.GetString("DbAcquire_Err_FailedToSaveSource", "Failed to save source properties, check sources folder availability/permissions."), errortitle, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                return;
+            }
             m_devicesettingsdirty = false;
             ActionButtonsEnabled(true);
         }
