@@ -101,7 +101,7 @@ namespace DbDeposit
 
         /// <summary>
         /// Deposits without any UI and returns 0 on success or a negative code on failure: -1
-        /// sign-in, -2 to -4 server settings, -5 connection, -10 no BLOB file, -11 document list,
+        /// sign-in, -2 to -4 server settings, -5 connection, -9 direct deposit, -10 no BLOB file, -11 document list,
         /// -100 lookup. -6 to -8 are returned only in batch mode.
         /// </summary>
         static int SilentMode(ref string[] args)
@@ -252,7 +252,16 @@ namespace DbDeposit
             {
                 string ErrorMessage = null;
 
-                d.DepositDirect(blobfile, tagsfilename, BLOBType, trace_source, erasefilesby, true, ref ErrorMessage);
+                if (!d.DepositDirect(blobfile, tagsfilename, BLOBType, trace_source, erasefilesby, true, ref ErrorMessage))
+                {
+                    LogDbDeposit.Write("Direct deposit. " + ErrorMessage, 15, 2);
+                    DbArchiveIF.DbCSFELogMessage(d.Connection, trace_source, "Direct deposit. " + ErrorMessage);
+                    if (UseDbLogin())
+                    {
+                        dblogin.EndSession();
+                    }
+                    return -9;
+                }
 
                 LogDbDeposit.Write("Deposit process has completed", 15, 4);
 
@@ -294,7 +303,16 @@ namespace DbDeposit
                 {
                     string ErrorMessage = null;
 
-                    d.DepositDirect(blobfile, tagsfilename, BLOBType, trace_source, erasefilesby, true, ref ErrorMessage);
+                    if (!d.DepositDirect(blobfile, tagsfilename, BLOBType, trace_source, erasefilesby, true, ref ErrorMessage))
+                    {
+                        LogDbDeposit.Write("Direct deposit. " + ErrorMessage, 15, 2);
+                        DbArchiveIF.DbCSFELogMessage(d.Connection, trace_source, "Direct deposit. " + ErrorMessage);
+                        if (UseDbLogin())
+                        {
+                            dblogin.EndSession();
+                        }
+                        return -9;
+                    }
 
                     LogDbDeposit.Write("Deposit process has completed", 15, 4);
 

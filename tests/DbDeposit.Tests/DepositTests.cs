@@ -125,6 +125,11 @@ namespace DbDeposit.Tests
             args[5] = "-padmin";
             args[2] = "-sarchive.example.com";
             Assert.Equal(new[] { "exit=-5" }, Run(args));
+            args[2] = "-slocalhost";
+            args[6] = "-b" + Path.Combine(folder, "missing.txt");
+            Assert.Equal(new[] { "exit=-9" }, Run(new List<string>(args) { "-v0" }.ToArray()));
+            args[1] = "-t" + Write("other.tag", "NO_SUCH_TYPE\n");
+            Assert.Equal(new[] { "exit=-9" }, Run(args));
         }
 
         [Fact]
