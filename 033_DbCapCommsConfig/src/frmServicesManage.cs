@@ -183,10 +183,12 @@ namespace DbCapCommsConfig
          bres = GetSevices(ref m_services, ref strerr);
          WaitCursorEnabled(false);
 
-         // On failure the list view is left as it was while m_services may already have changed.
+         // On failure the list view is reloaded from whatever m_services now holds, so rows and
+         // list entries stay in step.
          if( !bres )
          {
             MessageBox.Show(strerr, "DbCapComms Services", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+            LoadListView();
          }
          else
          {
