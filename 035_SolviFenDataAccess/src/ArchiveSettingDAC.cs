@@ -57,7 +57,9 @@ namespace SolviFen.DataAccess
         {
             Server server = new Server();
             server.ServerName = SystemSettingHelper.GetSetting(SolviFenConstants.DbArchiveRegistryPath, "Default Server","Name",SolviFenConstants.EMPTY);
-            server.ServerPort = Convert.ToInt32(SystemSettingHelper.GetSetting(SolviFenConstants.DbArchiveRegistryPath, "Default Server", "Port", SolviFenConstants.EMPTY));
+            int port = 0;
+            int.TryParse(SystemSettingHelper.GetSetting(SolviFenConstants.DbArchiveRegistryPath, "Default Server", "Port", SolviFenConstants.EMPTY), out port);
+            server.ServerPort = port;
             return server;
         }
         #region Dll functions
