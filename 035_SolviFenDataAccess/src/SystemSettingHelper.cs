@@ -138,7 +138,7 @@ namespace SolviFen.DataAccess
         public static bool DeleteDbClientSetting(string section, string key, AccessMode accessMode, string configFile = null)
         {
             bool result = false;
-            string passClear = string.Empty;
+            string passClear = null;
 
             if (accessMode == AccessMode.PublicProfile)
             {
