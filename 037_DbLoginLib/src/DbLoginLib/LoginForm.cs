@@ -191,7 +191,7 @@ namespace DbLoginLib
 
             // 04/22/10 V1-787 If new value exist, use until no longer needed
             if ((!string.IsNullOrEmpty(fullstylepath)) &&
-                (!string.IsNullOrEmpty(branchlogopicture)))
+                (!string.IsNullOrEmpty(iconfile)))
             {
                 // Now try to get program icon
                 string temppath2 = System.IO.Path.Combine(fullstylepath, iconfile);
@@ -299,13 +299,14 @@ namespace DbLoginLib
         {
             // 18/12/10 Enter key?
             if (e.KeyChar != (char)Keys.Enter) return;
-            // Enter with a blank password is ignored. This path does not read the combo, so
-            // LoginType and LoginTypeDesc keep the values set before the form was shown.
+            // Enter with a blank password is ignored. Otherwise the combo is read as in btnOk_Click.
             if (string.Empty.Equals(this.txtPassword.Text.Trim())) return;
 
             _okProcess = true;
             _userName = this.txtUsername.Text.Trim();
             _password = this.txtPassword.Text.Trim();
+            m_logintypedesc = this.cbLITypes.Text;
+            m_logintype = LoginTypeStringToValue(m_logintypedesc);
             this.Close();
         }
 
