@@ -73,10 +73,10 @@ namespace DbLogin.BusinessLogic
 
 			string xmlString = "<USER><USERNAME>{0}</USERNAME><PASSWORD>{1}</PASSWORD><FORENAME>{2}</FORENAME><SURNAME>{3}</SURNAME><EMAIL>{4}</EMAIL><LEVEL>{5}</LEVEL><ADUSER>{6}</ADUSER><USERDATA>{7}</USERDATA></USER>";
 
-			// GeneratePasswordHash's result is stored as uppercase hex with no leading zeros. For
-			// example, a value of 255 becomes "FF". Hex needs no XML escaping, unlike the name
+			// GeneratePasswordHash's result is stored as eight uppercase hex digits. For
+			// example, a value of 255 becomes "000000FF". Hex needs no XML escaping, unlike the name
 			// fields below.
-			userObj.Password = _dac.GeneratePasswordHash(userObj.Password).ToString("X");
+			userObj.Password = _dac.GeneratePasswordHash(userObj.Password).ToString("X8");
 			
 			// Get the default user's data to use as the basis for a new user
 			XmlNode currentUserNode = UserExists("default_user") > 0 ? GetUserXmlNode("default_user") : null;
@@ -126,7 +126,7 @@ namespace DbLogin.BusinessLogic
 		public bool ResetPassword(string userName, string password, bool mustChange)
 		{
 			// encrypt / hash the password
-			string userPassword = _dac.GeneratePasswordHash(password).ToString("X");
+			string userPassword = _dac.GeneratePasswordHash(password).ToString("X8");
 			// Retrieve the user details from the database
 			XmlNode userNode = GetUserXmlNode(userName);
 

@@ -269,7 +269,7 @@ namespace DbLoginLib
                     if (node.Name.ToLower() == "password")
                     {
                         sUserXML.Append("<PASSWORD>");
-                        sUserXML.Append(DbLoginIf.GeneratePasswordHash(this.tbxPassword.Text).ToString("X"));
+                        sUserXML.Append(DbLoginIf.GeneratePasswordHash(this.tbxPassword.Text.Trim()).ToString("X8"));
                         sUserXML.Append("</PASSWORD>");
                     }
                     else
