@@ -9,6 +9,7 @@ class FreConfig {
 		if (configureKey == null)
 			throw new Exception("Error in registry.");
 		object valueValue = configureKey.GetValue(valueName);
+		configureKey.Close();
 		if (valueValue == null)
 			throw new Exception("Error in registry.");
 		return valueValue.ToString();

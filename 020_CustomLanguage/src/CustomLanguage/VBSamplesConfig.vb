@@ -15,6 +15,7 @@ Module VBSamplesConfig
 		End If
 
 		Dim regValue As Object = regKey.GetValue(ValueName)
+		regKey.Close()
 		If (regValue Is Nothing) Then
 			Throw New Exception("Error in registry.")
 		End If
