@@ -101,8 +101,11 @@ Partial Public Class VisualComponentsForm
             If result = DialogResult.OK Then
                 doCancel = False
                 enableCommandsAndBasicButtons(False)
-                openImage(openFileDialog.FileNames)
-                enableCommandsAndBasicButtons(True)
+                Try
+                    openImage(openFileDialog.FileNames)
+                Finally
+                    enableCommandsAndBasicButtons(True)
+                End Try
                 ' Shows the first page of the newly loaded images.
                 Synchronizer.PageIndex = 0
             End If
