@@ -27,7 +27,7 @@ Public Class EmailAddForm
         Next
         ' Selecting the first table raises ValueChanged, which fills the field list and sets
         ' mapping.TableName.
-        SrcTableCombo.SelectedIndex = 0
+        If SrcTableCombo.Items.Count > 0 Then SrcTableCombo.SelectedIndex = 0
 
         Dim r As Infragistics.Win.ValueListItem
 
@@ -61,7 +61,7 @@ Public Class EmailAddForm
                 End If
             End If
         Next
-        DestFieldCombo.SelectedIndex = 0
+        If DestFieldCombo.Items.Count > 0 Then DestFieldCombo.SelectedIndex = 0
     End Sub
 
     Private Sub DestFieldCombo_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DestFieldCombo.ValueChanged
@@ -76,7 +76,7 @@ Public Class EmailAddForm
     Private Sub EmailCombo_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EmailCombo.ValueChanged
         ' Relies on EmailCombo holding DefinedMappings in the same order, so the index maps back
         ' to the key.
-        mapping.EmailField = EmailEditorMainForm.DefinedMappings(EmailCombo.SelectedIndex)
+        If EmailCombo.SelectedIndex >= 0 Then mapping.EmailField = EmailEditorMainForm.DefinedMappings(EmailCombo.SelectedIndex)
     End Sub
 
     Private Sub OkUltraButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkUltraButton.Click
