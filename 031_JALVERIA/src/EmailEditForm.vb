@@ -34,6 +34,7 @@ Public Class EmailEditForm
 
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
         ' Saves the raw mapping name, not the localized text.
+        If EmailMapping.SelectedItem Is Nothing Then Return
         mapping.EmailField = CStr(EmailMapping.SelectedItem.DataValue)
         Me.DialogResult = DialogResult.OK
         Me.Close()
