@@ -226,9 +226,9 @@ Public Class EmailEditorMainForm
         UltraListView1.Items.Clear()
         For mapIndex = 0 To myMappings.Count - 1
             Dim thisMapping As EmailMapping = myMappings.Item(mapIndex)
-            ' The key adds the list index to the table name so that the same table mapped twice
-            ' gets distinct keys. For example, "Orders" at index 2 gives "Orders2".
-            thisItem = UltraListView1.Items.Add(thisMapping.TableName & mapIndex)
+            ' The key puts the list index and a separator before the table name so that every row
+            ' gets a distinct key. For example, "Orders" at index 2 gives "2|Orders".
+            thisItem = UltraListView1.Items.Add(mapIndex & "|" & thisMapping.TableName)
             thisItem.Value = thisMapping.TableName
             thisItem.SubItems.Item("Field Name").Value = thisMapping.FieldName
             ' The shown text is the localized resource for the e-mail field. For example, SENDER
@@ -294,10 +294,19 @@ Public Class EmailEditorMainForm
 
         Dim myMap As EmailMapping
         For Each myMap In myMappings
-            mapStr = mapStr + "<EmailMapping><Table>" + myMap.TableName + "</Table><Field>" + myMap.FieldName + "</Field><Email>" + myMap.EmailField + "</Email></EmailMapping>"
+            mapStr = mapStr + "<EmailMapping><Table>" + System.Security.SecurityElement.Escape(myMap.TableName) + "</Table><Field>" + System.Security.SecurityElement.Escape(myMap.FieldName) + "</Field><Email>" + System.Security.SecurityElement.Escape(myMap.EmailField) + "</Email></EmailMapping>"
         Next
 
         Dim status As Integer = DbLoginIf.DbCSGetEnvAppXML("Live", "DbArchive", sb, bufsize)
+        If status = 13 Then
+            sb = New System.Text.StringBuilder(bufsize)
+            status = DbLoginIf.DbCSGetEnvAppXML("Live", "DbArchive", sb, bufsize)
+        End If
+
+        If status <> 0 Then
+            MessageBox.Show(MessageFactory.GetString("PE_ERR_SAVE_MAP", "Unable to save the email mappings"), MessageFactory.GetString("PE_TITLE"))
+            Exit Sub
+        End If
 
         ' The shared doc field is reused here, and its previous contents are replaced by this
         ' load.
@@ -321,6 +330,9 @@ Public Class EmailEditorMainForm
 
         mappingnode.InnerXml = mapStr
         status = DbLoginIf.DbCSSetEnvAppXML("Live", "DbArchive", doc.OuterXml)
+        If status <> 0 Then
+            MessageBox.Show(MessageFactory.GetString("PE_ERR_SAVE_MAP", "Unable to save the email mappings"), MessageFactory.GetString("PE_TITLE"))
+        End If
 
     End Sub
 
@@ -465,9 +477,9 @@ Public Class EmailEditorMainForm
                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbEmail\MainForm", "Height", Me.Height)
             End If
 
-            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbEmail\MainForm", "TableNameWidth", UltraListView1.MainColumn.Width)
-            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbEmail\MainForm", "FieldNameWidth", UltraListView1.SubItemColumns("Field Name").Width)
-            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbEmail\MainForm", "EmailReferenceWidth", UltraListView1.SubItemColumns("Email Mapping").Width)
+            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbEmail\MainForm", "DescWidth", UltraListView1.MainColumn.Width)
+            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbEmail\MainForm", "SrcFieldWidth", UltraListView1.SubItemColumns("Field Name").Width)
+            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbEmail\MainForm", "DestTableWidth", UltraListView1.SubItemColumns("Email Mapping").Width)
         Catch ex As Exception
         End Try
     End Sub

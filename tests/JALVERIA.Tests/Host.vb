@@ -60,6 +60,17 @@ Namespace JALVERIA.Tests
                                 End Sub)
         End Sub
 
+        ''' <summary>Saves a mapping whose field name holds an ampersand and reloads it.</summary>
+        Public Sub SaveAmpersand()
+            DbLoginIf.DbCSSetEnvAppXML("Live", "DbArchive", "<DbArchive><CONFIGURATION><EmailMappings><EmailMapping><Table>LETTER</Table><Field>P&amp;L</Field><Email>SUBJECT</Email></EmailMapping></EmailMappings></CONFIGURATION></DbArchive>")
+            Expect("EmailEditorMainForm", Sub(f)
+                                          Tool(f, "SaveChanges")
+                                          Tool(f, "Refresh")
+                                          Print("reloaded", Rows(f))
+                                          Tool(f, "Exit")
+                                      End Sub)
+        End Sub
+
         ''' <summary>Prints the fields that the add dialog offers for LETTER, then cancels.</summary>
         Public Sub Offers()
             Expect("EmailEditorMainForm", Sub(f)

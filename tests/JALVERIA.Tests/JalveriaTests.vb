@@ -43,6 +43,11 @@ Namespace JALVERIA.Tests
         End Sub
 
         <Fact()> _
+        Public Sub Save_KeepsANameWithAnAmpersand()
+            Assert.Equal(New String() {"reloaded=LETTER.P&L:SUBJECT"}, Run("SaveAmpersand"))
+        End Sub
+
+        <Fact()> _
         Public Sub AddForm_OffersNeitherMappedNorBlobFields()
             Dim offered As New List(Of String)(Run("Offers")(0).Substring("offered=".Length).Split(" "c))
             Assert.Contains("RECIPIENT", offered)
