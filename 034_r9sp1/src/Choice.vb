@@ -49,9 +49,11 @@ Public Class choice
         If askquestion = Windows.Forms.DialogResult.Yes Then
 
             Try
-                ' Errors are ignored, so a missing templic folder or an empty server path never
-                ' blocks closing.
-                My.Computer.FileSystem.DeleteDirectory(main.serverlocation.Text & "\templic", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                ' Errors are ignored, so a missing templic folder never blocks closing. With an
+                ' empty server path nothing is deleted.
+                If main.serverlocation.Text <> "" Then
+                    My.Computer.FileSystem.DeleteDirectory(main.serverlocation.Text & "\templic", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                End If
             Catch ex As Exception
 
             End Try
@@ -89,11 +91,13 @@ Public Class choice
                 ' or ClientPath value leaves the matching box empty.
                 subkey = key.CreateSubKey("Software\ElviRa\X3Integration")
                 appserverpath = subkey.GetValue("ServerPath")
+                subkey.Close()
                 main.serverlocation.Text = appserverpath
 
                 key = Registry.CurrentUser
                 subkey = key.CreateSubKey("Software\ElviRa\X3Integration")
                 clientpath = subkey.GetValue("ClientPath")
+                subkey.Close()
                 main.clientlocation.Text = clientpath
 
                 ' Both server branches set the apps server name to this machine.

@@ -402,7 +402,9 @@ Public Class language
             Try
 
                 ' A missing folder or a delete error is ignored so that closing always proceeds.
-                My.Computer.FileSystem.DeleteDirectory(main.serverlocation.Text & "\templic", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                If main.serverlocation.Text <> "" Then
+                    My.Computer.FileSystem.DeleteDirectory(main.serverlocation.Text & "\templic", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                End If
 
             Catch exc As Exception
             End Try
