@@ -277,12 +277,15 @@ Partial Public Class install
             ' The same Settings key is opened three times, and each value lands in that one key.
             obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\ControlSet001\services\dbcsfaxserver\Settings")
             obj_RegSubKey4.SetValue("SolviFen Home Dir", (main.serverlocation.Text & "\SolviFen"))
+            obj_RegSubKey4.Close()
             obj_reg_HKLM = Registry.LocalMachine
             obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\ControlSet001\services\dbcsfaxserver\Settings")
             obj_RegSubKey4.SetValue("SolviFen Spool Dir", (main.serverlocation.Text & "\SolviFen\spool"))
+            obj_RegSubKey4.Close()
             obj_reg_HKLM = Registry.LocalMachine
             obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\ControlSet001\services\dbcsfaxserver\Settings")
             obj_RegSubKey4.SetValue("Server Name", faxserver.Text)
+            obj_RegSubKey4.Close()
         Catch ex As Exception
         End Try
 
