@@ -165,7 +165,7 @@ Partial Public Class install
                         ElseIf language.languagecb.Text = "Deutsch" Then
                             alldonever2 = "WARNUNG: Das Installationsprogramm nicht gelungen ist, alle SQL-Server zugänglich von diesem Gerät finden " & Chr(13) & Chr(13) & "Wenn Sie sich jedoch bewusst eine Einschränkung in ihrer Entdeckung oder sind sicher, dass es existiert, geben Sie die Adresse in das 'SQL-Servername' Drop-Down-Box und versuchen, die Datenbank zu erstellen." & Chr(13)
                         ElseIf language.languagecb.Text = "Português" Then
-                            alldonever2 = "ADVERTENCIA: El programa de instalación no ha podido localizar ningún servidor SQL accesibles por esta máquina " & Chr(13) & Chr(13) & "Sin embargo, si usted sabe de una restricción en su descubrimiento o la certeza de que existe, escriba su dirección en el nombre del 'Nome do SQL Server' cuadro desplegable y tratar de crear la base de datos." & Chr(13)
+                            alldonever2 = "ATENÇÃO: O programa de instalação não conseguiu localizar nenhum servidor SQL acessível por esta máquina " & Chr(13) & Chr(13) & "No entanto, se você souber de uma restrição na sua descoberta ou tiver certeza de que ele existe, digite o seu endereço na caixa suspensa 'Nome do SQL Server' e tente criar o banco de dados." & Chr(13)
                         End If
                         MsgBox(alldonever2)
                         ' sqlgb is re-enabled only in the not-found branch.
@@ -277,10 +277,12 @@ Partial Public Class install
                 database_testconnection.Visible = True
                 Me.Update()
             ElseIf dbtype.SelectedIndex = 1 Then
-                If solutionsxmltb.Text Is Nothing Then
+                If String.IsNullOrEmpty(solutionsxmltb.Text) Then
                     Dim registryhive As RegistryKey = Registry.CurrentUser
                     Dim regkey As RegistryKey = registryhive.CreateSubKey("Software\ElviRa\X3Integration")
                     Dim x3integrationlocation As String = CStr(regkey.GetValue("solution.xml"))
+                    regkey.Close()
+                    solutionsxmltb.Text = x3integrationlocation
                 End If
                 Try
                     Dim solutionsxmlfile As New System.Xml.XmlDocument()

@@ -357,7 +357,7 @@ Public Class ocr_sql
                         ElseIf language.languagecb.Text = "Deutsch" Then
                             nosqlwarn = "WARNUNG: Das Installationsprogramm nicht gelungen ist, alle SQL-Server zugänglich von diesem Gerät finden " + vbCr + vbCr + "Wenn Sie sich jedoch bewusst eine Einschränkung in ihrer Entdeckung oder sind sicher, dass es existiert, geben Sie die Adresse in das 'SQL-Servername' Drop-Down-Box und versuchen, die Datenbank zu erstellen." + vbCr
                         ElseIf language.languagecb.Text = "Português" Then
-                            nosqlwarn = "ADVERTENCIA: El programa de instalación no ha podido localizar ningún servidor SQL accesibles por esta máquina " + vbCr + vbCr + "Sin embargo, si usted sabe de una restricción en su descubrimiento o la certeza de que existe, escriba su dirección en el nombre del 'Nome do SQL Server' cuadro desplegable y tratar de crear la base de datos." + vbCr
+                            nosqlwarn = "ATENÇÃO: O programa de instalação não conseguiu localizar nenhum servidor SQL acessível por esta máquina " + vbCr + vbCr + "No entanto, se você souber de uma restrição na sua descoberta ou tiver certeza de que ele existe, digite o seu endereço na caixa suspensa 'Nome do SQL Server' e tente criar o banco de dados." + vbCr
                         End If
 
                         MsgBox(nosqlwarn)
