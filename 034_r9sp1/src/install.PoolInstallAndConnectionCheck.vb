@@ -326,6 +326,7 @@ Partial Public Class install
             ' path as just "\Documentation". Any failure here is swallowed.
             key = reg.CreateSubKey("Software\ElviRa\X3Integration")
             value = key.GetValue("X3Install")
+            key.Close()
             System.Diagnostics.Process.Start(value & "\Documentation")
         Catch ex As Exception
         End Try
@@ -451,7 +452,11 @@ Partial Public Class install
 
                     System.Threading.Thread.Sleep(1500)
 
-                    Dim connString As String = "Server=" & sql_instance_name.Text & ";uid=" & sql_sql_user.Text & ";pwd=" & sql_sql_pass.Text & ";"
+                    Dim connBuilder As New SqlConnectionStringBuilder()
+                    connBuilder.DataSource = sql_instance_name.Text
+                    connBuilder.UserID = sql_sql_user.Text
+                    connBuilder.Password = sql_sql_pass.Text
+                    Dim connString As String = connBuilder.ConnectionString
                     Dim myConnection As SqlConnection
                     myConnection = New SqlConnection(connString)
                     myConnection.Open()
@@ -531,7 +536,7 @@ Partial Public Class install
                 ' For Oracle the Data Source comes from databasename, read as a net service name
                 ' or connect string, and sql_instance_name is not used. The X3EDM_DB default is
                 ' also not applied in this branch.
-                Dim myConnString As String = "Data Source=" & databasename.Text & ";User Id=" & sql_sql_user.Text & ";Password=" & sql_sql_pass.Text
+                Dim myConnString As String = (New OracleConnectionStringBuilder With {.DataSource = databasename.Text, .UserID = sql_sql_user.Text, .Password = sql_sql_pass.Text}).ConnectionString
                 ' OracleConnection_X3 is a form-level component that is reused on every test. Its
                 ' connection string is replaced each time before Open.
                 With OracleConnection_X3
@@ -591,9 +596,9 @@ Partial Public Class install
         sql_instance_name.Enabled = True
         sql_auth_type.Enabled = True
 
-        ' With integrated security the user and password boxes stay disabled, because that
-        ' connection string does not use them.
-        If sql_auth_type.SelectedIndex = 0 Then
+        ' With SQL Server integrated security the user and password boxes stay disabled, because
+        ' that connection string does not use them.
+        If sql_auth_type.SelectedIndex = 0 AndAlso dbtype.SelectedIndex <> 1 Then
         Else
             sql_sql_user.Enabled = True
             sql_sql_pass.Enabled = True

@@ -571,7 +571,7 @@ Public Class ocr_sql
 
                 ' This is the same statement as in the Windows branch, run as the SQL login, so
                 ' that login needs permission to create databases.
-                sqlconstring = "Server=" & sql_instance_name.Text & ";Database=;uid=" & sql_sql_user.Text & ";pwd=" & sql_sql_pass.Text & ";"
+                sqlconstring = (New SqlConnectionStringBuilder With {.DataSource = sql_instance_name.Text, .UserID = sql_sql_user.Text, .Password = sql_sql_pass.Text}).ConnectionString
 
                 cn = New SqlConnection(sqlconstring)
                 cn.Open()
@@ -893,7 +893,7 @@ Public Class ocr_sql
 
                 Dim sqlconstring As String = vbNullString
 
-                sqlconstring = "Server=" & sql_instance_name.Text & ";uid=" & sql_sql_user.Text & ";pwd=" & sql_sql_pass.Text & ";"
+                sqlconstring = (New SqlConnectionStringBuilder With {.DataSource = sql_instance_name.Text, .UserID = sql_sql_user.Text, .Password = sql_sql_pass.Text}).ConnectionString
 
                 Dim testcnconnect = New SqlConnection(sqlconstring)
 
