@@ -97,6 +97,7 @@ Partial Public Class install
             ' Source folder of the install files, read from the same key that later records
             ' completion.
             Dim x3install As String = adminpane.GetValue("X3Install")
+            adminpane.Close()
             ' Overwrite is on, so a rerun restores the template dbmail.ini with its default
             ' values, which the Replace calls below need to find.
             My.Computer.FileSystem.CopyDirectory(x3install + "\DbMail Files\DbMail", main.serverlocation.Text + "\DbMail", True)
@@ -198,6 +199,7 @@ Partial Public Class install
             ' Written only after every step above has run. CreateSubKey opens the key if it
             ' already exists.
             success.SetValue("MailServerConfig", "1")
+            success.Close()
             mailAdvanced.Focus()
             mailAdvanced.Enabled = True
             mailclosebutton.Enabled = True
