@@ -167,6 +167,8 @@ Partial Public Class install
             retVal = archive.DbCSInitialiseArchive()
             If retVal < 0 Then
                 MsgBox("Error initialising archive")
+                retVal = archive.DbCSLogoff()
+                archive.ClearDocCache()
                 ' Close does not stop this method, so the Exit Sub is needed to avoid running the
                 ' remaining steps.
                 Me.Close()
