@@ -35,7 +35,7 @@ Partial Public Class install
             sidEveryone = New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.WorldSid, Nothing)
 
             'grant the account full control
-            dirAc.AddAccessRule(New FileSystemAccessRule(sidEveryone, FileSystemRights.FullControl + FileSystemRights.Synchronize, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow))
+            dirAc.AddAccessRule(New FileSystemAccessRule(sidEveryone, FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow))
 
             'apply the modified access rules
             Directory.SetAccessControl(path, dirAc)
@@ -133,9 +133,8 @@ Partial Public Class install
             ' containing solution.xml passes, even where it is only part of a folder or longer
             ' file name.
             If solutionsxmltb.Text.Contains("solution.xml") Then
-                ' Errors while loading or reading the file are caught by the inner handler, which
-                ' leaves the status label unchanged; the outer handler's message is not shown for
-                ' them.
+                ' Errors while loading or reading the file are caught by the inner handler and
+                ' passed on to the outer handler, which shows its message for them.
                 Try
                     Dim xml As New XmlDocument()
                     ' With no resolver, DTDs and external references named in the file are not
@@ -214,7 +213,7 @@ Partial Public Class install
 
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
             Else
@@ -240,7 +239,7 @@ Partial Public Class install
             End If
         Catch ex As Exception
             ' This handler covers failures outside the inner Try, such as the substring test on
-            ' the path.
+            ' the path, and those passed on from the inner handler.
             If language.languagecb.Text = "Français" Then
                 ToolStripStatusLabel1.Text = "ERREUR: S'il vous plaît essayer de nouveau et accédez à solution.xml"
                 Me.Update()
