@@ -646,7 +646,7 @@ Partial Public Class install
             arrLines(14) = "X3 Webserver: " & x3webservername.Text & " on port " & x3webserverport.Text
             arrLines(15) = "Print Server: " & x3printservername.Text & " on port " & x3printserverport.Text
             arrLines(16) = ""
-            arrLines(17) = "DbWebQ httpd.conf: " & main.serverlocation.Text & "\" & "EDMAPACHE\conf\httpd.conf"
+            arrLines(17) = "DbWebQ httpd.conf: " & main.serverlocation.Text & "\" & "Process\EDMAPACHE\conf\httpd.conf"
             Dim objWriter As New System.IO.StreamWriter(DbSetupLogFile)
             Dim count As Integer = 0
             Do While (count <= 17)
