@@ -59,7 +59,7 @@ Partial Public Class install
                     ' The connection names no database because the target database does not exist
                     ' yet. It opens on the login's default database instead.
                     Dim conStr As String = "Server=" + sql_instance_name.Text + ";Database=;Trusted_Connection = Yes"
-                    Dim connection As New System.Data.SqlClient.SqlConnection(conStr)
+                    Using connection As New System.Data.SqlClient.SqlConnection(conStr)
                     connection.Open()
                     Dim command As SqlClient.SqlCommand = connection.CreateCommand()
                     ' Inside a bracketed T-SQL identifier, a closing bracket is escaped by
@@ -67,6 +67,7 @@ Partial Public Class install
                     Dim dbName As String = "CREATE DATABASE [" + databasename.Text.Replace("]", "]]") + "]"
                     command.CommandText = dbName
                     command.ExecuteNonQuery()
+                    End Using
                     ' Copies the connection details to the ocr_sql form. A failure here is ignored
                     ' and does not undo the database creation.
                     Try
@@ -95,16 +96,17 @@ Partial Public Class install
                 Me.Update()
                 System.Threading.Thread.Sleep(1500)
                 Try
-                    Dim conStr As String = "Server=" + sql_instance_name.Text + ";Database=;uid=" + sql_sql_user.Text + ";pwd=" + sql_sql_pass.Text + ";"
-                    Dim connection As New System.Data.SqlClient.SqlConnection(conStr)
+                    Dim conStr As String = (New SqlClient.SqlConnectionStringBuilder With {.DataSource = sql_instance_name.Text, .UserID = sql_sql_user.Text, .Password = sql_sql_pass.Text}).ConnectionString
+                    Using connection As New System.Data.SqlClient.SqlConnection(conStr)
                     connection.Open()
                     Dim command As SqlClient.SqlCommand = connection.CreateCommand()
                     Dim dbName As String = "CREATE DATABASE [" + databasename.Text.Replace("]", "]]") + "]"
                     command.CommandText = dbName
                     command.ExecuteNonQuery()
+                    End Using
                     Try
                         ocr_sql.sql_instance_name.Text = sql_instance_name.Text
-                        ocr_sql.sql_sql_pass.Text = sql_sql_user.Text
+                        ocr_sql.sql_sql_user.Text = sql_sql_user.Text
                         ocr_sql.sql_sql_pass.Text = sql_sql_pass.Text
                     Catch ex As Exception
 
@@ -182,7 +184,7 @@ Partial Public Class install
         newKey = regKeyCU.CreateSubKey("Software\ElviRa\X3Integration")
         Dim ocrinstallsourcelocation As String = CType(newKey.GetValue("X3Install"), String)
         Try
-            My.Computer.FileSystem.CopyDirectory(ocrinstallsourcelocation + "\DbArchive\Server", main.serverlocation.Text + "\DbArchive")
+            My.Computer.FileSystem.CopyDirectory(ocrinstallsourcelocation + "\DbArchive\Server", main.serverlocation.Text + "\DbArchive", True)
         Catch ex As Exception
         End Try
         If dbtype.SelectedIndex = 0 Then
@@ -313,10 +315,9 @@ Partial Public Class install
             myProcessStartInfo1.FileName = Quote(Quote(main.serverlocation.Text + "\DbArchive\DbCSArchiveServerSQL.exe"))
             myProcessStartInfo1.Arguments = "-install " + Chr(34) + dbwritesvcname + Chr(34) + " " + Chr(34) + dbwritepermission + Chr(34) + " " + Chr(34) + dbwriteinifile + Chr(34) + ""
             myProcessStartInfo1.WindowStyle = ProcessWindowStyle.Hidden
-            ' Process.Start does not wait for -install to finish. The sc calls that follow can
-            ' therefore reach the service before its registration is complete, and any error they
-            ' raise is swallowed.
-            Process.Start(myProcessStartInfo1)
+            ' The -install process is waited on, so the sc calls that follow reach a service whose
+            ' registration is complete. Any error they raise is swallowed.
+            Process.Start(myProcessStartInfo1).WaitForExit()
             Try
                 ' The query service runs a copy of the same binary under the Read file name. The
                 ' copy must exist before the second -install runs, and the sc and
@@ -332,7 +333,7 @@ Partial Public Class install
             myProcessStartInfo2.FileName = Quote(Quote(main.serverlocation.Text + "\DbArchive\DbCSArchiveServerSQLRead.exe"))
             myProcessStartInfo2.Arguments = "-install " + Chr(34) + dbQUERYsvcname + Chr(34) + " " + Chr(34) + dbQUERYpermission + Chr(34) + " " + Chr(34) + dbQUERYinifile + Chr(34) + ""
             myProcessStartInfo2.WindowStyle = ProcessWindowStyle.Hidden
-            Process.Start(myProcessStartInfo2)
+            Process.Start(myProcessStartInfo2).WaitForExit()
             Try
                 My.Computer.FileSystem.DeleteFile(main.serverlocation.Text + "\DbArchive\_TABLES.dat")
                 My.Computer.FileSystem.DeleteFile(main.serverlocation.Text + "\DbArchive\_tables.ini")
@@ -822,7 +823,7 @@ Partial Public Class install
                 Lnes(1) = "cd /d " + Quote(main.serverlocation.Text + "\DbArchive\")
                 ' The service name is quoted because it contains spaces. The ini path is passed as
                 ' the final argument.
-                Lnes(2) = "CacheClean.exe -install " + Chr(34) + "DbArchive: Cache Cleaner" + Chr(34) + " " + main.serverlocation.Text + "\DbArchive\cacheclean.ini"
+                Lnes(2) = "CacheClean.exe -install " + Chr(34) + "DbArchive: Cache Cleaner" + Chr(34) + " " + Quote(main.serverlocation.Text + "\DbArchive\cacheclean.ini")
                 Dim CatchCleanBatchWriteLoc As New System.IO.StreamWriter(sBatchLoc)
                 For index As Integer = 0 To Lnes.Length - 1 Step 1
                     CatchCleanBatchWriteLoc.WriteLine(Lnes(index))
