@@ -24,8 +24,7 @@ Partial Public Class install
         ' The text box mirrors the slider, so a value of 30 shows as "30" and the status reads
         ' "every 30 seconds".
         pdfpollingtb.Text = CStr(TrackBar1.Value)
-        ' Italiano and Polski have no branch here, so for them the status label keeps its previous
-        ' text.
+        ' Each supported interface language has its own branch for the status label text.
         If language.languagecb.Text = "English" Then
             ToolStripStatusLabel1.Text = "Polling " + importfolder.Text + " every " + pdfpollingtb.Text + " seconds."
         ElseIf language.languagecb.Text = "Français" Then
@@ -36,6 +35,10 @@ Partial Public Class install
             ToolStripStatusLabel1.Text = "Comprobación de " + importfolder.Text + " cada " + pdfpollingtb.Text + " segundos"
         ElseIf language.languagecb.Text = "Português" Then
             ToolStripStatusLabel1.Text = "Verificando " + importfolder.Text + " a cada " + pdfpollingtb.Text + " segundos"
+        ElseIf language.languagecb.Text = "Italiano" Then
+            ToolStripStatusLabel1.Text = "Controllo di " + importfolder.Text + " ogni " + pdfpollingtb.Text + " secondi"
+        ElseIf language.languagecb.Text = "Polski" Then
+            ToolStripStatusLabel1.Text = "Sprawdzanie " + importfolder.Text + " co " + pdfpollingtb.Text + " sekund"
         End If
         Update()
     End Sub
