@@ -255,6 +255,13 @@ Public Class mail_advanced
             ' lines on.
             System.IO.File.WriteAllText(copyfrom, System.IO.File.ReadAllText(copyfrom).Replace(";PRINT_LINE", "PRINT_LINE"))
         Catch ex As Exception
+            ToolStripStatusLabel1.Text = ex.Message
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+            mailadvancedlogogb.Enabled = True
+            logosettings()
+            testlogosettings()
+            maillogoadvancedclose.Enabled = True
+            Exit Sub
         End Try
 
         ' Sleep blocks the UI thread, so no repaint happens until the calls to Me.Update that
@@ -270,6 +277,13 @@ Public Class mail_advanced
             ' is open.
             System.IO.File.WriteAllText(copyto2, System.IO.File.ReadAllText(copyto2).Replace("[LOGOLOCATION]", logoimage.Text))
         Catch ex As Exception
+            ToolStripStatusLabel1.Text = ex.Message
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+            mailadvancedlogogb.Enabled = True
+            logosettings()
+            testlogosettings()
+            maillogoadvancedclose.Enabled = True
+            Exit Sub
         End Try
 
         Me.Update()
@@ -314,6 +328,7 @@ Public Class mail_advanced
         windir = Environment.GetEnvironmentVariable("SystemRoot")
         default_file = windir & "\DbMail.ini"
 
+        Try
         If securitycombo.SelectedIndex = 0 Then
             ' Each Replace matches only the commented-out key, so it changes the line only while
             ' the leading ";" is still there. After one run the keys are live, and a later run
@@ -338,6 +353,14 @@ Public Class mail_advanced
             System.IO.File.WriteAllText(default_file, System.IO.File.ReadAllText(default_file).Replace(";AuthPassword=", "AuthPassword=" & authpwd.Text))
 
         End If
+        Catch ex As Exception
+            ToolStripStatusLabel1.Text = ex.Message
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+            authgb.Enabled = True
+            mailadvancedapply.Enabled = True
+            mailadvancedclose.Enabled = True
+            Exit Sub
+        End Try
 
         If language.languagecb.Text = "English" Then
             statuslabeltext = "Applying settings ..."
@@ -512,6 +535,12 @@ Public Class mail_advanced
                 sw.Close()
                 Thread.Sleep(500)
             Catch ex As Exception
+                ToolStripStatusLabel1.Text = ex.Message
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
+                mailadvanceddrgb.Enabled = True
+                maildefreplyadvancedapply.Enabled = True
+                maildefemailadvancedclose.Enabled = True
+                Exit Sub
             End Try
 
 

@@ -267,6 +267,19 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub MailAdvancedWithoutDbMailIniSaysSoAndStaysUsable()
+        UseServer()
+        Dim advanced = Wizard.Forms.mail_advanced
+        advanced.Show()
+        advanced.securitycombo.SelectedIndex = 1
+        Using screens As New Screens
+            Screens.Handle(advanced, "mailadvancedapply_Click")
+            Assert.NotEmpty(screens.Messages)
+        End Using
+        Assert.True(advanced.authgb.Enabled And advanced.mailadvancedclose.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub ClientCheckAsksTheSignInServerForItsLicences()
         UseServer()
         Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData))
