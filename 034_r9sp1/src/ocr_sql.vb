@@ -534,17 +534,19 @@ Public Class ocr_sql
                 sqlconstring = "Server=" & sql_instance_name.Text & ";Database=;Trusted_Connection = Yes"
 
                 cn = New SqlConnection(sqlconstring)
-                cn.Open()
-                cmd = cn.CreateCommand
+                Using cn
+                    cn.Open()
+                    cmd = cn.CreateCommand
 
-                ' Doubling any ] keeps the whole text as one bracketed identifier, so OCR]DB
-                ' becomes [OCR]]DB]. The database takes the server's default file settings. If a
-                ' database of that name already exists, the statement fails and the catch below
-                ' reports it, and nothing is written to the registry.
-                sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
+                    ' Doubling any ] keeps the whole text as one bracketed identifier, so OCR]DB
+                    ' becomes [OCR]]DB]. The database takes the server's default file settings. If a
+                    ' database of that name already exists, the statement fails and the catch below
+                    ' reports it, and nothing is written to the registry.
+                    sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
 
-                cmd.CommandText = sSQL
-                cmd.ExecuteNonQuery()
+                    cmd.CommandText = sSQL
+                    cmd.ExecuteNonQuery()
+                End Using
 
             ElseIf sql_auth_type.SelectedIndex = 1 Then
 
@@ -574,13 +576,15 @@ Public Class ocr_sql
                 sqlconstring = (New SqlConnectionStringBuilder With {.DataSource = sql_instance_name.Text, .UserID = sql_sql_user.Text, .Password = sql_sql_pass.Text}).ConnectionString
 
                 cn = New SqlConnection(sqlconstring)
-                cn.Open()
-                cmd = cn.CreateCommand
+                Using cn
+                    cn.Open()
+                    cmd = cn.CreateCommand
 
-                sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
+                    sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
 
-                cmd.CommandText = sSQL
-                cmd.ExecuteNonQuery()
+                    cmd.CommandText = sSQL
+                    cmd.ExecuteNonQuery()
+                End Using
 
             End If
 
@@ -655,7 +659,7 @@ Public Class ocr_sql
 
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
 
             ToolStripStatusLabel1.Text = built
@@ -695,9 +699,9 @@ Public Class ocr_sql
             Dim dbasetext As String
             Dim errormessage As String
 
-            ' Any failure from opening the connection or from CREATE DATABASE ends here. The
-            ' registry is left untouched and the group box is re-enabled so the details can be
-            ' corrected and retried.
+            ' Any failure from opening the connection, from CREATE DATABASE or from writing the
+            ' registry ends here. Setup is not marked finished and the group box is re-enabled so
+            ' the details can be corrected and retried.
             If language.languagecb.Text = "English" Then
                 dbasetext = "ERROR: Failed to create " + ocr_sql_database.Text + " SQL database"
                 errormessage = "ERROR: An attempt to create the SQL database " + ocr_sql_database.Text + " has failed." + vbCr + vbCr + "Please ensure you have entered the details correctly and try again." + vbCr
