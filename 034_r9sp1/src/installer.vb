@@ -198,7 +198,7 @@ Partial Public Class install
                     Me.Update()
                     Try
                         Shell("msiexec /i " & Quote(x3InstallFolder & "\DbCapture\DbCapComms.msi") & " TARGETDIR=" & Quote(main.serverlocation.Text & "\DbCapture Communications Server") & " /qn", AppWinStyle.MinimizedFocus, True)
-                        Dim fileName As String = Quote(Quote(main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"))
+                        Dim fileName As String = main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"
                         Dim args As String = "-install 31450 " & Quote("DbCapture: Communication Service")
                         Dim psi As New ProcessStartInfo()
                         psi.FileName = fileName
@@ -355,7 +355,7 @@ Partial Public Class install
                     Me.Update()
                     'Begin automatic registration of PDF Template
                     Try
-                        Dim pintheappath As String = Quote(Quote(main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"))
+                        Dim pintheappath As String = main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"
                         Dim pintheargs As String = "-debug 31450@any -queueupdate"
                         Dim pintheapst As New ProcessStartInfo()
                         pintheapst.FileName = pintheappath

@@ -180,9 +180,9 @@ Public Class updatemode
 
         ' The whole update runs on the UI thread. The Me.Update() calls are what repaint the
         ' status label and progress bar between steps, because no messages are pumped until this
-        ' handler returns. An exception that escapes the inner Try blocks lands in the outer empty
-        ' Catch, which ends the run with Update, Back and Close still disabled and without the
-        ' UPDATED registry mark.
+        ' handler returns. An exception that escapes the inner Try blocks lands in the outer
+        ' Catch, which shows the error, enables Update, Back and Close again and ends the run
+        ' without the UPDATED registry mark.
         Try
             Dim actualinstallsettings As String
 
@@ -238,8 +238,8 @@ Public Class updatemode
             Else
                 'TURN OFF INSTALL BUTTON
                 updatebutton.Enabled = False
-                ' Back and Close stay disabled until the end of a run; an exception that reaches
-                ' the outer Catch leaves them disabled.
+                ' Back and Close stay disabled until the end of a run or until an exception
+                ' reaches the outer Catch.
                 backbutton.Enabled = False
                 closebutton.Enabled = False
                 Me.Update()
@@ -445,7 +445,7 @@ Public Class updatemode
                         ' already exists, and then the delete and the fresh copy in this Try are
                         ' skipped too. The delete has to come before the second copy because that
                         ' copy also does not overwrite.
-                        My.Computer.FileSystem.CopyFile(x3install & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
+                        My.Computer.FileSystem.CopyFile(main.serverlocation.Text & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
                         My.Computer.FileSystem.DeleteFile(main.serverlocation.Text & "\dbpdf\DBPDF.def")
                         My.Computer.FileSystem.CopyFile(x3install & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def")
                     Catch ex As Exception
@@ -687,8 +687,8 @@ Public Class updatemode
                             ' its path into the DbWebQ.ini beside it. Example: "DbWebQ httpd.conf:
                             ' D:\Web\conf\httpd.conf" becomes D:\Web\cgi-bin\DbWebQ.ini. The
                             ' prefix replace expects exactly one space after the colon. When no
-                            ' line matches, strmgtyp still holds the last line read and is used as
-                            ' the path. A failed read lands in the Catch, which records the
+                            ' line matches, strline stays empty, so the path is empty and the
+                            ' write fails. A failed read lands in the Catch, which records the
                             ' failure text.
                             Dim StreamRead As New System.IO.StreamReader(main.serverlocation.Text & "\logs\x3installation.log")
                             While StreamRead.EndOfStream = False
@@ -699,7 +699,7 @@ Public Class updatemode
                                 End If
                             End While
                             StreamRead.Close()
-                            dbwebqdotini.Text = strmgtyp
+                            dbwebqdotini.Text = strline
                             Me.Update()
                             dbwebqdotini.Text = dbwebqdotini.Text.Replace("DbWebQ httpd.conf: ", "")
                             dbwebqdotini.Text = dbwebqdotini.Text.Replace("conf\httpd.conf", "cgi-bin\DbWebQ.ini")
@@ -775,7 +775,7 @@ Public Class updatemode
                     ' REPLACE KEY REFERENCES (PROCESSPATH,V1PATH,APPSERVER,WEBDBSERVER)
                     For Each def As String In System.IO.Directory.GetFiles(main.serverlocation.Text & "\Process\", "*.*")
                         ' This loop and the ones after it sit outside any inner Try, so one file
-                        ' that cannot be read or written ends the whole update at the outer empty
+                        ' that cannot be read or written ends the whole update at the outer
                         ' Catch. [PROCESSPATH] gets single backslashes while [V1PATH] gets doubled
                         ' ones. [APPSERVERPORT] is always 31491, the same port written into
                         ' DbWebQ.ini and servers.txt. [WEBSERVER] and [WEBSERVERPORT] come from
@@ -912,9 +912,9 @@ Public Class updatemode
 
                         rawlines(1) = "cd /d " & Quote(main.serverlocation.Text & "\DbArchive\")
 
-                        ' The service name is quoted, but the ini path is passed without Quote,
-                        ' unlike the folder on the line above.
-                        rawlines(2) = "CacheClean.exe -install ""DbArchive: Cache Cleaner"" " & main.serverlocation.Text & "\DbArchive\cacheclean.ini"
+                        ' The service name is quoted, and the ini path is passed with Quote,
+                        ' like the folder on the line above.
+                        rawlines(2) = "CacheClean.exe -install ""DbArchive: Cache Cleaner"" " & Quote(main.serverlocation.Text & "\DbArchive\cacheclean.ini")
 
                         Dim writerfile As New System.IO.StreamWriter(filepath)
 
@@ -923,9 +923,9 @@ Public Class updatemode
                         Next
                         writerfile.Close()
 
-                        ' The install batch runs without waiting, so the service may still be
-                        ' registering when the description is written and the start is attempted.
-                        Shell(Quote(main.serverlocation.Text & "\installcc.bat"), AppWinStyle.Hide, False)
+                        ' The install batch is waited on, so the service is registered before
+                        ' the description is written and the start is attempted.
+                        Shell(Quote(main.serverlocation.Text & "\installcc.bat"), AppWinStyle.Hide, True)
 
                     Catch
                     End Try
@@ -965,10 +965,10 @@ Public Class updatemode
                     End Try
 
                     Dim dbcapserver As Boolean
-                    ' The DbCapture stop sequence has no inner Try. ServiceController.Stop throws
-                    ' when a service is not installed or is already stopped, and WaitForStatus
-                    ' throws TimeoutException after 10 seconds. Either one ends the update before
-                    ' the client tools and the UPDATED mark.
+                    ' Each DbCapture stop has its own Try. ServiceController.Stop throws when a
+                    ' service is not installed or is already stopped, and WaitForStatus throws
+                    ' TimeoutException after 10 seconds. Either one is ignored and the next
+                    ' service is stopped.
                     dbcapserver = My.Computer.FileSystem.DirectoryExists(main.serverlocation.Text & "\DbCapture")
 
                     ' UPDATE DBCAPTURE IF EXISTS
@@ -979,38 +979,53 @@ Public Class updatemode
                         Dim NotStarted As New ServiceProcess.ServiceController
                         NotStarted.ServiceName = "DbCapComms"
                         Dim TimeSpan As New TimeSpan(0, 0, 10)
-                        NotStarted.Stop()
-                        NotStarted.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan)
+                        Try
+                            NotStarted.Stop()
+                            NotStarted.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan)
+                        Catch
+                        End Try
                         Me.Update()
                         'STOP SERVICE
                         Dim NotStarted13 As New ServiceProcess.ServiceController
                         NotStarted13.ServiceName = "DbCSCaptureServer"
                         Dim TimeSpan13 As New TimeSpan(0, 0, 10)
-                        NotStarted13.Stop()
-                        NotStarted13.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan13)
+                        Try
+                            NotStarted13.Stop()
+                            NotStarted13.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan13)
+                        Catch
+                        End Try
 
                         Me.Update()
                         'STOP SERVICE
                         Dim NotStarted12 As New ServiceProcess.ServiceController
                         NotStarted12.ServiceName = "DbCSCaptureServerExport"
                         Dim TimeSpan12 As New TimeSpan(0, 0, 10)
-                        NotStarted12.Stop()
-                        NotStarted12.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan12)
+                        Try
+                            NotStarted12.Stop()
+                            NotStarted12.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan12)
+                        Catch
+                        End Try
                         Me.Update()
 
                         'STOP SERVICE
                         Dim NotStarted15 As New ServiceProcess.ServiceController
                         NotStarted15.ServiceName = "DbCapturePDFFileWatcher"
                         Dim TimeSpan15 As New TimeSpan(0, 0, 10)
-                        NotStarted15.Stop()
-                        NotStarted15.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan15)
+                        Try
+                            NotStarted15.Stop()
+                            NotStarted15.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan15)
+                        Catch
+                        End Try
                         Me.Update()
                         'STOP SERVICE
                         Dim NotStarted16 As New ServiceProcess.ServiceController
                         NotStarted16.ServiceName = "DbCSCaptureServerUnpack"
                         Dim TimeSpan16 As New TimeSpan(0, 0, 10)
-                        NotStarted16.Stop()
-                        NotStarted16.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan16)
+                        Try
+                            NotStarted16.Stop()
+                            NotStarted16.WaitForStatus(ServiceProcess.ServiceControllerStatus.Stopped, TimeSpan16)
+                        Catch
+                        End Try
                         Me.Update()
 
                         System.Threading.Thread.Sleep(1000)
@@ -1072,7 +1087,7 @@ Public Class updatemode
                             'Start DbCapcomms.exe -d queueupdate
                             Dim Info As New ProcessStartInfo
 
-                            Info.FileName = Quote(Quote(main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"))
+                            Info.FileName = main.serverlocation.Text & "\DbCapture Communications Server\DbCapComms.exe"
 
                             ' DbCapComms runs once with -queueupdate for four seconds and is then
                             ' ended by name. The DbCapComms service was stopped above, so the kill
@@ -1102,6 +1117,9 @@ Public Class updatemode
                             notstarted20.Start()
                             notstarted20.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, timespan20)
                             Me.Update()
+                        Catch
+                        End Try
+                        Try
                             'START SERVICE
                             Dim notstarted19 As New ServiceProcess.ServiceController
                             notstarted19.ServiceName = "DbCSCaptureServerExport"
@@ -1109,6 +1127,9 @@ Public Class updatemode
                             notstarted19.Start()
                             notstarted19.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, timespan19)
                             Me.Update()
+                        Catch
+                        End Try
+                        Try
                             'START SERVICE
                             Dim notstarted17 As New ServiceProcess.ServiceController
                             notstarted17.ServiceName = "DbCapturePDFFileWatcher"
@@ -1116,6 +1137,9 @@ Public Class updatemode
                             notstarted17.Start()
                             notstarted17.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, timespan17)
                             Me.Update()
+                        Catch
+                        End Try
+                        Try
                             'START SERVICE
                             Dim notstarted18 As New ServiceProcess.ServiceController
                             notstarted18.ServiceName = "DbCSCaptureServerUnpack"
@@ -1123,6 +1147,9 @@ Public Class updatemode
                             notstarted18.Start()
                             notstarted18.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, timespan18)
                             Me.Update()
+                        Catch
+                        End Try
+                        Try
                             'START SERVICE
                             Dim notstarted14 As New ServiceProcess.ServiceController
                             notstarted14.ServiceName = "DbCapComms"
@@ -1184,7 +1211,7 @@ Public Class updatemode
                         ' Delete comes before the copy because CopyFile here does not overwrite.
                         ' An existing .PRER10UPDATE file makes the first copy throw and skips the
                         ' other two.
-                        My.Computer.FileSystem.CopyFile(x3install & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
+                        My.Computer.FileSystem.CopyFile(main.serverlocation.Text & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
                         My.Computer.FileSystem.DeleteFile(main.serverlocation.Text & "\dbpdf\DBPDF.def")
                         My.Computer.FileSystem.CopyFile(x3install & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def")
                     Catch
@@ -1875,7 +1902,8 @@ Public Class updatemode
                 ElseIf language.languagecb.Text = "Português" Then
                     scwaitdone = "Operação concluída." & vbCr
                 End If
-                ' Back, Close and Advanced are enabled again only when the run reaches this point.
+                ' Advanced is enabled again only when the run reaches this point; Back and Close
+                ' are also enabled again by the outer Catch.
                 ToolStripStatusLabel1.Text = scwaitdone
                 closebutton.Enabled = True
                 backbutton.Enabled = True
@@ -1884,6 +1912,11 @@ Public Class updatemode
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message)
+            updatebutton.Enabled = True
+            backbutton.Enabled = True
+            closebutton.Enabled = True
+            Me.Update()
         End Try
 
     End Sub

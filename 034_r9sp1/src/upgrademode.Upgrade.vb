@@ -11,8 +11,8 @@ Partial Public Class upgrademode
     ''' thread. Afterwards it always shows the mail settings dialog and the install dialog, whether
     ''' the upgrade ran, was skipped or stopped part way. Most steps sit in their own Try with an
     ''' empty Catch, so a failing step is passed over and the next one still runs. A step outside an
-    ''' inner Try that throws lands in the outer Catch, which skips every remaining upgrade step,
-    ''' including writing the UPDATED marker.
+    ''' inner Try that throws lands in the outer Catch, which shows the error and skips every
+    ''' remaining upgrade step, including writing the UPDATED marker.
     ''' </summary>
     Private Sub upgradenextbutton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upgradenextbutton.Click
 
@@ -773,41 +773,56 @@ Partial Public Class upgrademode
                     'install dbcapture
                     Dim directory_exists1 As Boolean
                     directory_exists1 = My.Computer.FileSystem.DirectoryExists(main.serverlocation.Text + "\DbCapture")
-                    ' This is outside an inner Try. If any of the five capture services is missing
-                    ' or already stopped, Stop throws and the outer Catch skips the rest of the
-                    ' upgrade. DbCapComms is stopped first and started last.
+                    ' Each stop has its own Try, so a capture service that is missing or already
+                    ' stopped is skipped and the next one is stopped. DbCapComms is stopped first
+                    ' and started last.
                     If directory_exists1 = True Then
 
                         'SHUT THE CAPTURE SERVICES .
                         Dim capserviceName As New ServiceController
                         capserviceName.ServiceName = "DbCapComms"
                         Dim timeout1 As New TimeSpan(0, 0, 10)
-                        capserviceName.Stop()
-                        capserviceName.WaitForStatus(ServiceControllerStatus.Stopped, timeout1)
+                        Try
+                            capserviceName.Stop()
+                            capserviceName.WaitForStatus(ServiceControllerStatus.Stopped, timeout1)
+                        Catch ex As Exception
+                        End Try
                         Me.Update()
                         Dim capserviceNameDbCSCaptureServer As New ServiceController
                         capserviceNameDbCSCaptureServer.ServiceName = "DbCSCaptureServer"
                         Dim timeout1DbCSCaptureServer As New TimeSpan(0, 0, 10)
-                        capserviceNameDbCSCaptureServer.Stop()
-                        capserviceNameDbCSCaptureServer.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCSCaptureServer)
+                        Try
+                            capserviceNameDbCSCaptureServer.Stop()
+                            capserviceNameDbCSCaptureServer.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCSCaptureServer)
+                        Catch ex As Exception
+                        End Try
                         Me.Update()
                         Dim capserviceNameDbCSCaptureServerExport As New ServiceController
                         capserviceNameDbCSCaptureServerExport.ServiceName = "DbCSCaptureServerExport"
                         Dim timeout1DbCSCaptureServerExport As New TimeSpan(0, 0, 10)
-                        capserviceNameDbCSCaptureServerExport.Stop()
-                        capserviceNameDbCSCaptureServerExport.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCSCaptureServerExport)
+                        Try
+                            capserviceNameDbCSCaptureServerExport.Stop()
+                            capserviceNameDbCSCaptureServerExport.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCSCaptureServerExport)
+                        Catch ex As Exception
+                        End Try
                         Me.Update()
                         Dim capserviceNameDbCapturePDFFileWatcher As New ServiceController
                         capserviceNameDbCapturePDFFileWatcher.ServiceName = "DbCapturePDFFileWatcher"
                         Dim timeout1DbCapturePDFFileWatcher As New TimeSpan(0, 0, 10)
-                        capserviceNameDbCapturePDFFileWatcher.Stop()
-                        capserviceNameDbCapturePDFFileWatcher.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCapturePDFFileWatcher)
+                        Try
+                            capserviceNameDbCapturePDFFileWatcher.Stop()
+                            capserviceNameDbCapturePDFFileWatcher.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCapturePDFFileWatcher)
+                        Catch ex As Exception
+                        End Try
                         Me.Update()
                         Dim capserviceNameDbCSCaptureServerUnpack As New ServiceController
                         capserviceNameDbCSCaptureServerUnpack.ServiceName = "DbCSCaptureServerUnpack"
                         Dim timeout1DbCSCaptureServerUnpack As New TimeSpan(0, 0, 10)
-                        capserviceNameDbCSCaptureServerUnpack.Stop()
-                        capserviceNameDbCSCaptureServerUnpack.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCSCaptureServerUnpack)
+                        Try
+                            capserviceNameDbCSCaptureServerUnpack.Stop()
+                            capserviceNameDbCSCaptureServerUnpack.WaitForStatus(ServiceControllerStatus.Stopped, timeout1DbCSCaptureServerUnpack)
+                        Catch ex As Exception
+                        End Try
                         Me.Update()
                         System.Threading.Thread.Sleep(1000)
 
@@ -891,7 +906,9 @@ Partial Public Class upgrademode
                             capserviceNameDbCSCaptureServer1.Start()
                             capserviceNameDbCSCaptureServer1.WaitForStatus(ServiceControllerStatus.Running, timeout1DbCSCaptureServer1)
                             Me.Update()
-
+                        Catch ex As Exception
+                        End Try
+                        Try
                             'Start DbCSCaptureServerExport
                             Dim capserviceNameDbCSCaptureServerExport1 As New ServiceController
                             capserviceNameDbCSCaptureServerExport1.ServiceName = "DbCSCaptureServerExport"
@@ -899,7 +916,9 @@ Partial Public Class upgrademode
                             capserviceNameDbCSCaptureServerExport1.Start()
                             capserviceNameDbCSCaptureServerExport1.WaitForStatus(ServiceControllerStatus.Running, timeout1DbCSCaptureServerExport1)
                             Me.Update()
-
+                        Catch ex As Exception
+                        End Try
+                        Try
                             'Start DbCapturePDFFileWatcher
                             Dim capserviceNameDbCapturePDFFileWatcher1 As New ServiceController
                             capserviceNameDbCapturePDFFileWatcher1.ServiceName = "DbCapturePDFFileWatcher"
@@ -907,7 +926,9 @@ Partial Public Class upgrademode
                             capserviceNameDbCapturePDFFileWatcher1.Start()
                             capserviceNameDbCapturePDFFileWatcher1.WaitForStatus(ServiceControllerStatus.Running, timeout1DbCapturePDFFileWatcher1)
                             Me.Update()
-
+                        Catch ex As Exception
+                        End Try
+                        Try
                             'Start DbCSCaptureServerUnpack
                             Dim capserviceNameDbCSCaptureServerUnpack1 As New ServiceController
                             capserviceNameDbCSCaptureServerUnpack1.ServiceName = "DbCSCaptureServerUnpack"
@@ -915,7 +936,9 @@ Partial Public Class upgrademode
                             capserviceNameDbCSCaptureServerUnpack1.Start()
                             capserviceNameDbCSCaptureServerUnpack1.WaitForStatus(ServiceControllerStatus.Running, timeout1DbCSCaptureServerUnpack1)
                             Me.Update()
-
+                        Catch ex As Exception
+                        End Try
+                        Try
                             'Start DbCapComms Service
                             Dim capserviceNameDbCapComms As New ServiceController
                             capserviceNameDbCapComms.ServiceName = "DbCapComms"
@@ -1558,6 +1581,7 @@ Partial Public Class upgrademode
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
         ' Reached after a full, skipped or aborted upgrade alike. The form is hidden while the

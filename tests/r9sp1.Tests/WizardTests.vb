@@ -181,6 +181,19 @@ Public Class WizardTests
         Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "Process.PRER10UPDATE", "old.def")))
         Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
         Assert.True(File.Exists(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
+        Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateThatFailsShowsWhyAndFreesItsButtons()
+        UseServer()
+        Dim update = Wizard.Forms.updatemode
+        Using screens As New Screens
+            Screens.Handle(update, "Button1_Click")
+            Assert.NotEmpty(screens.Messages)
+        End Using
+        Assert.Null(Registry.GetValue(SETTINGS, "UPDATED", Nothing))
+        Assert.True(update.updatebutton.Enabled And update.backbutton.Enabled And update.closebutton.Enabled)
     End Sub
 
     <Fact>
