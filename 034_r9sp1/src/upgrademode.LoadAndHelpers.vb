@@ -90,7 +90,7 @@ Partial Public Class upgrademode
             backbutton.Text = "< Voltar"
             upgradenextbutton.Text = "Próximo >"
             closebutton.Text = "Fechar"
-            ToolStripStatusLabel1.Text = "Warten auf Benutzereingaben ..."
+            ToolStripStatusLabel1.Text = "Aguardando a entrada do usuário ..."
             Me.Update()
         End If
     End Sub
