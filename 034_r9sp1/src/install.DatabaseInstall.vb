@@ -194,7 +194,7 @@ Partial Public Class install
                 sgkLM = Microsoft.Win32.Registry.LocalMachine
                 ' The description is set under the key named after the service binary, ahead of
                 ' the -install further down.
-                sgkNew = sgkLM.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSArchiveServerSQL")
+                sgkNew = sgkLM.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCSArchiveServerSQL")
                 sgkNew.SetValue("description", "Provides write access to the EDM file repository")
             Catch ex As Exception
             End Try
@@ -202,7 +202,7 @@ Partial Public Class install
                 Dim sgkLM As Microsoft.Win32.RegistryKey
                 Dim sgkNew As Microsoft.Win32.RegistryKey
                 sgkLM = Microsoft.Win32.Registry.LocalMachine
-                sgkNew = sgkLM.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSArchiveServerSQLRead")
+                sgkNew = sgkLM.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCSArchiveServerSQLRead")
                 sgkNew.SetValue("description", "Provides read access to the EDM file repository")
             Catch ex As Exception
             End Try
@@ -211,7 +211,7 @@ Partial Public Class install
                 Dim sgkLM As Microsoft.Win32.RegistryKey
                 Dim sgkNew As Microsoft.Win32.RegistryKey
                 sgkLM = Microsoft.Win32.Registry.LocalMachine
-                sgkNew = sgkLM.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSArchiveServerOracle")
+                sgkNew = sgkLM.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCSArchiveServerOracle")
                 sgkNew.SetValue("description", "Provides write access to the EDM file repository")
             Catch ex As Exception
             End Try
@@ -219,7 +219,7 @@ Partial Public Class install
                 Dim sgkLM As Microsoft.Win32.RegistryKey
                 Dim sgkNew As Microsoft.Win32.RegistryKey
                 sgkLM = Microsoft.Win32.Registry.LocalMachine
-                sgkNew = sgkLM.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSArchiveServerOracleRead")
+                sgkNew = sgkLM.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCSArchiveServerOracleRead")
                 sgkNew.SetValue("description", "Provides read access to the EDM file repository")
             Catch ex As Exception
             End Try
@@ -829,10 +829,10 @@ Partial Public Class install
                     CatchCleanBatchWriteLoc.WriteLine(Lnes(index))
                 Next
                 CatchCleanBatchWriteLoc.Close()
-                Shell("cmd /c " & Quote(main.serverlocation.Text + "\installcc.bat"), AppWinStyle.Hide, False)
+                Shell("cmd /c " & Quote(main.serverlocation.Text + "\installcc.bat"), AppWinStyle.Hide, True)
             Catch ex As Exception
             End Try
-            ' The install batch file was started without waiting, so this pause comes before the
+            ' The install batch file is waited on, so the service is registered before the
             ' description is set and the service is started. The batch file is deleted only after
             ' the start attempt.
             System.Threading.Thread.Sleep(500)
@@ -840,7 +840,7 @@ Partial Public Class install
                 Dim sgkLM As Microsoft.Win32.RegistryKey
                 Dim sgkNew As Microsoft.Win32.RegistryKey
                 sgkLM = Microsoft.Win32.Registry.LocalMachine
-                sgkNew = sgkLM.CreateSubKey("SYSTEM\ControlSet001\services\CacheClean")
+                sgkNew = sgkLM.CreateSubKey("SYSTEM\CurrentControlSet\services\CacheClean")
                 sgkNew.SetValue("description", "Periodically polling pre designated cache areas and clearing them of files")
             Catch ex As Exception
             End Try

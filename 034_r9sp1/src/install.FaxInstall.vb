@@ -195,8 +195,8 @@ Partial Public Class install
         Try
             ' Any failure here, for example from missing rights on HKLM, is swallowed and the
             ' install carries on.
-            My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Control\Session Manager\Environment", "SolviFen", (main.serverlocation.Text & "\SolviFen\"))
-            My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Control\Session Manager\Environment", "SolviFen_SPOOL", (main.serverlocation.Text & "\SolviFen\spool\"))
+            My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Control\Session Manager\Environment", "SolviFen", (main.serverlocation.Text & "\SolviFen\"))
+            My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Control\Session Manager\Environment", "SolviFen_SPOOL", (main.serverlocation.Text & "\SolviFen\spool\"))
         Catch ex As Exception
         End Try
 
@@ -263,10 +263,10 @@ Partial Public Class install
             ' Get our "starting point"  
             obj_RegHLM = Registry.LocalMachine
             ' Create our Sub-Key  
-            obj_RegSubKey1 = obj_RegHLM.CreateSubKey("SYSTEM\ControlSet001\Services\dbcsfaxserver")
+            obj_RegSubKey1 = obj_RegHLM.CreateSubKey("SYSTEM\CurrentControlSet\Services\dbcsfaxserver")
             obj_RegSubKey1.SetValue("description", "This service allows clients to have connectivity to the fax server")
             obj_RegHLM = Registry.LocalMachine
-            obj_RegSubKey1 = obj_RegHLM.CreateSubKey("SYSTEM\ControlSet001\Services\SolviFenScheduler")
+            obj_RegSubKey1 = obj_RegHLM.CreateSubKey("SYSTEM\CurrentControlSet\Services\SolviFenScheduler")
             obj_RegSubKey1.SetValue("description", "The SolviFen Scheduler (DbFaxd) is the service which physically communicates with the modem and sends the faxes")
         Catch ex As Exception
         End Try
@@ -275,15 +275,15 @@ Partial Public Class install
             Dim obj_RegSubKey4 As RegistryKey ' Sub-Key  
             obj_reg_HKLM = Registry.LocalMachine
             ' The same Settings key is opened three times, and each value lands in that one key.
-            obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\ControlSet001\services\dbcsfaxserver\Settings")
+            obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\CurrentControlSet\services\dbcsfaxserver\Settings")
             obj_RegSubKey4.SetValue("SolviFen Home Dir", (main.serverlocation.Text & "\SolviFen"))
             obj_RegSubKey4.Close()
             obj_reg_HKLM = Registry.LocalMachine
-            obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\ControlSet001\services\dbcsfaxserver\Settings")
+            obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\CurrentControlSet\services\dbcsfaxserver\Settings")
             obj_RegSubKey4.SetValue("SolviFen Spool Dir", (main.serverlocation.Text & "\SolviFen\spool"))
             obj_RegSubKey4.Close()
             obj_reg_HKLM = Registry.LocalMachine
-            obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\ControlSet001\services\dbcsfaxserver\Settings")
+            obj_RegSubKey4 = obj_reg_HKLM.CreateSubKey("SYSTEM\CurrentControlSet\services\dbcsfaxserver\Settings")
             obj_RegSubKey4.SetValue("Server Name", faxserver.Text)
             obj_RegSubKey4.Close()
         Catch ex As Exception

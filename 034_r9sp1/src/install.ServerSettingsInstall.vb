@@ -228,7 +228,7 @@ Partial Public Class install
             ServerSubKey = ServerKey.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
             ServerSubKey.SetValue("ServerPort", "32000")
             ServerKey = Registry.LocalMachine
-            ServerSubKey = ServerKey.CreateSubKey("SYSTEM\ControlSet001\Services\DbLoginServer")
+            ServerSubKey = ServerKey.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbLoginServer")
             ServerSubKey.SetValue("description", "DbLogin consolidates the management and configuration of the EDM products")
         Catch ex As Exception
         End Try

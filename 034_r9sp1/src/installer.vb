@@ -217,13 +217,13 @@ Partial Public Class install
                     Dim serviceKey As Microsoft.Win32.RegistryKey
                     Try
                         servicesRoot = Microsoft.Win32.Registry.LocalMachine
-                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServerUnpack")
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCSCaptureServerUnpack")
                         serviceKey.SetValue("description", "This service controls the main DbCapture PDF Unpacking process")
-                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServer")
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCSCaptureServer")
                         serviceKey.SetValue("description", "This service controls the main DbCapture process")
-                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCSCaptureServerExport")
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCSCaptureServerExport")
                         serviceKey.SetValue("description", "This service controls the main DbCapture Export process")
-                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCapComms")
+                        serviceKey = servicesRoot.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCapComms")
                         serviceKey.SetValue("description", "This service controls the main DbCapture Communication process on port 31450")
                     Catch ex As Exception
 
@@ -736,7 +736,7 @@ Partial Public Class install
                     Dim pdfWatcherRoot As Microsoft.Win32.RegistryKey
                     Dim pdfWatcherServiceKey As Microsoft.Win32.RegistryKey
                     pdfWatcherRoot = Microsoft.Win32.Registry.LocalMachine
-                    pdfWatcherServiceKey = pdfWatcherRoot.CreateSubKey("SYSTEM\ControlSet001\Services\DbCapturePDFFileWatcher")
+                    pdfWatcherServiceKey = pdfWatcherRoot.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbCapturePDFFileWatcher")
                     pdfWatcherServiceKey.SetValue("description", "Periodically polls the " & importfolder.Text & " directory for PDF files that meet the requirements of the integration. When found they are processed and added to the DbCapture system.")
 
                     Thread.Sleep(1000)

@@ -936,10 +936,10 @@ Public Class updatemode
                     Try
                         ' CHANGE REGEDIT
                         Dim IN_Reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine
-                        ' Writes to HKLM under ControlSet001, not CurrentControlSet, which needs
-                        ' administrator rights. The key name has to match the "CacheClean" service
+                        ' Writes to HKLM under CurrentControlSet, which needs administrator
+                        ' rights. The key name has to match the "CacheClean" service
                         ' name started below.
-                        Dim IN_Key As Microsoft.Win32.RegistryKey = IN_Reg.CreateSubKey("SYSTEM\ControlSet001\services\CacheClean")
+                        Dim IN_Key As Microsoft.Win32.RegistryKey = IN_Reg.CreateSubKey("SYSTEM\CurrentControlSet\services\CacheClean")
 
                         Call IN_Key.SetValue("description", "Periodically polling pre designated cache areas and clearing them of files")
 

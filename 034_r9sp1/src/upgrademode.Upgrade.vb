@@ -307,7 +307,7 @@ Partial Public Class upgrademode
                         ' The three calls share one Try. CopyFile without overwrite throws when
                         ' DBPDF.def.PRER10UPDATE already exists, and then the old DBPDF.def is
                         ' neither deleted nor replaced.
-                        My.Computer.FileSystem.CopyFile(keyvalue & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
+                        My.Computer.FileSystem.CopyFile(main.serverlocation.Text & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
                         My.Computer.FileSystem.DeleteFile(main.serverlocation.Text & "\dbpdf\DBPDF.def")
                         My.Computer.FileSystem.CopyFile(keyvalue & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def")
                     Catch ex As Exception
@@ -733,16 +733,15 @@ Partial Public Class upgrademode
                         Dim bfile1 As String = main.serverlocation.Text + "\" + "installcc.bat"
                         ' The batch registers CacheClean.exe as a service, with the quoted display
                         ' name and the ini path as its last argument.
-                        Dim aTemp1() As String = {"cd\", "cd /d " + Quote(main.serverlocation.Text + "\" + "DbArchive\"), "CacheClean.exe -install ""DbArchive: Cache Cleaner"" " + main.serverlocation.Text + "\DbArchive\cacheclean.ini"}
+                        Dim aTemp1() As String = {"cd\", "cd /d " + Quote(main.serverlocation.Text + "\" + "DbArchive\"), "CacheClean.exe -install ""DbArchive: Cache Cleaner"" " + Quote(main.serverlocation.Text + "\DbArchive\cacheclean.ini")}
                         Dim bfile2 As New System.IO.StreamWriter(bfile1)
                         For k = 0 To 2
                             bfile2.WriteLine(aTemp1(k))
                         Next
                         bfile2.Close()
-                        ' Not waited on: the registry write, the service start and the batch
-                        ' delete follow after fixed 500 ms pauses, whether or not the batch has
-                        ' finished.
-                        Shell(Quote(main.serverlocation.Text + "\" + "installcc.bat"), vbHide)
+                        ' Waited on, so the registry write, the service start and the batch
+                        ' delete follow only after the batch has finished.
+                        Shell(Quote(main.serverlocation.Text + "\" + "installcc.bat"), vbHide, True)
                     Catch ex As Exception
                     End Try
                     System.Threading.Thread.Sleep(500)
@@ -750,7 +749,7 @@ Partial Public Class upgrademode
                         Dim regkey42 As RegistryKey = Registry.LocalMachine
                         ' Writes under HKLM, which needs administrator rights. CreateSubKey
                         ' creates the key even when the service was not registered.
-                        Dim regkey43 = regkey42.CreateSubKey("SYSTEM\ControlSet001\services\CacheClean")
+                        Dim regkey43 = regkey42.CreateSubKey("SYSTEM\CurrentControlSet\services\CacheClean")
                         regkey43.SetValue("description", "Periodically polling pre designated cache areas and clearing them of files")
 
                     Catch ex As Exception
@@ -881,7 +880,7 @@ Partial Public Class upgrademode
                             ' waited on; after a fixed 4-second pause, killprocess is called
                             ' before the services are started again.
                             Dim RegisterServer As New ProcessStartInfo
-                            RegisterServer.FileName = Quote(Quote(main.serverlocation.Text + "\DbCapture Communications Server\DbCapComms.exe"))
+                            RegisterServer.FileName = main.serverlocation.Text + "\DbCapture Communications Server\DbCapComms.exe"
 
                             RegisterServer.Arguments = "-debug 31450@any -queueupdate"
                             RegisterServer.WindowStyle = ProcessWindowStyle.Hidden
@@ -997,7 +996,7 @@ Partial Public Class upgrademode
                     End Try
                     'DBPDF def file update
                     Try
-                        My.Computer.FileSystem.CopyFile(keyvalue & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
+                        My.Computer.FileSystem.CopyFile(main.serverlocation.Text & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def.PRER10UPDATE")
                         My.Computer.FileSystem.DeleteFile(main.serverlocation.Text & "\dbpdf\DBPDF.def")
                         My.Computer.FileSystem.CopyFile(keyvalue & "\dbpdf\DBPDF.def", main.serverlocation.Text & "\dbpdf\DBPDF.def")
                     Catch ex As Exception

@@ -235,6 +235,7 @@ Public Class WizardTests
         UseServer()
         Directory.CreateDirectory(Path.Combine(server, "dbpdf"))
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchive", "Defs", "V1_SETTINGS.def"), Path.Combine(server, "dbpdf", "V1_SETTINGS.def"))
+        File.WriteAllText(Path.Combine(server, "dbpdf", "DBPDF.def"), "R9")
         Dim offered As New List(Of String)
         Using upgrade As New r9sp1.upgrademode, screens As New Screens
             screens.Actions("install") = Sub(f)
@@ -248,6 +249,7 @@ Public Class WizardTests
         End Using
         Assert.Equal("R10", Registry.GetValue(SETTINGS, "UPDATED", Nothing))
         Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
+        Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
         Assert.Empty(offered)
     End Sub
 
