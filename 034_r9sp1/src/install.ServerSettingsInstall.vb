@@ -50,13 +50,13 @@ Partial Public Class install
         Catch ex As Exception
         End Try
         Try
-            ' Kept in a Try because setting index 0 on an empty list throws.
-            poolaliascb.SelectedIndex = 0
+            ' ObjectCollection.Remove does nothing when "X3" is not in the list.
+            poolaliascb.Items.Remove("X3")
         Catch ex As Exception
         End Try
         Try
-            ' ObjectCollection.Remove does nothing when "X3" is not in the list.
-            poolaliascb.Items.Remove("X3")
+            ' Kept in a Try because setting index 0 on an empty list throws.
+            poolaliascb.SelectedIndex = 0
         Catch ex As Exception
         End Try
 

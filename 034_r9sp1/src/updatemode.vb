@@ -2082,11 +2082,16 @@ Public Class updatemode
                         ' FOLDER ID
                         Dim fnodelist As Xml.XmlNodeList = fdoc.GetElementsByTagName("FOLDER")
 
+                        poolaliascb.Items.Clear()
                         For Each felement As Xml.XmlElement In fnodelist
-                            ' Items are not cleared first, so browsing again appends every folder
-                            ' ID a second time.
                             poolaliascb.Items.Add(felement.GetAttribute("ID"))
                         Next
+                    Catch ex As Exception
+
+                    End Try
+                    Try
+                        ' Keeps the X3 folder ID out of the pool alias choices.
+                        poolaliascb.Items.Remove("X3")
                     Catch ex As Exception
 
                     End Try
@@ -2097,18 +2102,13 @@ Public Class updatemode
                     Catch ex As Exception
 
                     End Try
-                    Try
-                        ' Keeps the X3 folder ID out of the pool alias choices.
-                        poolaliascb.Items.Remove("X3")
-                    Catch ex As Exception
-
-                    End Try
                     ' Overwrites whatever alias name was typed, on every successful browse. Index
                     ' 0 of langcbbox is "ENG".
                     poolaliasname.Text = "WSDEMOPRM"
                     langcbbox.SelectedIndex = 0
                     Me.Update()
                 Catch ex As Exception
+                    Throw
                 End Try
             Else
                 If language.languagecb.Text = "Français" Then

@@ -95,6 +95,7 @@ Partial Public Class upgrademode
                         mydoc9.XmlResolver = Nothing
                         mydoc9.Load((foldersxmltb.Text))
                         Dim nodes9 As XmlNodeList = mydoc9.GetElementsByTagName("FOLDER")
+                        poolaliascb.Items.Clear()
                         For Each elem As XmlElement In nodes9
                             ' GetAttribute returns an empty string for a FOLDER without an ID
                             ' attribute, so such a folder adds a blank entry.
@@ -103,15 +104,15 @@ Partial Public Class upgrademode
                     Catch ex As Exception
 
                     End Try
+                    Try
+                        poolaliascb.Items.Remove("X3")
+                    Catch ex As Exception
+
+                    End Try
                     ' This throws when the list is empty; the catch lets the defaults below still
                     ' be set.
                     Try
                         poolaliascb.SelectedIndex = 0
-                    Catch ex As Exception
-
-                    End Try
-                    Try
-                        poolaliascb.Items.Remove("X3")
                     Catch ex As Exception
 
                     End Try
@@ -123,6 +124,7 @@ Partial Public Class upgrademode
                     GroupBox2.Enabled = True
                     Me.Update()
                 Catch ex As Exception
+                    Throw
                 End Try
             Else
 
