@@ -17,6 +17,7 @@ Module VBSamplesConfig
             Throw New Exception("Error in registry.")
         End If
         Dim ValueObj As Object = key.GetValue(ValueName)
+        key.Close()
         ' GetValue returns Nothing only when the value is absent. A value that exists but is empty
         ' comes back as an empty string.
         If (ValueObj Is Nothing) Then
