@@ -15,6 +15,7 @@ class FreConfig
       throw new Exception("Error in registry.");
     
     Object value = key.GetValue(valueName);
+    key.Close();
     if (value == null)
       throw new Exception("Error in registry.");
 

@@ -27,6 +27,7 @@ Module VBSamplesConfig
 
         ' Get value from registry  
         Dim objValue = RegKey.GetValue(ValueName)
+        RegKey.Close()
 
         If (objValue Is Nothing) Then
             ' "Error in registry." 
