@@ -165,8 +165,15 @@ namespace DbScanner
                 }
                 // These two settings are set whenever both registry values are present, even if
                 // the icon and logo files do not exist.
+                try
+                {
                 ConfigurationManager.AppSettings.Set("ApplicationIcon", Path.Combine(skinpath, "favicon.ico"));
                 ConfigurationManager.AppSettings.Set("BranchLogo", Path.Combine(skinpath, "masterlogo.jpg"));
+                }
+                catch (NotSupportedException)
+                {
+                    // AppSettings is read-only: the app.config values stand.
+                }
             }
             #endregion
             UIFactory.Instance.InitializeResource();
