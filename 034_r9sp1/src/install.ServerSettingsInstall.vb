@@ -50,13 +50,13 @@ Partial Public Class install
         Catch ex As Exception
         End Try
         Try
-            ' Kept in a Try because setting index 0 on an empty list throws.
-            poolaliascb.SelectedIndex = 0
+            ' ObjectCollection.Remove does nothing when "X3" is not in the list.
+            poolaliascb.Items.Remove("X3")
         Catch ex As Exception
         End Try
         Try
-            ' ObjectCollection.Remove does nothing when "X3" is not in the list.
-            poolaliascb.Items.Remove("X3")
+            ' Kept in a Try because setting index 0 on an empty list throws.
+            poolaliascb.SelectedIndex = 0
         Catch ex As Exception
         End Try
 
@@ -228,7 +228,7 @@ Partial Public Class install
             ServerSubKey = ServerKey.CreateSubKey("SOFTWARE\ElviRa\DbLogin")
             ServerSubKey.SetValue("ServerPort", "32000")
             ServerKey = Registry.LocalMachine
-            ServerSubKey = ServerKey.CreateSubKey("SYSTEM\ControlSet001\Services\DbLoginServer")
+            ServerSubKey = ServerKey.CreateSubKey("SYSTEM\CurrentControlSet\Services\DbLoginServer")
             ServerSubKey.SetValue("description", "DbLogin consolidates the management and configuration of the EDM products")
         Catch ex As Exception
         End Try
@@ -646,7 +646,7 @@ Partial Public Class install
             arrLines(14) = "X3 Webserver: " & x3webservername.Text & " on port " & x3webserverport.Text
             arrLines(15) = "Print Server: " & x3printservername.Text & " on port " & x3printserverport.Text
             arrLines(16) = ""
-            arrLines(17) = "DbWebQ httpd.conf: " & main.serverlocation.Text & "\" & "EDMAPACHE\conf\httpd.conf"
+            arrLines(17) = "DbWebQ httpd.conf: " & main.serverlocation.Text & "\" & "Process\EDMAPACHE\conf\httpd.conf"
             Dim objWriter As New System.IO.StreamWriter(DbSetupLogFile)
             Dim count As Integer = 0
             Do While (count <= 17)

@@ -357,7 +357,7 @@ Public Class ocr_sql
                         ElseIf language.languagecb.Text = "Deutsch" Then
                             nosqlwarn = "WARNUNG: Das Installationsprogramm nicht gelungen ist, alle SQL-Server zugänglich von diesem Gerät finden " + vbCr + vbCr + "Wenn Sie sich jedoch bewusst eine Einschränkung in ihrer Entdeckung oder sind sicher, dass es existiert, geben Sie die Adresse in das 'SQL-Servername' Drop-Down-Box und versuchen, die Datenbank zu erstellen." + vbCr
                         ElseIf language.languagecb.Text = "Português" Then
-                            nosqlwarn = "ADVERTENCIA: El programa de instalación no ha podido localizar ningún servidor SQL accesibles por esta máquina " + vbCr + vbCr + "Sin embargo, si usted sabe de una restricción en su descubrimiento o la certeza de que existe, escriba su dirección en el nombre del 'Nome do SQL Server' cuadro desplegable y tratar de crear la base de datos." + vbCr
+                            nosqlwarn = "ATENÇÃO: O programa de instalação não conseguiu localizar nenhum servidor SQL acessível por esta máquina " + vbCr + vbCr + "No entanto, se você souber de uma restrição na sua descoberta ou tiver certeza de que ele existe, digite o seu endereço na caixa suspensa 'Nome do SQL Server' e tente criar o banco de dados." + vbCr
                         End If
 
                         MsgBox(nosqlwarn)
@@ -534,17 +534,19 @@ Public Class ocr_sql
                 sqlconstring = "Server=" & sql_instance_name.Text & ";Database=;Trusted_Connection = Yes"
 
                 cn = New SqlConnection(sqlconstring)
-                cn.Open()
-                cmd = cn.CreateCommand
+                Using cn
+                    cn.Open()
+                    cmd = cn.CreateCommand
 
-                ' Doubling any ] keeps the whole text as one bracketed identifier, so OCR]DB
-                ' becomes [OCR]]DB]. The database takes the server's default file settings. If a
-                ' database of that name already exists, the statement fails and the catch below
-                ' reports it, and nothing is written to the registry.
-                sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
+                    ' Doubling any ] keeps the whole text as one bracketed identifier, so OCR]DB
+                    ' becomes [OCR]]DB]. The database takes the server's default file settings. If a
+                    ' database of that name already exists, the statement fails and the catch below
+                    ' reports it, and nothing is written to the registry.
+                    sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
 
-                cmd.CommandText = sSQL
-                cmd.ExecuteNonQuery()
+                    cmd.CommandText = sSQL
+                    cmd.ExecuteNonQuery()
+                End Using
 
             ElseIf sql_auth_type.SelectedIndex = 1 Then
 
@@ -571,16 +573,18 @@ Public Class ocr_sql
 
                 ' This is the same statement as in the Windows branch, run as the SQL login, so
                 ' that login needs permission to create databases.
-                sqlconstring = "Server=" & sql_instance_name.Text & ";Database=;uid=" & sql_sql_user.Text & ";pwd=" & sql_sql_pass.Text & ";"
+                sqlconstring = (New SqlConnectionStringBuilder With {.DataSource = sql_instance_name.Text, .UserID = sql_sql_user.Text, .Password = sql_sql_pass.Text}).ConnectionString
 
                 cn = New SqlConnection(sqlconstring)
-                cn.Open()
-                cmd = cn.CreateCommand
+                Using cn
+                    cn.Open()
+                    cmd = cn.CreateCommand
 
-                sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
+                    sSQL = "CREATE DATABASE [" + ocr_sql_database.Text.Replace("]", "]]") + "]"
 
-                cmd.CommandText = sSQL
-                cmd.ExecuteNonQuery()
+                    cmd.CommandText = sSQL
+                    cmd.ExecuteNonQuery()
+                End Using
 
             End If
 
@@ -655,7 +659,7 @@ Public Class ocr_sql
 
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
 
             ToolStripStatusLabel1.Text = built
@@ -695,9 +699,9 @@ Public Class ocr_sql
             Dim dbasetext As String
             Dim errormessage As String
 
-            ' Any failure from opening the connection or from CREATE DATABASE ends here. The
-            ' registry is left untouched and the group box is re-enabled so the details can be
-            ' corrected and retried.
+            ' Any failure from opening the connection, from CREATE DATABASE or from writing the
+            ' registry ends here. Setup is not marked finished and the group box is re-enabled so
+            ' the details can be corrected and retried.
             If language.languagecb.Text = "English" Then
                 dbasetext = "ERROR: Failed to create " + ocr_sql_database.Text + " SQL database"
                 errormessage = "ERROR: An attempt to create the SQL database " + ocr_sql_database.Text + " has failed." + vbCr + vbCr + "Please ensure you have entered the details correctly and try again." + vbCr
@@ -893,7 +897,7 @@ Public Class ocr_sql
 
                 Dim sqlconstring As String = vbNullString
 
-                sqlconstring = "Server=" & sql_instance_name.Text & ";uid=" & sql_sql_user.Text & ";pwd=" & sql_sql_pass.Text & ";"
+                sqlconstring = (New SqlConnectionStringBuilder With {.DataSource = sql_instance_name.Text, .UserID = sql_sql_user.Text, .Password = sql_sql_pass.Text}).ConnectionString
 
                 Dim testcnconnect = New SqlConnection(sqlconstring)
 

@@ -63,6 +63,12 @@ namespace DbLoginAdminConsole.Tests
         }
 
         [Fact]
+        public void UserSettings_DefaultLanguagePicked_TreeShowsItAndItIsStored()
+        {
+            Assert.Equal(new[] { "node=DefaultLanguage - French", "stored=fr-FR" }, Run("AdminJobs.Language").ToArray());
+        }
+
+        [Fact]
         public void Tokens_NoLicensedNamedTokens_AllocationRefused_LoggedOnUsersListed()
         {
             List<string> lines = Run("AdminJobs.Tokens");
@@ -75,7 +81,7 @@ namespace DbLoginAdminConsole.Tests
         public void Tokens_LicensedNamedLimit_TwoAllocated_OneMoreRefused()
         {
             Assert.Equal(new[] { "allocate=OK", "box=No more than 2 tokens can be allocated.", "box=Do you want to save your changes?",
-                "one more=Cancel", "stored=admin 1024 1", "stored=jdoe 1024 1" }, Run("AdminJobs.NamedTokens").ToArray());
+                "kept=None", "box=Do you want to save your changes?", "one more=Cancel", "stored=admin 1024 1", "stored=jdoe 1024 1" }, Run("AdminJobs.NamedTokens").ToArray());
         }
 
         [Fact]

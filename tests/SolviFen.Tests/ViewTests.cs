@@ -177,6 +177,73 @@ namespace SolviFen.Tests
         }
     
 
+        /// <summary>The server's fax ini edited from the comms list's context menu and confirmed.</summary>
+        public static void CommsJob(string[] args)
+        {
+            Host.Connect();
+            new ServerBC().UpdateServerList(new List<Server> { new Server("localhost", SolviFenConstants.DEFAULT_PORT) });
+            On<FaxMessageView>(f => { Field<RichTextBox>(f, "rtxtTextDisplay").Text = "[general]\nretries=3\n"; Press(f, "btnOK_Click"); });
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                CommsConfigView view = new CommsConfigView();
+                view.Shown += delegate { Call(view, "EditFaxIni"); view.Close(); };
+                view.ShowDialog();
+                Boxes(boxes);
+            }
+            string file = "";
+            new FaxSettingBC().DbCSFaxGetIniFile(SolviFenConstants.hServer, FaxSetting.FaxIniType, ref file);
+            Host.Print("fax ini", File.ReadAllText(file).Trim().Replace("\n", "|"));
+        }
+
+        [Fact]
+        public void CommsView_SavesTheEditedFaxIni()
+        {
+            Assert.Equal(new[] { "fax ini=[general]|retries=3" }, Host.Run("ViewTests.CommsJob"));
+        }
+
+        /// <summary>A letter above U+7FFF, as Hangul, typed into a name field.</summary>
+        public static void KeyJob(string[] args)
+        {
+            KeyPressEventArgs e = new KeyPressEventArgs('\uAC00');
+            ValidationHelper.Name_KeyPress(null, e);
+            Host.Print("taken", !e.Handled);
+        }
+
+        [Fact]
+        public void NameField_TakesAHangulLetter()
+        {
+            Assert.Equal(new[] { "taken=True" }, Host.Run("ViewTests.KeyJob"));
+        }
+
+        /// <summary>The overlays screen of an administrator with a graphics editor: Edit ticked, then unticked, each seen on reopening.</summary>
+        public static void OverlayJob(string[] args)
+        {
+            Host.Connect();
+            string folder = Path.Combine(Environment.GetEnvironmentVariable("DBCSFAX_STORE"), "overlays");
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, "logo.tif"), "");
+            SolviFenConstants.AdministrationMode = true;
+            new FaxSettingBC().UpdateGraphicsEditorPath("editor");
+            for (int i = 0; i < 3; i++)
+            {
+                OverlaysView view = OverlaysView.CreateInst;
+                view.Shown += delegate
+                {
+                    Infragistics.Win.UltraWinEditors.UltraCheckEditor edit = Field<Infragistics.Win.UltraWinEditors.UltraCheckEditor>(view, "chkEdit");
+                    if (i > 0) Host.Print("edit", edit.Checked);
+                    edit.Checked = i == 0;
+                    view.Close();
+                };
+                view.ShowDialog();
+            }
+        }
+
+        [Fact]
+        public void OverlaysView_KeepsTheEditChoice()
+        {
+            Assert.Equal(new[] { "edit=True", "edit=False" }, Host.Run("ViewTests.OverlayJob"));
+        }
+
         /// <summary>
         /// The command line as Main reads it: RQ:, FE: and TI: send the request file as the print
         /// driver's job (service mode); RQ: alone with a missing file reports it and opens the console.

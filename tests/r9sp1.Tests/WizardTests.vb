@@ -181,6 +181,19 @@ Public Class WizardTests
         Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "Process.PRER10UPDATE", "old.def")))
         Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
         Assert.True(File.Exists(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
+        Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateThatFailsShowsWhyAndFreesItsButtons()
+        UseServer()
+        Dim update = Wizard.Forms.updatemode
+        Using screens As New Screens
+            Screens.Handle(update, "Button1_Click")
+            Assert.NotEmpty(screens.Messages)
+        End Using
+        Assert.Null(Registry.GetValue(SETTINGS, "UPDATED", Nothing))
+        Assert.True(update.updatebutton.Enabled And update.backbutton.Enabled And update.closebutton.Enabled)
     End Sub
 
     <Fact>
@@ -222,6 +235,7 @@ Public Class WizardTests
         UseServer()
         Directory.CreateDirectory(Path.Combine(server, "dbpdf"))
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchive", "Defs", "V1_SETTINGS.def"), Path.Combine(server, "dbpdf", "V1_SETTINGS.def"))
+        File.WriteAllText(Path.Combine(server, "dbpdf", "DBPDF.def"), "R9")
         Dim offered As New List(Of String)
         Using upgrade As New r9sp1.upgrademode, screens As New Screens
             screens.Actions("install") = Sub(f)
@@ -235,6 +249,7 @@ Public Class WizardTests
         End Using
         Assert.Equal("R10", Registry.GetValue(SETTINGS, "UPDATED", Nothing))
         Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
+        Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
         Assert.Empty(offered)
     End Sub
 
@@ -264,6 +279,19 @@ Public Class WizardTests
         Dim ini As String = File.ReadAllText(Path.Combine(server, "DbMail.ini"))
         Assert.Contains("AuthMethod=LOGIN", ini)
         Assert.Contains("AuthUsername=mailer", ini)
+    End Sub
+
+    <Fact>
+    Public Sub MailAdvancedWithoutDbMailIniSaysSoAndStaysUsable()
+        UseServer()
+        Dim advanced = Wizard.Forms.mail_advanced
+        advanced.Show()
+        advanced.securitycombo.SelectedIndex = 1
+        Using screens As New Screens
+            Screens.Handle(advanced, "mailadvancedapply_Click")
+            Assert.NotEmpty(screens.Messages)
+        End Using
+        Assert.True(advanced.authgb.Enabled And advanced.mailadvancedclose.Enabled)
     End Sub
 
     <Fact>
