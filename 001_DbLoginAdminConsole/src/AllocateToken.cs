@@ -727,8 +727,8 @@ namespace DbLogin.AdminConsole
                     e.Cancel = true;
                     if (grid.ActiveRow.HasPrevSibling())
                     {
-                        UltraGridRow nextSibling = grid.ActiveRow.GetSibling(SiblingRow.Previous);
-                        grid.ActiveCell = nextSibling.Cells[1];
+                        UltraGridRow previousSibling = grid.ActiveRow.GetSibling(SiblingRow.Previous);
+                        grid.ActiveCell = previousSibling.Cells[1];
                         grid.PerformAction(UltraGridAction.EnterEditMode, false, false);
                     }
                     break;
