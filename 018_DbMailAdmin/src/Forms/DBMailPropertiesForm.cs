@@ -1396,13 +1396,7 @@ namespace DbMailAdmin.Forms
                     }
                     else
                     {
-                        // These are the defaults for a new file. The authorisation items are added
-                        // here because LoadINIFile, which adds them otherwise, is not called.
-                        txtLogFile.Text = "c:\\dbmail.log";
-                        cboAuthorisation.Items.Add("NONE");
-                        cboAuthorisation.Items.Add("LOGIN");
-                        cboAuthorisation.Value = "NONE";
-                        txtDefaultMime.Text = "application/octet-stream";
+                        ApplyNewFileDefaults();
                     }
                 }
                 else
@@ -1428,11 +1422,7 @@ namespace DbMailAdmin.Forms
                         {
                             if (arrTemp == null)
                                 MessageBox.Show(ZALBEREN.Globalization.MessageFactory.GetString("WarningAccessINIFile"), "DbMailAdmin", MessageBoxButtons.OK, MessageBoxIcon.Warning);
-                            txtLogFile.Text = "c:\\dbmail.log";
-                            cboAuthorisation.Items.Add("NONE");
-                            cboAuthorisation.Items.Add("LOGIN");
-                            cboAuthorisation.Value = "NONE";
-                            txtDefaultMime.Text = "application/octet-stream";
+                            ApplyNewFileDefaults();
                         }
 
                         // The temp copy is removed whether or not the load ran. Attributes are
@@ -1446,14 +1436,22 @@ namespace DbMailAdmin.Forms
                     }
                     else
                     {
-                        txtLogFile.Text = "c:\\dbmail.log";
-                        cboAuthorisation.Items.Add("NONE");
-                        cboAuthorisation.Items.Add("LOGIN");
-                        cboAuthorisation.Value = "NONE";
-                        txtDefaultMime.Text = "application/octet-stream";
+                        ApplyNewFileDefaults();
                     }
                 }
             }
+        }
+        /// <summary>
+        /// The defaults for a new file. The authorisation items are added here because LoadINIFile,
+        /// which adds them otherwise, is not called.
+        /// </summary>
+        private void ApplyNewFileDefaults()
+        {
+            txtLogFile.Text = "c:\\dbmail.log";
+            cboAuthorisation.Items.Add("NONE");
+            cboAuthorisation.Items.Add("LOGIN");
+            cboAuthorisation.Value = "NONE";
+            txtDefaultMime.Text = "application/octet-stream";
         }
         #region Function
         private bool CheckEmailAddress(string emailAddress)
