@@ -655,11 +655,9 @@ namespace DbScanner
 				{
 					m_SelectedObject = null;
 				}
-				else if (DbScannerHelper.BatchLockedByCurrentUser(selectedBatch.Name))
+				else
 				{
-					LockFile fLock = new LockFile();
-					fLock.SetLockBatchId(DbScannerHelper.DbScannerSetting, selectedBatch.Name);
-					fLock.DeleteLockFile();
+					ReleaseOwnBatchLock(selectedBatch.Name);
 				}
 			}
 
@@ -719,12 +717,7 @@ namespace DbScanner
 					// DeleteBatch may already have cleared the thumbnails before failing, so they
 					// are filled again for the current view.
 					FillThumbnailImagesData(m_ViewMode);
-					if (DbScannerHelper.BatchLockedByCurrentUser(selBatch.Name))
-					{
-						LockFile fLock = new LockFile();
-						fLock.SetLockBatchId(DbScannerHelper.DbScannerSetting, selBatch.Name);
-						fLock.DeleteLockFile();
-					}
+					ReleaseOwnBatchLock(selBatch.Name);
 				}
 			}
 			WaitCursorEnabled(false);
@@ -732,6 +725,19 @@ namespace DbScanner
 			if (gridMain.Rows.Count == 0)
 			{
 				UpdateScanWizardToolbarStatus(false);
+			}
+		}
+
+		/// <summary>
+		/// Removes the batch's lock file when this user holds it, as after a delete that failed.
+		/// </summary>
+		private void ReleaseOwnBatchLock(string batchName)
+		{
+			if (DbScannerHelper.BatchLockedByCurrentUser(batchName))
+			{
+				LockFile fLock = new LockFile();
+				fLock.SetLockBatchId(DbScannerHelper.DbScannerSetting, batchName);
+				fLock.DeleteLockFile();
 			}
 		}
 
