@@ -326,10 +326,7 @@ namespace DbPrint
                 {
                     // The image keeps reading from its source stream, so it is given its own copy.
                     MemoryStream memstream = new MemoryStream();
-                    byte[] buffer = new byte[2048];
-                    int bytesRead;
-                    while ((bytesRead = stream.Read(buffer, 0, buffer.Length)) > 0)
-                        memstream.Write(buffer, 0, bytesRead);
+                    stream.CopyTo(memstream);
                     memstream.Position = 0;
                     image = Image.FromStream(memstream);
                 }

@@ -258,10 +258,8 @@ namespace DbWebQViewer
                 {
                     // Every value other than "UTF-8", compared in any case, falls back to the
                     // system default ANSI code page.
-                    if (enc.ToUpper() == "UTF-8")
-                        decoder = decoder ?? System.Text.Encoding.UTF8.GetDecoder();
-                    else
-                        decoder = decoder ?? System.Text.Encoding.Default.GetDecoder();
+                    if (decoder == null)
+                        decoder = (enc.ToUpper() == "UTF-8" ? System.Text.Encoding.UTF8 : System.Text.Encoding.Default).GetDecoder();
                     char[] chars = new char[decoder.GetCharCount(stbuff, 0, iBytesRead)];
                     decoder.GetChars(stbuff, 0, iBytesRead, chars, 0);
                     strChunk = new string(chars);
