@@ -101,7 +101,7 @@ namespace DbDeposit
 
         /// <summary>
         /// Deposits without any UI and returns 0 on success or a negative code on failure: -1
-        /// sign-in, -2 to -4 server settings, -5 connection, -9 direct deposit, -10 no BLOB file, -11 document list,
+        /// sign-in, -2 to -4 server settings, -5 connection, -9 deposit, -10 no BLOB file, -11 document list,
         /// -100 lookup. -6 to -8 are returned only in batch mode.
         /// </summary>
         static int SilentMode(ref string[] args)
@@ -409,9 +409,16 @@ namespace DbDeposit
             }
 
 
-            docsvr.Deposit(trace_source, true);
+            if (docsvr.Deposit(trace_source, true) != 0)
+            {
+                if (UseDbLogin())
+                {
+                    dblogin.EndSession();
+                }
+                return -9;
+            }
 
-            // Originals are erased only after the deposit call, and only for a positive -x value.
+            // Originals are erased only after a successful deposit, and only for a positive -x value.
             if (erasefilesby > 0)
                 docsvr.DeleteFiles(erasefilesby);
 
