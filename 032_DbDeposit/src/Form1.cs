@@ -4037,7 +4037,7 @@ namespace DbDeposit
                 {
                     // If parsing fails, the stripped text is kept. Under en-US, "$1,234.50" loses
                     // "$" and "," and ends as "1234.50".
-                    strvalue = Decimal.Parse(strvalue, Thread.CurrentThread.CurrentCulture.NumberFormat).ToString();
+                    strvalue = Decimal.Parse(strvalue, CultureInfo.InvariantCulture.NumberFormat).ToString();
                     strvalue = strvalue.Replace(Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencyDecimalSeparator, ".");
                 }
                 catch

@@ -127,6 +127,23 @@ namespace DbDeposit.Tests
         }
 
         [Fact]
+        public void WindowDeposit_UnderACommaDecimalLocale_StoresTheAmountTyped()
+        {
+            string locale = Environment.GetEnvironmentVariable("LC_ALL");
+            Environment.SetEnvironmentVariable("LC_ALL", "de_DE.UTF-8");    // the program's culture: German, a decimal comma
+            try
+            {
+                Assert.Contains("box=The document has been archived.",
+                    Run("--drop=" + Write("invoice.txt", "invoice"), "--fill=INVOICE_NO=A-104|SUPPLIER=Acme Ltd|INVOICE_DATE=05/03/2024|AMOUNT=125,50", "-dINVOICE"));
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("LC_ALL", locale);
+            }
+            Assert.Equal(new[] { "INVOICE INVOICE_NO=A-104 SUPPLIER=Acme Ltd INVOICE_DATE=5/3/2024 AMOUNT=125.50 VAT_RATE=0 pages=1" }, Archive());
+        }
+
+        [Fact]
         public void SilentDeposit_ExitCodes()
         {
             string[] args = Switches("INVOICE\nINVOICE_NO:A-102\n");
