@@ -167,8 +167,8 @@ namespace DbCapCommsConfig
       using (Process p = System.Diagnostics.Process.Start(startinfo))
       {
         p.StandardInput.Close(); // answers the program's closing "Return to continue"
-        p.WaitForExit();
         processOutput = p.StandardOutput.ReadToEnd();
+        p.WaitForExit();
       }
       // Success is judged from the text output, not the exit code. Any output line containing
       // FAILED counts as an error.
@@ -306,8 +306,8 @@ namespace DbCapCommsConfig
       using (Process p = System.Diagnostics.Process.Start(startinfo))
       {
         p.StandardInput.Close(); // answers the program's closing "Return to continue"
-        p.WaitForExit();
         processOutput = p.StandardOutput.ReadToEnd();
+        p.WaitForExit();
       }
       if (ErrorReported(processOutput, ref strerrmsg))
         return false;
