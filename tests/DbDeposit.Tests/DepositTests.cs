@@ -98,11 +98,21 @@ namespace DbDeposit.Tests
         public void SilentDeposit_BadTagValue_IsRefused()
         {
             string[] args = Switches("INVOICE\nINVOICE_NO:A-101\nSUPPLIER:Acme Ltd\nINVOICE_DATE:31/02/2024\nAMOUNT:125.50\n");
-            Assert.Equal(new[] { "exit=0" }, Run(args));
+            Assert.Equal(new[] { "exit=-9" }, Run(args));
             Assert.Empty(Archive());
             args[0] = "-i2";    // batch: the lookup's refusal ends the silent run, and the window opens
             Assert.Equal(new[] { "window=DbArchive Deposit", "box=Documents have not been deposited.", "exit=-100" }, Run(args));
             Assert.Empty(Archive());
+        }
+
+        [Fact]
+        public void SilentDeposit_Refused_KeepsTheFilesThatXErases()
+        {
+            string[] args = Switches("INVOICE\nINVOICE_NO:A-103\nSUPPLIER:Acme Ltd\nINVOICE_DATE:31/02/2024\nAMOUNT:125.50\n");
+            Assert.Equal(new[] { "exit=-9" }, Run(new List<string>(args) { "-x3" }.ToArray()));
+            Assert.Empty(Archive());
+            Assert.True(File.Exists(args[1].Substring(2)));
+            Assert.True(File.Exists(args[6].Substring(2)));
         }
 
         [Fact]
@@ -114,6 +124,23 @@ namespace DbDeposit.Tests
                 Run("--drop=" + Write("contract.txt", "signed contract"), "--fill=CONTRACT_NO=9|PARTY=Acme Ltd|START_DATE=31/31/2024;START_DATE=05/05/2024", "-dCONTRACT")
                 .FindAll(line => !line.EndsWith("reconnect?")));
             Assert.Equal(new[] { "CONTRACT CONTRACT_NO=9 PARTY=Acme Ltd START_DATE=5/5/2024 CONTRACT_VALUE=0 pages=1" }, Archive());
+        }
+
+        [Fact]
+        public void WindowDeposit_UnderACommaDecimalLocale_StoresTheAmountTyped()
+        {
+            string locale = Environment.GetEnvironmentVariable("LC_ALL");
+            Environment.SetEnvironmentVariable("LC_ALL", "de_DE.UTF-8");    // the program's culture: German, a decimal comma
+            try
+            {
+                Assert.Contains("box=The document has been archived.",
+                    Run("--drop=" + Write("invoice.txt", "invoice"), "--fill=INVOICE_NO=A-104|SUPPLIER=Acme Ltd|INVOICE_DATE=05/03/2024|AMOUNT=125,50", "-dINVOICE"));
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("LC_ALL", locale);
+            }
+            Assert.Equal(new[] { "INVOICE INVOICE_NO=A-104 SUPPLIER=Acme Ltd INVOICE_DATE=5/3/2024 AMOUNT=125.50 VAT_RATE=0 pages=1" }, Archive());
         }
 
         [Fact]
