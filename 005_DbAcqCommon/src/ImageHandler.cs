@@ -58,14 +58,14 @@ namespace DbAcqCommon
             }
             return true;
         }
-        private bool TryCopyFile(string sourcefile, string targetfile)
+        private bool TryCopyFile(string sourcefile, string targetfile, List<string> filenames)
         {
             try
             {
                 // File.Copy without overwrite throws when the target already exists. In that case
                 // the copy is reported as failed and the name is not added.
                 File.Copy(sourcefile, targetfile);
-                m_filenames.Add(targetfile);
+                filenames.Add(targetfile);
             }
             catch (System.Exception exc)
             {
@@ -98,7 +98,7 @@ namespace DbAcqCommon
         /// <param name="targetprefix">The copied image name prefix</param>
         /// <param name="targetidxfrom">The staring index to pad as suffix in copied image names</param>
         /// <param name="pagescount">The number of pages as multi-page image size metadata</param>
-        /// <param name="outfilenames">List that is cleared before the copy</param>
+        /// <param name="outfilenames">List that is cleared before the copy and receives the copied file names</param>
         /// <returns>true of all copies were OK</returns>
         public bool CopyImage(string sourcename, string targetfolder, string targetprefix, int targetidxfrom, int pagescount, ref List<string> outfilenames)
         {
@@ -168,7 +168,7 @@ namespace DbAcqCommon
                 // Image.FromFile keeps the source file locked until the image is disposed, so it
                 // is released before the file is copied.
                 ClearImage(ref bmpsource);        // done, closes any open image file handles upto the garbage collector
-                bOK = TryCopyFile(sourcename, targetname);
+                bOK = TryCopyFile(sourcename, targetname, outfilenames);
                 if (!bOK)
                     return false;
             }
@@ -199,11 +199,11 @@ namespace DbAcqCommon
                         SaveTIFF(bmpsource, targetname, EncoderValue.CompressionCCITT4);
 
                         // A name is recorded only if the file now exists. Pages saved before a
-                        // later failure stay on disk and in the list, so Dispose still removes
-                        // them.
+                        // later failure stay on disk and in the list, so Dispose (for the cache
+                        // list) or the caller still removes them.
                         bOK = File.Exists(targetname);
                         if (bOK)
-                            m_filenames.Add(targetname);
+                            outfilenames.Add(targetname);
                     }
                     catch (System.Exception exc)
                     {

@@ -129,6 +129,30 @@ namespace DbAcquire.Tests
         }
 
         [Fact]
+        public void CopyImageFillsTheCallersListWithTheCopiedPages()
+        {
+            ImageProcessor join = new ImageProcessor();
+            for (int i = 0; i < 2; i++)
+            {
+                using (Bitmap page = Page(null))
+                    page.Save(Path.Combine(m_dir, i + ".png"), ImageFormat.Png);
+                join.FileNames.Add(Path.Combine(m_dir, i + ".png"));
+            }
+            join.JoinTIFFImages(Path.Combine(m_dir, "two.tif"), EncoderValue.CompressionCCITT4);
+            ImageHandler handler = new ImageHandler();
+            List<string> copied = new List<string> { "stale" };
+            using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+            {
+                Assert.True(handler.CopyImage(Path.Combine(m_dir, "0.png"), m_target, "PG", 1, 0, ref copied));
+                Assert.Equal(new[] { "PG0001.png" }, copied.Select(Name));
+                Assert.True(handler.CopyImage(Path.Combine(m_dir, "two.tif"), m_target, "PG", 2, 0, ref copied));
+                Assert.Equal(new[] { "PG0002.tif", "PG0003.tif" }, copied.Select(Name));
+                Assert.Empty(boxes.Shown);
+            }
+            Assert.Empty(handler.FileNames);
+        }
+
+        [Fact]
         public void FileImportTakesTheFolderInNameOrder()
         {
             string inbox = Path.Combine(m_dir, "inbox");
