@@ -65,8 +65,8 @@ namespace RalneMex
 			strsqldeclare = "DECLARE @retval AS INT";
 			strsqlsetvaliable = "SET @retval = 0";
 
-			strsqltags = string.Format("CREATE TABLE {0}_Tags({1})",
-									   profile,
+			strsqltags = string.Format("CREATE TABLE {0}({1})",
+									   SQLQuoteName(profile + "_Tags"),
 									   strsqltagtypes);
 
 
@@ -561,7 +561,7 @@ namespace RalneMex
 
 			return true;
 		}
-		private static string SQLQuoteName(string strin)
+		internal static string SQLQuoteName(string strin)
 		{
 			if (strin == null)
 				return "[]";

@@ -700,8 +700,8 @@ namespace RalneMex
                 return false;
             }
 
-            // For the fields Name and Amount, this builds "doc_id INT NOT NULL, Name varchar(512)
-            // NOT NULL, Amount varchar(512) NOT NULL". strtags already starts non-empty, so every
+            // For the fields Name and Amount, this builds "doc_id INT NOT NULL, [Name] varchar(512)
+            // NOT NULL, [Amount] varchar(512) NOT NULL". strtags already starts non-empty, so every
             // field is preceded by a comma.
             strtags = "doc_id INT NOT NULL";
             int i = 0;
@@ -710,7 +710,7 @@ namespace RalneMex
             foreach (string strvalue in colnames)
             {
                 if (!string.IsNullOrEmpty(strtags)) strtags += ", ";
-                strtags += strvalue + " " + datadesc[i];
+                strtags += DBaseApi.SQLQuoteName(strvalue) + " " + datadesc[i];
                 i++;
             }
 
@@ -770,7 +770,7 @@ namespace RalneMex
 
             if (nresult > 0)
             {                
-                strstatement = string.Format("DROP TABLE {0}_Tags", objprofile.Name);
+                strstatement = string.Format("DROP TABLE {0}", DBaseApi.SQLQuoteName(objprofile.Name + "_Tags"));
                 Globals.LogServerEvent(string.Format("About to drop table {0}_Tags", objprofile.Name), true, 1);
                 bresult = DBaseApi.SQLExecuteStatement(strconnectiontodatabase, strstatement, ref strerrmsg);
                 if (!bresult)
