@@ -457,10 +457,10 @@ namespace BlackIceBarcodes
 			IntPtr lpDIB2 = new IntPtr(hDIB);
 			// Get the pointer to the memory area
 			IntPtr hMem = GlobalLock(lpDIB2);
-			// Free the DIB object
-			GlobalFree(lpDIB2);
 			// GlobalUnlock
 			okfree=GlobalUnlock(lpDIB2);
+			// Free the DIB object
+			GlobalFree(lpDIB2);
 		}
 
 		/// <summary>
