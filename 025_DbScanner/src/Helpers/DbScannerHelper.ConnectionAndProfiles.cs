@@ -654,12 +654,18 @@ namespace DbScanner.Helpers
                     int envXMLsize = envXML.Capacity;
                     rv = SyriRia.DbLoginIf.DbCSGetEnvAppXML(m_currEnvironment, ApplicationName, envXML, ref envXMLsize);
                     // On return code 13 the read is repeated once with a buffer sized to the
-                    // envXMLsize reported by the first call; any other code goes on with whatever
-                    // the buffer holds.
+                    // envXMLsize reported by the first call; any other failure stops here, so the
+                    // settings that could not be read are not written over.
                     if (rv == 13)
                     {
                         envXML = new StringBuilder(envXMLsize);
                         rv = SyriRia.DbLoginIf.DbCSGetEnvAppXML(m_currEnvironment, ApplicationName, envXML, ref envXMLsize);
+                    }
+
+                    if (rv != 0)
+                    {
+                        MessageBoxEx.ShowErrorMessage(SyriRia.DbLoginIf.ConvertErrorToString(rv), Application.ProductName);
+                        return null;
                     }
 
                     XmlDocument appXmlDoc = new XmlDocument { XmlResolver = null };
