@@ -446,7 +446,9 @@ namespace DbScanner
 
                 string msg = "";
 
-                if (rowData["DestinationName"].ToString() == "Indeterminate")
+                // Rows of an Indeterminate document hold its table name, not a fixed mark, so its
+                // destination type picks this branch.
+                if (document.DestinationType == DestinationType.Indeterminate)
                 {
                     // Check ARCH_DATE
                     if (rowData["Name"].ToString() == "ARCH_DATE")

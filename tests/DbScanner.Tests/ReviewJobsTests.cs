@@ -182,6 +182,32 @@ namespace DbScanner.Tests
                 review.ShowDialog();
             Assert.Equal(new[] { "INVOICE_NO", "SUPPLIER", "INVOICE_DATE", "AMOUNT" }, names);
         }
+
+        [Fact]
+        public void Review_OfADocumentWhoseDestinationIsDecidedLater_ChecksOnlyItsArchiveDate()
+        {
+            // A profile whose destination is decided later, its table one the archive has no type of.
+            Batch batch = WriteBatch(DestinationType.Indeterminate);
+            batch.Documents[0].DestinationName = "Unsorted";
+            batch.Documents[0].DestinationFields = new List<DestinationField> { new DestinationField { FieldName = "ARCH_DATE", DefaultValue = "not a date" }, new DestinationField { FieldName = "REFERENCE", DefaultValue = "R1" } };
+            frmViewBatch review = new frmViewBatch { batches = new List<Batch> { batch }, m_ProfileList = new ScanProfiles { batch.Profile }, viewImageMode = ViewImageMode.Document, toolName = "tbiViewImage" };
+            List<string> errors = new List<string>();
+            EventHandler idle = null;
+            idle = delegate
+            {
+                if (!review.Visible || Application.OpenForms.Count > 1) return;
+                Application.Idle -= idle;
+                foreach (UltraGridRow row in Field<UltraGrid>(review, "gvwTableDetail").Rows)
+                    errors.Add(((System.Data.DataRowView)row.ListObject).Row.GetColumnError("DefaultValue"));
+                review.Close();
+            };
+            Application.Idle += idle;
+            TestSupport.MessageBoxWatcher boxes = new TestSupport.MessageBoxWatcher();
+            using (boxes)
+                review.ShowDialog();
+            Assert.Empty(boxes.Shown);
+            Assert.Equal(new[] { "Invalid date", "" }, errors);
+        }
     
         [Fact]
         public void ScanWithAnArchiveProfile_NamesItsDocumentType_AndTheBatchStaysListed()
