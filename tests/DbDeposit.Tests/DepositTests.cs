@@ -98,21 +98,13 @@ namespace DbDeposit.Tests
         public void SilentDeposit_BadTagValue_IsRefused()
         {
             string[] args = Switches("INVOICE\nINVOICE_NO:A-101\nSUPPLIER:Acme Ltd\nINVOICE_DATE:31/02/2024\nAMOUNT:125.50\n");
-            Assert.Equal(new[] { "exit=-9" }, Run(args));
+            Assert.Equal(new[] { "exit=-9" }, Run(new List<string>(args) { "-x3" }.ToArray()));
             Assert.Empty(Archive());
+            Assert.True(File.Exists(args[1].Substring(2)));   // -x erases nothing that was not deposited
+            Assert.True(File.Exists(args[6].Substring(2)));
             args[0] = "-i2";    // batch: the lookup's refusal ends the silent run, and the window opens
             Assert.Equal(new[] { "window=DbArchive Deposit", "box=Documents have not been deposited.", "exit=-100" }, Run(args));
             Assert.Empty(Archive());
-        }
-
-        [Fact]
-        public void SilentDeposit_Refused_KeepsTheFilesThatXErases()
-        {
-            string[] args = Switches("INVOICE\nINVOICE_NO:A-103\nSUPPLIER:Acme Ltd\nINVOICE_DATE:31/02/2024\nAMOUNT:125.50\n");
-            Assert.Equal(new[] { "exit=-9" }, Run(new List<string>(args) { "-x3" }.ToArray()));
-            Assert.Empty(Archive());
-            Assert.True(File.Exists(args[1].Substring(2)));
-            Assert.True(File.Exists(args[6].Substring(2)));
         }
 
         [Fact]
