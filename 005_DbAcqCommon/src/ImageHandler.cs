@@ -199,8 +199,8 @@ namespace DbAcqCommon
                         SaveTIFF(bmpsource, targetname, EncoderValue.CompressionCCITT4);
 
                         // A name is recorded only if the file now exists. Pages saved before a
-                        // later failure stay on disk and in the list, so Dispose (for the cache
-                        // list) or the caller still removes them.
+                        // later failure stay on disk and in the list; Dispose removes those of
+                        // the handler's own list.
                         bOK = File.Exists(targetname);
                         if (bOK)
                             outfilenames.Add(targetname);
