@@ -38,8 +38,8 @@ namespace DbScanner
 
     #region SaveChanges
     /// <summary>
-    /// Saves rotations and grid values to the batch file. Returns false only when tag validation
-    /// fails. A validated batch returns true without writing anything.
+    /// Saves rotations and grid values to the batch file. Returns false when tag validation fails
+    /// or the batch file cannot be written. A validated batch returns true without writing anything.
     /// </summary>
     private bool SaveChanges(bool dontValidate)
     {
@@ -206,6 +206,11 @@ namespace DbScanner
       errMsg = "";
       batch.Write(batch.Path + "\\" + batch.Name, ref errMsg);
       DbScannerHelper.UpdateBatches(batch);
+      if (errMsg != "")
+      {
+        MessageBoxEx.MessageBoxEx.ShowErrorMessage(errMsg, Application.ProductName);
+        return false;
+      }
       // Refresh document with the new one.
       this.document = doc;
       // Let's update the new copy of the document, too.

@@ -161,6 +161,37 @@ namespace DbScanner.Tests
         }
 
         [Fact]
+        public void Review_WhoseBatchFileCannotBeWritten_SaysSoAndStaysOnTheEditedPage()
+        {
+            Batch batch = WriteBatch();
+            // The batch file's temporary copy cannot be made: a folder holds its name.
+            Directory.CreateDirectory(Path.Combine(batch.Path, "B1.tmp"));
+            frmViewBatch review = new frmViewBatch { batches = new List<Batch> { batch }, m_ProfileList = new ScanProfiles { batch.Profile }, IsValidated = true, viewImageMode = ViewImageMode.Document, ToolbarName = "tbiTagValidation" };
+            string caption = null;
+            EventHandler idle = null;
+            idle = delegate
+            {
+                if (!review.Visible) return;
+                Application.Idle -= idle;
+                UltraToolbarsManager tools = Field<UltraToolbarsManager>(review, "tbmMain");
+                UltraGrid grid = Field<UltraGrid>(review, "gvwTableDetail");
+                grid.ActiveCell = grid.Rows[3].Cells["DefaultValue"];
+                grid.PerformAction(UltraGridAction.EnterEditMode);
+                Type(grid, "99.00");
+                typeof(UltraToolbarsManager).GetMethod("OnToolClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tools, new object[] { tools.Tools["tbiNext"] });
+                caption = review.Text;
+                review.Close();
+            };
+            Application.Idle += idle;
+            TestSupport.MessageBoxWatcher boxes = new TestSupport.MessageBoxWatcher();
+            using (boxes)
+                review.ShowDialog();
+            Assert.Equal("B1 - D1 - Page 1 of 2 - Tag Validation", caption);
+            Assert.Single(boxes.Shown);
+            Assert.StartsWith(Path.Combine(batch.Path, "B1"), boxes.Shown[0].Key.Replace('\\', '/'));
+        }
+
+        [Fact]
         public void Review_OfADocumentWithATagItsTypeLacks_ShowsTheTypesTags()
         {
             Batch batch = WriteBatch();
