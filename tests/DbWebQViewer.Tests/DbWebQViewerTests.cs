@@ -31,7 +31,7 @@ namespace DbWebQViewer.Tests
 
         public DbWebQViewerTests()
         {
-            foreach (string store in new[] { "DBLOGIN_STORE", "DBARCHIVE_STORE", "DBWEBQ_STORE", "DBMAPI_MAILDROP" })
+            foreach (string store in new[] { "DBLOGIN_STORE", "DBARCHIVE_STORE", "DBWEBQ_STORE", "DBMAPI_MAILDROP", "DBCSFAX_STORE" })
                 Environment.SetEnvironmentVariable(store, Path.Combine(m_root, store));
             Directory.CreateDirectory(m_root);
             string list = "";
@@ -59,7 +59,7 @@ namespace DbWebQViewer.Tests
         public void Dispose()
         {
             m_server.Stop();
-            foreach (string store in new[] { "DBLOGIN_STORE", "DBARCHIVE_STORE", "DBWEBQ_STORE", "DBMAPI_MAILDROP" })
+            foreach (string store in new[] { "DBLOGIN_STORE", "DBARCHIVE_STORE", "DBWEBQ_STORE", "DBMAPI_MAILDROP", "DBCSFAX_STORE" })
                 Environment.SetEnvironmentVariable(store, null);
             Directory.Delete(m_root, true);
         }
@@ -253,6 +253,43 @@ namespace DbWebQViewer.Tests
                 }
             }
             Assert.True(new FileInfo(attachment).Length < 2 * new FileInfo(tiff).Length);
+        }
+
+        [Fact]
+        public void FaxesTheDocumentOnTheServerWithTheCompanyAndSubjectAsTyped()
+        {
+            EventHandler fill = delegate
+            {
+                foreach (Form form in Application.OpenForms)
+                    if (form is frmFax && form.Visible)
+                    {
+                        frmFax dialog = (frmFax)form;
+                        dialog.FaxName = "Ann Lee";
+                        dialog.FaxNumber = "555 0101";
+                        dialog.Company = "Smith & Sons";
+                        dialog.Subject = "Q1 & Q2 invoices";
+                        ((Button)dialog.AcceptButton).PerformClick();
+                        return;
+                    }
+            };
+            Application.Idle += fill;
+            try
+            {
+                using (MessageBoxWatcher boxes = new MessageBoxWatcher())
+                using (Form host = Show())
+                {
+                    ((DbIniSettings)Field(host, "m_dbinisettings")).FaxType = "server";
+                    Call(host, "tbbtnFax_Click", null, EventArgs.Empty);
+                    Assert.Empty(boxes.Shown);
+                }
+            }
+            finally
+            {
+                Application.Idle -= fill;
+            }
+            string[] fax = File.ReadAllLines(Assert.Single(Directory.GetFiles(Environment.GetEnvironmentVariable("DBCSFAX_STORE"), "fax.txt", SearchOption.AllDirectories)));
+            Assert.Contains("company=Smith & Sons", fax);
+            Assert.Contains("subject=Q1 & Q2 invoices", fax);
         }
 
         [Fact]

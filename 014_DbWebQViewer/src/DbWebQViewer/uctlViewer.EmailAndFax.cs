@@ -984,10 +984,10 @@ namespace DbWebQViewer
             if (string.IsNullOrEmpty(strfaxname) == false &&
                 string.IsNullOrEmpty(strfaxnumber) == false)
             {
-                strhttpcall += "&FAXNAME=" + strfaxname;
-                strhttpcall += "&FAXNO=" + strfaxnumber;
-                strhttpcall += "&FAXCO=" + strfaxcompany;
-                strhttpcall += "&FAXSUB=" + strfaxsubject;
+                strhttpcall += "&FAXNAME=" + URLEncodeData(strfaxname);
+                strhttpcall += "&FAXNO=" + URLEncodeData(strfaxnumber);
+                strhttpcall += "&FAXCO=" + URLEncodeData(strfaxcompany);
+                strhttpcall += "&FAXSUB=" + URLEncodeData(strfaxsubject);
                 strhttpcall += "&FAXMSG=" + URLEncodeData(strfaxmessage);
 
                 LogMessage(strhttpcall);

@@ -1136,8 +1136,8 @@ namespace DbWebQViewer
             // With no address after the dialog, nothing is sent and no message is shown.
             if (!String.IsNullOrEmpty(lktomail))
             {
-                URIsend = URIsend + "&" + "MAILADDR" + "=" + lktomail;
-                URIsend = URIsend + "&" + "MAILSUB" + "=" + extramailsub;
+                URIsend = URIsend + "&" + "MAILADDR" + "=" + URLEncodeData(lktomail);
+                URIsend = URIsend + "&" + "MAILSUB" + "=" + URLEncodeData(extramailsub);
                 URIsend = URIsend + "&" + "MAILMSG" + "=" + URLEncodeData(mailmessage);
                 
                 LogMessage(URIsend);
