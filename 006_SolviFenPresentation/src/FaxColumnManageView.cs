@@ -166,6 +166,7 @@ namespace SolviFen.Presentation
             UltraGridColumn uiColumn = null;
             foreach (UltraListViewItem ulv in this.lvDisplayed.Items)
             {
+                if (ulv.Tag is ColumnProperty) { ((ColumnProperty)ulv.Tag).Position = visiblePosition++; ((ColumnProperty)ulv.Tag).Visible = true; continue; }
                 uiColumn = ulv.Tag as UltraGridColumn;
                 uiColumn.Header.VisiblePosition = visiblePosition++;
                 uiColumn.Hidden = false;
@@ -173,6 +174,7 @@ namespace SolviFen.Presentation
 
             foreach (UltraListViewItem ulv in this.lvAvaiblable.Items)
             {
+                if (ulv.Tag is ColumnProperty) { ((ColumnProperty)ulv.Tag).Position = visiblePosition++; ((ColumnProperty)ulv.Tag).Visible = false; continue; }
                 uiColumn = ulv.Tag as UltraGridColumn;
                 uiColumn.Header.VisiblePosition = visiblePosition++;
                 uiColumn.Hidden = true;

@@ -244,6 +244,23 @@ namespace SolviFen.Tests
             Assert.Equal(new[] { "edit=True", "edit=False" }, Host.Run("ViewTests.OverlayJob"));
         }
 
+        /// <summary>The arrange-columns dialog made from the column properties: OK numbers the displayed columns, then the available ones.</summary>
+        public static void ArrangeJob(string[] args)
+        {
+            ColumnProperty to = new ColumnProperty { Name = "To", Visible = true }, subject = new ColumnProperty { Name = "Subject" };
+            SortedDictionary<int, ColumnProperty> shown = new SortedDictionary<int, ColumnProperty>();
+            shown.Add(1, to);
+            using (FaxColumnManageView view = new FaxColumnManageView(new[] { to, subject }, shown))
+                Press(view, "btnOK_Click");
+            foreach (ColumnProperty column in new[] { to, subject }) Host.Print(column.Name, column.Position + "/" + column.Visible);
+        }
+
+        [Fact]
+        public void ArrangeColumns_OK_PositionsTheDisplayedThenTheAvailableColumns()
+        {
+            Assert.Equal(new[] { "To=1/True", "Subject=2/False" }, Host.Run("ViewTests.ArrangeJob"));
+        }
+
         /// <summary>
         /// The command line as Main reads it: RQ:, FE: and TI: send the request file as the print
         /// driver's job (service mode); RQ: alone with a missing file reports it and opens the console.
