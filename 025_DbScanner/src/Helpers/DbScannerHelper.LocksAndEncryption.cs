@@ -236,7 +236,10 @@ namespace DbScanner.Helpers
                         }
                         noteFile = Path.Combine(batch.Path, batch.Name) + "_note.txt";
                         if (String.IsNullOrEmpty(frm.PassNote) || WriteNote(noteFile, note, ref errMsg))
+                        {
+                            lockFile.DeleteLockFile();
                             continue;
+                        }
 
                         MessageBoxEx.ShowErrorMessage(errMsg, ApplicationName);
                         lockFile.DeleteLockFile();
