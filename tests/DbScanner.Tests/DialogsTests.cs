@@ -156,6 +156,15 @@ namespace DbScanner.Tests
         }
 
         [Fact]
+        public void GlobalScanProfile_AddedWhereTheEnvironmentHasNoConfiguration_LoadsBack()
+        {
+            SyriRia.DbLoginIf.DbCSSetEnvAppXML("Live", "DbScanner", "<DbScanner />");
+            ScanProfile profile = new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = "Day scans", IsGlobal = true, SelectedTable = "Invoices" };
+            Assert.NotNull(DbScannerHelper.AddScanProfile(profile));
+            Assert.NotNull(DbScannerHelper.LoadScanProfiles(true).GetProfileById(profile.ProfileId));
+        }
+
+        [Fact]
         public void ConfigureServerSetUp_RefusesAPortThatIsNoNumber_ThenSavesTheServers()
         {
             // The program's settings key is moved aside so that the test leaves the user's own alone.

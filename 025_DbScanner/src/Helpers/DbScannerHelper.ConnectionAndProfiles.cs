@@ -693,7 +693,7 @@ namespace DbScanner.Helpers
                     else
                     {
                         // Add Branch.
-                        XmlNode appEnvNode = appXmlDoc.SelectSingleNode("DbScanner//CONFIGURATION");
+                        XmlNode appEnvNode = appXmlDoc.SelectSingleNode("DbScanner//CONFIGURATION") ?? appXmlDoc.DocumentElement.AppendChild(appXmlDoc.CreateElement("CONFIGURATION"));
                         if (appEnvNode != null)
                         {
                             appEnvNode.InnerXml += xmlToSave;

@@ -141,10 +141,9 @@ namespace DbScanner.Helpers
                     }
                     else
                     {
-                        // With no DocumentSets node, one is appended under CONFIGURATION. If
-                        // CONFIGURATION is also missing, the environment XML is written back
-                        // unchanged.
-                        XmlNode parentNode = xmlDoc.SelectSingleNode("DbScanner//CONFIGURATION");
+                        // With no DocumentSets node, one is appended under CONFIGURATION, which
+                        // is made first when the environment XML has none.
+                        XmlNode parentNode = xmlDoc.SelectSingleNode("DbScanner//CONFIGURATION") ?? xmlDoc.DocumentElement.AppendChild(xmlDoc.CreateElement("CONFIGURATION"));
 
                         if (parentNode != null)
                         {
