@@ -193,6 +193,22 @@ namespace DbScanner.Tests
         }
 
         [Fact]
+        public void ArchiveExport_WhoseDepositToolCannotBeStarted_FailsTheDocumentAndRaisesTheBatchFailure()
+        {
+            string export = Path.Combine(Path.Combine(folder, "Export"), "B1");
+            Directory.CreateDirectory(export);
+            File.WriteAllText(Path.Combine(export, "D1.DL"), "");
+            DbArchiveExport.DocExportInfo doc = new DbArchiveExport.DocExportInfo { Batch = "B1", DocumentName = "D1", Batch_DocumentName = "B1/D1", Folder = export, PathDocName_DL = Path.Combine(export, "D1.DL"), Server = "localhost", Port = "31417" };
+            DbScannerHelper._session = new DBQuery.BusinessEntity.Session();
+            string batchName = "B1";
+            bool batchFailed = false;
+            // No dbcsblob lies beside the test runner, so the tool is not there to start.
+            new DbArchiveExport.DocExportManager().BuildToDbcsblobItem(doc, ref batchName, ref batchFailed, new DbArchiveExport.Log(Path.Combine(folder, "DbArchiveExport.log")));
+            Assert.Equal("FAILED", doc.Status);
+            Assert.True(batchFailed);
+        }
+
+        [Fact]
         public void TagValidation_RefusesABadValueWithItsMessage_AndPassesAGoodOne()
         {
             // Connected to the archive as the review window is, with the server's document types.

@@ -314,6 +314,14 @@ namespace DbArchiveExport
             catch (Exception e)
             {
                 log.LogError("BuildToDbcsblobItem: "+e.Message);
+                if (objdoc.Status != "OK")
+                {
+                    objdoc.Status = "FAILED";  // failure
+                    if (objdoc.Batch_DocumentName.Contains(batchName))
+                    {
+                        flagFailed = true;
+                    }
+                }
             }
         }
 
