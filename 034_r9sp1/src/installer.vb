@@ -321,7 +321,7 @@ Partial Public Class install
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "ProfileDir", main.serverlocation.Text & "\DbCapture\Profile")
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "QueueDir", main.serverlocation.Text & "\DbCapture\Queue")
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "TemplateDir", main.serverlocation.Text & "\DbCapture\Template")
-                        My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "ExportDir", main.serverlocation.Text & "\DbCapture\Export")
+                        My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "ExportedDir", main.serverlocation.Text & "\DbCapture\Exported")
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "DbFormCMD", main.serverlocation.Text & "\DbForm\bin\dbform.exe")
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "DbFormDir", main.serverlocation.Text & "\DbCapture\defs")
                         My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "Background_Idle_Time", "10")

@@ -349,6 +349,7 @@ Public Class WizardTests
         Assert.Contains("sc create DbCSCaptureServerUnpack binPath= ", log)
         Assert.Contains("sc create DbCapturePDFFileWatcher binPath= ", log)
         Assert.Equal(server & "\DbCapture\Profile", Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "ProfileDir", Nothing))
+        Assert.Equal(server & "\DbCapture\Exported", Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ElviRa\DbCapture Server\Default", "ExportedDir", Nothing))
         Assert.Contains("cmd1-wait-time=30", File.ReadAllText(Path.Combine(server, "dbcapturepdffilewatcher.ini")))
         Assert.True(File.Exists(Path.Combine(server, "import", "PDF", "POP_INVOICE", "INVOICEPDF.tag")))
         Assert.Equal("1", Registry.GetValue(SETTINGS, "OCRServerConfig", Nothing))
