@@ -44,7 +44,7 @@ Public Class preconfig
                 Next
             Next
         Catch ex As Exception
-            ' An empty result is not "32-bit", so callers treat a failed query as a 64-bit system.
+            ' A failed query returns an empty string.
             retVal = String.Empty
         Finally
             If Not wmiObj Is Nothing Then wmiObj.Dispose()
@@ -88,9 +88,8 @@ Public Class preconfig
             Dim OSVers As String
             OSVers = GetOSArchitecture()
 
-            ' Any result other than "32-bit" takes the Program Files (x86) branch, including the
-            ' empty string returned on a WMI failure.
-            If OSVers = "32-bit" Then
+            ' A 64-bit Windows takes the Program Files (x86) branch.
+            If Not Environment.Is64BitOperatingSystem Then
                 ' Copy and registry errors are ignored. The progress steps and the marker below
                 ' still run.
                 Try
