@@ -456,10 +456,12 @@ Public Class main
             'Updating free space available value based on the new server location
             Dim spacemgt As String
             ' Takes the drive root, for example "D:\Apps\X" gives "D:\" ("/" where paths have no
-            ' drive letter).
+            ' drive letter). A network share ("\\server\share") has no drive and leaves the figure as it was.
             spacemgt = Path.GetPathRoot(serverlocation.Text)
-            Dim fSpace As Long = (My.Computer.FileSystem.GetDriveInfo(spacemgt).TotalFreeSpace) / (1000000000)
-            Label8.Text = fSpace & " GB"
+            If Not spacemgt.StartsWith("\\") Then
+                Dim fSpace As Long = (My.Computer.FileSystem.GetDriveInfo(spacemgt).TotalFreeSpace) / (1000000000)
+                Label8.Text = fSpace & " GB"
+            End If
             Me.Update()
         Else
             'If folder does not exist, disable the next button and return an error message
