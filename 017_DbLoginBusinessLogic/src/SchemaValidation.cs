@@ -315,7 +315,7 @@ namespace DbLogin.BusinessLogic
                         XmlSchemaComplexType xsct = itemElement.ElementSchemaType as XmlSchemaComplexType;
                         XmlSchemaContentModel xsm = xsct.ContentModel;
 
-                        // TypeName comes from the primitive ancestor found by GetBaseType. For
+                        // TypeName comes from the built-in ancestor found by GetBaseType. For
                         // example, a base chain ColorType → xs:string gives "String".
                         XmlSchemaDatatype baseType = GetBaseType(xsct);
                         field.TypeName = baseType != null ? baseType.TypeCode.ToString() : null;
@@ -526,8 +526,8 @@ namespace DbLogin.BusinessLogic
             XmlSchemaType baseType = ctc.BaseXmlSchemaType;
             // Climbs until the parent is anyAtomicType, which is the primitive type (xs:string,
             // xs:decimal, ...), until the current type is anonymous, or until there is no parent
-            // (anyType). Derived built-ins climb
-            // too: xs:int → xs:long → xs:integer → xs:decimal gives Decimal.
+            // (anyType). A built-in type has no Name, so the climb stops at the first built-in
+            // type reached: xs:int, or a named type derived from it, gives Int.
             while (baseType.BaseXmlSchemaType != null && baseType.BaseXmlSchemaType.TypeCode != XmlTypeCode.AnyAtomicType && baseType.Name != null)
             {
                 baseType = baseType.BaseXmlSchemaType;
