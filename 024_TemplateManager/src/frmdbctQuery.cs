@@ -739,9 +739,10 @@ namespace TemplateManager
 
         private void timer1_Tick(object sender, System.EventArgs e)
         {
-            // OnFormShown makes blocking server calls and may show message boxes.
-            OnFormShown();
+            // OnFormShown makes blocking server calls and may show message boxes, so the timer
+            // stops first and no tick runs it again while one is open.
             timer1.Enabled = false;
+            OnFormShown();
         }
         /// <summary>
         /// Order matters. Types must load before results can be described. Columns must exist
