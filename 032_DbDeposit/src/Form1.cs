@@ -3475,6 +3475,7 @@ namespace DbDeposit
 
             m_objdbarchive = new DbArchiveLib.DbDeposit();
             cbDocTypes.Items.Clear();
+            m_doctypenames.Clear();
 
             dbLoginSID = m_dblilogon.GetSID();
             m_clientstate = ConnectToDocumentTypeCursor(ref m_doctypename);

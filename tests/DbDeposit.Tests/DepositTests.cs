@@ -55,7 +55,7 @@ namespace DbDeposit.Tests
             using (Process p = Process.Start(psi))
             {
                 for (string line; (line = p.StandardOutput.ReadLine()) != null; )
-                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window=") || line.StartsWith("status="))
+                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window=") || line.StartsWith("status=") || line.StartsWith("doctype="))
                         lines.Add(line);
                 p.WaitForExit();
             }
@@ -133,6 +133,23 @@ namespace DbDeposit.Tests
                 Environment.SetEnvironmentVariable("LC_ALL", locale);
             }
             Assert.Equal(new[] { "INVOICE INVOICE_NO=A-104 SUPPLIER=Acme Ltd INVOICE_DATE=5/3/2024 AMOUNT=125.50 VAT_RATE=0 pages=1" }, Archive());
+        }
+
+        [Fact]
+        public void WindowDeposit_AfterAnEnvironmentChange_ConnectsTheTypePickedFromTheNewList()
+        {
+            DbLoginIf.DbCSInternalLogon("admin", "admin");
+            DbLoginIf.DbCSAddEnvironment("Test");
+            DbLoginIf.DbCSAddApplicationToEnvironment("Test", "DbArchive");
+            DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Test", "DbArchive", "<DbArchive />");
+            DbLoginIf.DbCSLogoff();
+            // The archive now lists LETTER first.
+            System.Xml.XmlDocument types = new System.Xml.XmlDocument();
+            types.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchiveTypes.xml"));
+            types.DocumentElement.InsertBefore(types.DocumentElement.SelectSingleNode("DOCUMENTTYPE[@name='LETTER']"), types.DocumentElement.SelectSingleNode("DOCUMENTTYPE"));
+            string reordered = Path.Combine(folder, "types.xml");
+            types.Save(reordered);
+            Assert.Contains("doctype=LETTER", Run("--reload=" + reordered, "-dINVOICE"));
         }
 
         [Fact]

@@ -15,7 +15,9 @@ namespace DbDeposit.Tests
     /// code it leaves. Message boxes are printed ("box=") and answered Yes (or OK); a main window that opens is
     /// printed ("window=") and closed. With first switches "--drop=FILE --fill=NAME=value|...;NAME=value|...", the
     /// file is dropped on the window (the server asked for is localhost), and for each ';' part the values are typed
-    /// into the grid and Archive is clicked, printing the status text ("status=") after each click.
+    /// into the grid and Archive is clicked, printing the status text ("status=") after each click. With first switch
+    /// "--reload=FILE", the archive's document types are replaced by FILE, the window changes to the Test environment,
+    /// the first type of the list is picked and the type it connects is printed ("doctype=").
     /// </summary>
     public static class Host
     {
@@ -27,6 +29,11 @@ namespace DbDeposit.Tests
                 drop = args[0].Substring(7);
                 fills = args[1].Substring(7).Split(';');
                 args = new List<string>(args).GetRange(2, args.Length - 2).ToArray();
+            }
+            else if (args.Length > 0 && args[0].StartsWith("--reload="))
+            {
+                reload = args[0].Substring(9);
+                args = new List<string>(args).GetRange(1, args.Length - 1).ToArray();
             }
             Application.Idle += Drive;
             typeof(Form1).Assembly.GetType("DbDeposit.Program").GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, new object[] { args });
@@ -42,6 +49,7 @@ namespace DbDeposit.Tests
         private static bool seen;
         private static string drop;
         private static string[] fills;
+        private static string reload;
 
         private static void Call(Form form, string name, params object[] args)
         {
@@ -65,6 +73,15 @@ namespace DbDeposit.Tests
                 Call(main, "tbMgr_ToolClick", toolbar, new ToolClickEventArgs(toolbar.Tools["tbbtnSave"], null));
                 Console.WriteLine("status=" + Field<Control>(main, "txtStatus").Text.Replace("\r\n", " ").Trim());
             }
+        }
+
+        /// <summary>Changes the archive's types, then the environment (as its dialog does), and picks the first type listed.</summary>
+        private static void Reload(Form1 main)
+        {
+            System.IO.File.Copy(reload, System.IO.Path.Combine(Environment.GetEnvironmentVariable("DBARCHIVE_STORE"), "DbArchiveTypes.xml"), true);
+            Call(main, "ChangeEnvironment", "Test");
+            Field<Infragistics.Win.UltraWinEditors.UltraComboEditor>(main, "cbDocTypes").SelectedIndex = 0;
+            Console.WriteLine("doctype=" + Field<DbArchiveLib.DbDeposit>(main, "m_objdbarchive").SelectedDocumentType.Name);
         }
 
         private static void Drive(object sender, EventArgs e)
@@ -98,12 +115,14 @@ namespace DbDeposit.Tests
             }
             if (main != null && !seen)
             {
-                if (drop != null && (Field<UltraGrid>(main, "dataGridFields").Rows.Count == 0 || Field<bool>(main, "m_bformshownexecuted")))
+                if ((drop != null || reload != null) && (Field<UltraGrid>(main, "dataGridFields").Rows.Count == 0 || Field<bool>(main, "m_bformshownexecuted")))
                     return;
                 seen = true;
                 Console.WriteLine("window=" + main.Text);
                 if (drop != null)
                     Deposit(main);
+                if (reload != null)
+                    Reload(main);
                 main.BeginInvoke(new MethodInvoker(main.Close));
             }
         }
