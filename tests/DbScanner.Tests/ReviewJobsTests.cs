@@ -185,6 +185,7 @@ namespace DbScanner.Tests
             Application.Idle += idle;
             TestSupport.MessageBoxWatcher boxes = new TestSupport.MessageBoxWatcher();
             using (boxes)
+            using (review)
                 review.ShowDialog();
             Assert.Equal("B1 - D1 - Page 1 of 2 - Tag Validation", caption);
             Assert.Single(boxes.Shown);
