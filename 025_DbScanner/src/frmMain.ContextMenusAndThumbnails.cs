@@ -372,6 +372,7 @@ namespace DbScanner
             // Clear all data tables.
             m_PageTable.Rows.Clear();
             m_DocumentTable.Rows.Clear();
+            m_BatchTable.Rows.Clear();
             m_BatchesDataSet.Clear();
             m_DestinationTable.Rows.Clear();
             m_ProfileTable.Rows.Clear();

@@ -138,9 +138,9 @@ namespace DbScanner.Tests
             }
         }
 
-        private static ScanProfile ScanFromKofax(Form main, TagValidationType validation = TagValidationType.Manual)
+        private static ScanProfile ScanFromKofax(Form main, TagValidationType validation = TagValidationType.Manual, bool grouped = true)
         {
-            Started(main);
+            if (grouped) Started(main);
             // The Kofax runtime is found through the registration of its two controls.
             string runtime = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Kofax.dll");
             foreach (string clsid in new[] { "{84BCAF04-5BB5-11CF-96D7-00AA004A32FB}", "{FACE0300-0008-11CF-AFBE-00AA006B77CB}" })
@@ -597,6 +597,33 @@ namespace DbScanner.Tests
         {
             Host.Print("main", "shown");
             Environment.Exit(0);
+        }
+
+        /// <summary>Before a start with no profile yet, whose saved layouts are of another version: the start groups no batches.</summary>
+        public static void RefreshUngroupedBefore()
+        {
+            SyriRia.RegEdit.SaveSetting(DbScannerHelper.DbScannerSetting, "ProductVersion", "0.9");
+        }
+
+        /// <summary>A one-click scan, then File > Scan Batches Update.</summary>
+        public static void RefreshUngrouped(Form main)
+        {
+            ScanFromKofax(main, TagValidationType.Manual, false);
+            try
+            {
+                Call(main, "ExecuteCommand", "mniRefreshBatches");
+            }
+            catch (TargetInvocationException e)
+            {
+                Host.Print("error", e.InnerException.Message);
+            }
+            Host.Print("rows", Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain").Rows.Count);
+        }
+
+        [Fact]
+        public void ScanBatchesUpdate_AfterAScanOfAStartThatGroupedNothing_ListsTheBatchOnce()
+        {
+            Assert.Equal(new[] { "rows=1" }, Run("RefreshUngrouped"));
         }
 
         [Fact]
