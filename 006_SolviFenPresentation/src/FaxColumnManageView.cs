@@ -164,9 +164,16 @@ namespace SolviFen.Presentation
             int visiblePosition = 1;
 
             UltraGridColumn uiColumn = null;
+            ColumnProperty property = null;
             foreach (UltraListViewItem ulv in this.lvDisplayed.Items)
             {
-                if (ulv.Tag is ColumnProperty) { ((ColumnProperty)ulv.Tag).Position = visiblePosition++; ((ColumnProperty)ulv.Tag).Visible = true; continue; }
+                property = ulv.Tag as ColumnProperty;
+                if (property != null)
+                {
+                    property.Position = visiblePosition++;
+                    property.Visible = true;
+                    continue;
+                }
                 uiColumn = ulv.Tag as UltraGridColumn;
                 uiColumn.Header.VisiblePosition = visiblePosition++;
                 uiColumn.Hidden = false;
@@ -174,7 +181,13 @@ namespace SolviFen.Presentation
 
             foreach (UltraListViewItem ulv in this.lvAvaiblable.Items)
             {
-                if (ulv.Tag is ColumnProperty) { ((ColumnProperty)ulv.Tag).Position = visiblePosition++; ((ColumnProperty)ulv.Tag).Visible = false; continue; }
+                property = ulv.Tag as ColumnProperty;
+                if (property != null)
+                {
+                    property.Position = visiblePosition++;
+                    property.Visible = false;
+                    continue;
+                }
                 uiColumn = ulv.Tag as UltraGridColumn;
                 uiColumn.Header.VisiblePosition = visiblePosition++;
                 uiColumn.Hidden = true;
