@@ -85,9 +85,6 @@ Public Class preconfig
             ProgressBar1.Value = 10
             Me.Update()
 
-            Dim OSVers As String
-            OSVers = GetOSArchitecture()
-
             ' A 64-bit Windows takes the Program Files (x86) branch.
             If Not Environment.Is64BitOperatingSystem Then
                 ' Copy and registry errors are ignored. The progress steps and the marker below
