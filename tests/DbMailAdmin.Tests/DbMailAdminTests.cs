@@ -166,6 +166,19 @@ namespace DbMailAdmin.Tests
             }
         }
 
+        [Fact]
+        public void DeleteFile_ServerRefusesConnection_ReportsServerError()
+        {
+            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+            free.Start();
+            int port = ((IPEndPoint)free.LocalEndpoint).Port;
+            free.Stop();
+            // Common is internal; -1 is what a delete that went through returns.
+            object result = typeof(MainForm).Assembly.GetType("DbMailAdmin.Forms.Common").GetMethod("DeleteFile")
+                .Invoke(null, new object[] { "localhost:" + port, "/etc/dbmail.log", "mail", "pw" });
+            Assert.Equal(0, result);
+        }
+
         private static bool Listening(int port)
         {
             try

@@ -141,8 +141,8 @@ namespace DbMailAdmin.Forms
         }
 
         /// <summary>
-        /// Returns -1 on success and also on any error not listed below. The codes 0, 1 and 2 mean
-        /// the same as in DownloadFile.
+        /// Returns -1 on success. The codes 1 and 2 mean the same as in DownloadFile; 0 is an
+        /// unresolved host or any other error, such as a timeout or a refused connection.
         /// </summary>
         public static int DeleteFile(string FTPAddress, string filename,
                                      string username, string password)
@@ -186,6 +186,8 @@ namespace DbMailAdmin.Forms
                     intReturn = 1;
                 else if (exp.Message.StartsWith("The remote server returned an error: (550)"))
                     intReturn = 2;
+                else
+                    intReturn = 0;
             }
             return intReturn;
         }
