@@ -345,10 +345,10 @@ namespace ZALBEREN.Globalization
                     try
                     {
                         // When the current culture cannot parse the text, it is read as en-GB and
-                        // written month first: "25/12/2020" under en-US gives "12/25/2020". Text
-                        // that parses in neither culture is returned as given.
+                        // written day first as above: "25/12/2020" under en-US gives "25/12/2020".
+                        // Text that parses in neither culture is returned as given.
                         DateTime theDate = Convert.ToDateTime(dateString, new CultureInfo("en-GB"));
-                        return string.Format("{0}/{1}/{2}", theDate.Month, theDate.Day, theDate.Year);
+                        return string.Format("{0}/{1}/{2}", theDate.Day, theDate.Month, theDate.Year);
                     }
                     catch
                     {

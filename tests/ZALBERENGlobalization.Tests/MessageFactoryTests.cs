@@ -65,5 +65,21 @@ namespace ZALBERENGlobalization.Tests
             string key = culture == "en-GB" ? "NoSuchKey" : "NoChange";
             Assert.Equal(expected, Run(culture, key));
         }
+
+        [Fact]
+        public void ReturnFormatDate_DayFirstTextUnderEnUs_ComesBackDayFirstLikeParsedText()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+            try
+            {
+                Assert.Equal("25/3/2020", UIFactory.ReturnFormatDate("3/25/2020"));
+                Assert.Equal("25/12/2020", UIFactory.ReturnFormatDate("25/12/2020"));
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
     }
 }
