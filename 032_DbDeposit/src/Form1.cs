@@ -1789,7 +1789,7 @@ namespace DbDeposit
                 try
                 {
                     DateTime dNew = Convert.ToDateTime(dateString, (new CultureInfo("en-GB")));
-                    return string.Format("{0}/{1}/{2}", dNew.Month, dNew.Day, dNew.Year);
+                    return string.Format("{0}/{1}/{2}", dNew.Day, dNew.Month, dNew.Year);
                 }
                 catch
                 {
