@@ -344,11 +344,12 @@ namespace DbScanner
                 dtable = profile2.Tables
                                 .Find(item => item.TableName == document.DestinationName);
             }
-            // This is false when the profile is not in m_ProfileList or no table matches. It is
-            // true whenever a table is found.
+            // This is false when the profile is not in m_ProfileList, no table matches or the table
+            // has no date field of df's name.
             if (dtable == null)
                 return false;
-            return true;
+            DestinationField field = dtable.Fields.Find(item => item.FieldName == df.FieldName);
+            return field != null && field.InputType == FieldInputType.Date;
         }
 
         private void LoadSystemDoctype()

@@ -240,6 +240,20 @@ namespace DbScanner.Tests
             Assert.Empty(boxes.Shown);
             Assert.Equal(new[] { "Invalid date", "" }, errors);
         }
+
+        [Fact]
+        public void Review_TakesAsDatesOnlyTheTagsItsProfileEntersAsDates()
+        {
+            Batch batch = WriteBatch();
+            batch.Profile.Tables[0].Fields.Find(f => f.FieldName == "INVOICE_DATE").InputType = FieldInputType.Date;
+            Document doc = batch.Documents[0];
+            doc.ParentBatch = batch;
+            using (frmViewBatch review = new frmViewBatch { batches = new List<Batch> { batch }, m_ProfileList = new ScanProfiles { batch.Profile }, document = doc })
+            {
+                MethodInfo isDate = typeof(frmViewBatch).GetMethod("IsDateField", BindingFlags.NonPublic | BindingFlags.Instance);
+                Assert.Equal(new object[] { false, false, true, false }, doc.DestinationFields.ConvertAll(f => isDate.Invoke(review, new object[] { f })));
+            }
+        }
     
         [Fact]
         public void ScanWithAnArchiveProfile_NamesItsDocumentType_AndTheBatchStaysListed()
