@@ -264,13 +264,13 @@ namespace DbScanner
             // Save the new batch
             errMsg = "";
             batch.Write(batch.Path + "\\" + batch.Name, ref errMsg);
-            DbScannerHelper.UpdateBatches(batch);            
 
             if (errMsg != "")
             {
                 MessageBoxEx.ShowErrorMessage(errMsg, System.Windows.Forms.Application.ProductName);
                 return;
             }
+            DbScannerHelper.UpdateBatches(batch);            
 
             List<Batch> lstSelectedBatch = DbScannerHelper.CopyList(DbScannerHelper.Batches);
             if (this.viewImageMode == ViewImageMode.Batch)
@@ -332,13 +332,13 @@ namespace DbScanner
 
                 errMsg = "";
                 batch.Write(batch.Path + "\\" + batch.Name, ref errMsg);
-                DbScannerHelper.UpdateBatches(batch);
 
                 if (errMsg != "")
                 {
                     MessageBoxEx.ShowErrorMessage(errMsg, System.Windows.Forms.Application.ProductName);
                     return;
                 }
+                DbScannerHelper.UpdateBatches(batch);
 
                 // Update lg file       
                 DbScannerHelper.UpdateLogBatch(this.batch.Name);

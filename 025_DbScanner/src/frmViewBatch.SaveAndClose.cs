@@ -205,12 +205,12 @@ namespace DbScanner
 
       errMsg = "";
       batch.Write(batch.Path + "\\" + batch.Name, ref errMsg);
-      DbScannerHelper.UpdateBatches(batch);
       if (errMsg != "")
       {
         MessageBoxEx.MessageBoxEx.ShowErrorMessage(errMsg, Application.ProductName);
         return false;
       }
+      DbScannerHelper.UpdateBatches(batch);
       // Refresh document with the new one.
       this.document = doc;
       // Let's update the new copy of the document, too.

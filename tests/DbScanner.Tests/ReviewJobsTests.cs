@@ -193,6 +193,42 @@ namespace DbScanner.Tests
         }
 
         [Fact]
+        public void RelegateToThePreviousDocument_WhoseBatchFileCannotBeWritten_LeavesTheBatchListedUnmerged()
+        {
+            // Page 2 scanned as a second document, D2.
+            Batch batch = WriteBatch();
+            Document second = ScanJobsTests.ScannedDocument(batch, batch.Profile, "D2");
+            second.Pages.Add(batch.Documents[0].Pages[1]);
+            batch.Documents[0].Pages.RemoveAt(1);
+            batch.Documents.Add(second);
+            string err = "";
+            Assert.True(batch.Write(Path.Combine(batch.Path, batch.Name), ref err), err);
+            Assert.True(DbScannerHelper.ReadBatches(false, false));
+            DbScannerHelper.Batches.ForEach(b => b.Profile = DbScannerHelper.FindProfile(b.ProfileName));
+            Directory.CreateDirectory(Path.Combine(batch.Path, "B1.tmp"));
+            // D2 viewed alone, as the main window opens a document.
+            batch = DbScannerHelper.CopyList(DbScannerHelper.Batches).Find(b => b.Name == "B1");
+            batch.Documents.RemoveAll(d => d.Name != "D2");
+            frmViewBatch review = new frmViewBatch { batches = new List<Batch> { batch }, m_ProfileList = new ScanProfiles { batch.Profile }, viewImageMode = ViewImageMode.Document, toolName = "tbiViewImage" };
+            EventHandler idle = null;
+            idle = delegate
+            {
+                if (!review.Visible) return;
+                Application.Idle -= idle;
+                UltraToolbarsManager tools = Field<UltraToolbarsManager>(review, "tbmMain");
+                typeof(UltraToolbarsManager).GetMethod("OnToolClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tools, new object[] { tools.Tools["tbiRelegateToPreDoc"] });
+                review.Close();
+            };
+            Application.Idle += idle;
+            TestSupport.MessageBoxWatcher boxes = new TestSupport.MessageBoxWatcher();
+            using (boxes)
+            using (review)
+                review.ShowDialog();
+            Assert.Single(boxes.Shown);
+            Assert.Equal(new[] { "D1", "D2" }, DbScannerHelper.Batches.Find(b => b.Name == "B1").Documents.ConvertAll(d => d.Name));
+        }
+
+        [Fact]
         public void Review_OfADocumentWithATagItsTypeLacks_ShowsTheTypesTags()
         {
             Batch batch = WriteBatch();
