@@ -1531,10 +1531,6 @@ namespace DbDeposit
 
         private void Form1_FormClosing(object sender, FormClosingEventArgs e)
         {
-            if (UseDbLogin())
-            {
-                m_dblilogon.EndSession();
-            }
             if (m_isdirty == true)
             {
                 if (MessageBox.Show(MessageFactory.GetString("ConfirmExit1") + "\n" + MessageFactory.GetString("ConfirmExit2"), MessageFactory.GetString("TitleConfirm"), MessageBoxButtons.YesNo,
@@ -1543,6 +1539,10 @@ namespace DbDeposit
                     e.Cancel = true;
                     return;
                 }
+            }
+            if (UseDbLogin())
+            {
+                m_dblilogon.EndSession();
             }
             // Set during teardown so handlers fired by the disconnect return early.
             m_bformclosing = true;

@@ -55,7 +55,7 @@ namespace DbDeposit.Tests
             using (Process p = Process.Start(psi))
             {
                 for (string line; (line = p.StandardOutput.ReadLine()) != null; )
-                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window=") || line.StartsWith("status=") || line.StartsWith("doctype="))
+                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window=") || line.StartsWith("status=") || line.StartsWith("doctype=") || line.StartsWith("session="))
                         lines.Add(line);
                 p.WaitForExit();
             }
@@ -150,6 +150,12 @@ namespace DbDeposit.Tests
             string reordered = Path.Combine(folder, "types.xml");
             types.Save(reordered);
             Assert.Contains("doctype=LETTER", Run("--reload=" + reordered, "-dINVOICE"));
+        }
+
+        [Fact]
+        public void WindowDeposit_ExitAnsweredNo_KeepsTheSignInSession()
+        {
+            Assert.Contains("session=open", Run("--keep=" + Write("kept.txt", "kept"), "-dINVOICE"));
         }
 
         [Fact]

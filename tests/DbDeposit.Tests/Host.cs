@@ -17,22 +17,40 @@ namespace DbDeposit.Tests
     /// file is dropped on the window (the server asked for is localhost), and for each ';' part the values are typed
     /// into the grid and Archive is clicked, printing the status text ("status=") after each click. With first switch
     /// "--reload=FILE", the archive's document types are replaced by FILE, the window changes to the Test environment,
-    /// the first type of the list is picked and the type it connects is printed ("doctype=").
+    /// the first type of the list is picked and the type it connects is printed ("doctype="); "--server=FILE" does
+    /// the same through Settings, switching between localhost and 127.0.0.1. A first switch "--click=ROW:INDEX" before
+    /// "--drop=" clicks that grid row and picks that type after the drop. With first switch "--text=TEXT", TEXT is
+    /// dropped as plain text. With first switch "--keep=FILE", FILE is dropped, the window is closed and the exit
+    /// answered No, and "session=" prints whether the sign-in session is still open.
     /// </summary>
     public static class Host
     {
         [STAThread]
         public static int Main(string[] args)
         {
+            if (args.Length > 0 && args[0].StartsWith("--click="))
+            {
+                click = Array.ConvertAll(args[0].Substring(8).Split(':'), int.Parse);
+                args = new List<string>(args).GetRange(1, args.Length - 1).ToArray();
+            }
             if (args.Length > 1 && args[0].StartsWith("--drop="))
             {
                 drop = args[0].Substring(7);
                 fills = args[1].Substring(7).Split(';');
                 args = new List<string>(args).GetRange(2, args.Length - 2).ToArray();
             }
-            else if (args.Length > 0 && args[0].StartsWith("--reload="))
+            else if (args.Length > 0 && (args[0].StartsWith("--reload=") || args[0].StartsWith("--server=")))
             {
+                settings = args[0].StartsWith("--server=");
                 reload = args[0].Substring(9);
+                args = new List<string>(args).GetRange(1, args.Length - 1).ToArray();
+            }
+            else if (args.Length > 0 && (args[0].StartsWith("--text=") || args[0].StartsWith("--keep=")))
+            {
+                if (args[0].StartsWith("--text="))
+                    text = args[0].Substring(7);
+                else
+                    keep = args[0].Substring(7);
                 args = new List<string>(args).GetRange(1, args.Length - 1).ToArray();
             }
             Application.Idle += Drive;
@@ -50,6 +68,12 @@ namespace DbDeposit.Tests
         private static string drop;
         private static string[] fills;
         private static string reload;
+        private static bool settings;
+        private static string server = "localhost";
+        private static int[] click;
+        private static string text;
+        private static string keep;
+        private static bool no;
 
         private static void Call(Form form, string name, params object[] args)
         {
@@ -61,10 +85,16 @@ namespace DbDeposit.Tests
         {
             Call(main, "txtFile_DragDrop", main, new DragEventArgs(new DataObject(DataFormats.FileDrop, new[] { drop }), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
             UltraGrid grid = Field<UltraGrid>(main, "dataGridFields");
+            if (click != null)
+            {
+                grid.ActiveRow = grid.Rows[click[0]];
+                Call(main, "dataGridFields_ClickCell", grid, new ClickCellEventArgs(grid.ActiveRow.Cells[1]));
+                Field<Infragistics.Win.UltraWinEditors.UltraComboEditor>(main, "cbDocTypes").SelectedIndex = click[1];
+            }
             UltraToolbarsManager toolbar = Field<UltraToolbarsManager>(main, "tbMgr");
             foreach (string fill in fills)
             {
-                foreach (string pair in fill.Split('|'))
+                foreach (string pair in fill.Split(new[] { '|' }, StringSplitOptions.RemoveEmptyEntries))
                 {
                     grid.ActiveRow = grid.Rows[Field<List<string>>(main, "m_tagnames").IndexOf(pair.Substring(0, pair.IndexOf('=')))];
                     grid.ActiveRow.Cells[1].Value = pair.Substring(pair.IndexOf('=') + 1);
@@ -79,7 +109,13 @@ namespace DbDeposit.Tests
         private static void Reload(Form1 main)
         {
             System.IO.File.Copy(reload, System.IO.Path.Combine(Environment.GetEnvironmentVariable("DBARCHIVE_STORE"), "DbArchiveTypes.xml"), true);
-            Call(main, "ChangeEnvironment", "Test");
+            if (settings)
+            {
+                server = Field<DbArchiveLib.DbDeposit>(main, "m_objdbarchive").Servername == "localhost" ? "127.0.0.1" : "localhost";
+                Call(main, "ConfigureSettings");
+            }
+            else
+                Call(main, "ChangeEnvironment", "Test");
             Field<Infragistics.Win.UltraWinEditors.UltraComboEditor>(main, "cbDocTypes").SelectedIndex = 0;
             Console.WriteLine("doctype=" + Field<DbArchiveLib.DbDeposit>(main, "m_objdbarchive").SelectedDocumentType.Name);
         }
@@ -94,7 +130,7 @@ namespace DbDeposit.Tests
                 if (form.GetType().Name == "MessageBoxForm")
                 {
                     Console.WriteLine("box=" + form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form));
-                    form.DialogResult = DialogResult.Yes;
+                    form.DialogResult = no ? DialogResult.No : DialogResult.Yes;
                     return;
                 }
                 if (form.GetType().Name == "LoginForm")
@@ -106,7 +142,7 @@ namespace DbDeposit.Tests
                 }
                 if (form is frmInput)
                 {
-                    ((frmInput)form).Value1 = "localhost";    // the server settings asked at the first start
+                    ((frmInput)form).Value1 = server;    // the server settings asked at the first start, or in Settings
                     Field<Button>(form, "btnOK").PerformClick();
                     return;
                 }
@@ -115,7 +151,7 @@ namespace DbDeposit.Tests
             }
             if (main != null && !seen)
             {
-                if ((drop != null || reload != null) && (Field<UltraGrid>(main, "dataGridFields").Rows.Count == 0 || Field<bool>(main, "m_bformshownexecuted")))
+                if ((drop != null || reload != null || text != null || keep != null) && (Field<UltraGrid>(main, "dataGridFields").Rows.Count == 0 || Field<bool>(main, "m_bformshownexecuted")))
                     return;
                 seen = true;
                 Console.WriteLine("window=" + main.Text);
@@ -123,6 +159,16 @@ namespace DbDeposit.Tests
                     Deposit(main);
                 if (reload != null)
                     Reload(main);
+                if (text != null)
+                    Call(main, "txtFile_DragDrop", main, new DragEventArgs(new DataObject(DataFormats.Text, text), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
+                if (keep != null)
+                {
+                    Call(main, "txtFile_DragDrop", main, new DragEventArgs(new DataObject(DataFormats.FileDrop, new[] { keep }), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy));
+                    no = true;
+                    main.Close();
+                    no = false;
+                    Console.WriteLine("session=" + (Field<DbLoginLib.Session>(main, "m_dblilogon").GetSID() != "" ? "open" : "ended"));
+                }
                 main.BeginInvoke(new MethodInvoker(main.Close));
             }
         }
