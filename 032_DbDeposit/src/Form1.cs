@@ -1909,7 +1909,7 @@ namespace DbDeposit
             {
                 if (m_tagnames.Count > 0)
                 {
-                    if (m_rowindex > m_tagnames.Count)
+                    if (m_rowindex >= m_tagnames.Count)
                     {
                         m_rowindex = 0;
                     }

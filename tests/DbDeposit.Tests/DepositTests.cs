@@ -153,6 +153,22 @@ namespace DbDeposit.Tests
         }
 
         [Fact]
+        public void WindowDeposit_AfterPickingATypeWithFewerFields_MarksTheFailedValidation()
+        {
+            // The archive's LETTER has no RECIPIENT, so it has one row fewer than INVOICE, and needs a SENDER. INVOICE's
+            // last row is clicked, then LETTER picked and archived with no value typed.
+            System.Xml.XmlDocument types = new System.Xml.XmlDocument();
+            types.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchiveTypes.xml"));
+            System.Xml.XmlElement letter = (System.Xml.XmlElement)types.SelectSingleNode("//DOCUMENTTYPE[@name='LETTER']");
+            letter.RemoveChild(letter.SelectSingleNode("FIELD[@name='RECIPIENT']"));
+            ((System.Xml.XmlElement)letter.SelectSingleNode("FIELD[@name='SENDER']")).SetAttribute("required", "1");
+            Directory.CreateDirectory(Path.Combine(folder, "archive"));
+            types.Save(Path.Combine(Path.Combine(folder, "archive"), "DbArchiveTypes.xml"));
+            Assert.Contains("status=The document failed. Validation reported: One or more fields have failed validation",
+                Run("--click=6:2", "--drop=" + Write("letter.txt", "letter"), "--fill=", "-dINVOICE"));
+        }
+
+        [Fact]
         public void WindowDeposit_ExitAnsweredNo_KeepsTheSignInSession()
         {
             Assert.Contains("session=open", Run("--keep=" + Write("kept.txt", "kept"), "-dINVOICE"));
