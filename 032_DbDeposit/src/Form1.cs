@@ -1250,8 +1250,8 @@ namespace DbDeposit
 
         /// <summary>
         /// Fills the combo only when the types have been retrieved and the combo is empty; LoadData
-        /// empties it, so this happens once per LoadData. Items and m_doctypenames are added in
-        /// step.
+        /// and ConfigureSettings empty it, so this happens once per LoadData or server change.
+        /// Items and m_doctypenames are added in step.
         /// </summary>
         void DisplayDocumentTypes()
         {
@@ -2526,6 +2526,8 @@ namespace DbDeposit
             try
             {
                 m_objdbarchive.ClearDocumentTypes();
+                cbDocTypes.Items.Clear();
+                m_doctypenames.Clear();
                 m_objdbarchive.ClearDepositContainer();
                 m_objdbarchive.UserName = "";
                 m_objdbarchive.SID = (int)DbArchiveSIDMode.DBCS_SIDMODE_INCORRECT;

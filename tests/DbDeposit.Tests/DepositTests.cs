@@ -143,13 +143,24 @@ namespace DbDeposit.Tests
             DbLoginIf.DbCSAddApplicationToEnvironment("Test", "DbArchive");
             DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Test", "DbArchive", "<DbArchive />");
             DbLoginIf.DbCSLogoff();
-            // The archive now lists LETTER first.
+            Assert.Contains("doctype=LETTER", Run("--reload=" + LetterFirst(), "-dINVOICE"));
+        }
+
+        [Fact]
+        public void WindowDeposit_AfterAServerChangeInSettings_ConnectsTheTypePickedFromTheNewList()
+        {
+            Assert.Contains("doctype=LETTER", Run("--server=" + LetterFirst(), "-dINVOICE"));
+        }
+
+        /// <summary>The shipped document types with LETTER listed first, saved in the test folder.</summary>
+        private string LetterFirst()
+        {
             System.Xml.XmlDocument types = new System.Xml.XmlDocument();
             types.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchiveTypes.xml"));
             types.DocumentElement.InsertBefore(types.DocumentElement.SelectSingleNode("DOCUMENTTYPE[@name='LETTER']"), types.DocumentElement.SelectSingleNode("DOCUMENTTYPE"));
             string reordered = Path.Combine(folder, "types.xml");
             types.Save(reordered);
-            Assert.Contains("doctype=LETTER", Run("--reload=" + reordered, "-dINVOICE"));
+            return reordered;
         }
 
         [Fact]
