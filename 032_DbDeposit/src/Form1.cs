@@ -2104,7 +2104,7 @@ namespace DbDeposit
                         }
                     }
                 }
-                else
+                else if (e.Data.GetDataPresent("FileGroupDescriptorW") || e.Data.GetDataPresent("FileGroupDescriptor"))
                 {
                     string[] fileDescriptor = null;
                     MemoryStream[] fileContents = (MemoryStream[])dataObject.GetData("FileContents");

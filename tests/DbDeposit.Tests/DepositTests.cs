@@ -180,6 +180,13 @@ namespace DbDeposit.Tests
         }
 
         [Fact]
+        public void WindowDeposit_DroppedPlainText_IsRejected()
+        {
+            Assert.Equal(new[] { "window=DbArchive Deposit", "exit=0" },
+                Run("--text=plain text", "-dINVOICE").FindAll(line => !line.EndsWith("reconnect?")));
+        }
+
+        [Fact]
         public void WindowDeposit_ExitAnsweredNo_KeepsTheSignInSession()
         {
             Assert.Contains("session=open", Run("--keep=" + Write("kept.txt", "kept"), "-dINVOICE"));
