@@ -1250,8 +1250,8 @@ namespace DbDeposit
 
         /// <summary>
         /// Fills the combo only when the types have been retrieved and the combo is empty; LoadData
-        /// empties it, so this happens once per LoadData. Items and m_doctypenames are added in
-        /// step.
+        /// and ConfigureSettings empty it, so this happens once per LoadData or server change.
+        /// Items and m_doctypenames are added in step.
         /// </summary>
         void DisplayDocumentTypes()
         {
@@ -1531,10 +1531,6 @@ namespace DbDeposit
 
         private void Form1_FormClosing(object sender, FormClosingEventArgs e)
         {
-            if (UseDbLogin())
-            {
-                m_dblilogon.EndSession();
-            }
             if (m_isdirty == true)
             {
                 if (MessageBox.Show(MessageFactory.GetString("ConfirmExit1") + "\n" + MessageFactory.GetString("ConfirmExit2"), MessageFactory.GetString("TitleConfirm"), MessageBoxButtons.YesNo,
@@ -1543,6 +1539,10 @@ namespace DbDeposit
                     e.Cancel = true;
                     return;
                 }
+            }
+            if (UseDbLogin())
+            {
+                m_dblilogon.EndSession();
             }
             // Set during teardown so handlers fired by the disconnect return early.
             m_bformclosing = true;
@@ -1909,7 +1909,7 @@ namespace DbDeposit
             {
                 if (m_tagnames.Count > 0)
                 {
-                    if (m_rowindex > m_tagnames.Count)
+                    if (m_rowindex >= m_tagnames.Count)
                     {
                         m_rowindex = 0;
                     }
@@ -2104,7 +2104,7 @@ namespace DbDeposit
                         }
                     }
                 }
-                else
+                else if (e.Data.GetDataPresent("FileGroupDescriptorW") || e.Data.GetDataPresent("FileGroupDescriptor"))
                 {
                     string[] fileDescriptor = null;
                     MemoryStream[] fileContents = (MemoryStream[])dataObject.GetData("FileContents");
@@ -2526,6 +2526,8 @@ namespace DbDeposit
             try
             {
                 m_objdbarchive.ClearDocumentTypes();
+                cbDocTypes.Items.Clear();
+                m_doctypenames.Clear();
                 m_objdbarchive.ClearDepositContainer();
                 m_objdbarchive.UserName = "";
                 m_objdbarchive.SID = (int)DbArchiveSIDMode.DBCS_SIDMODE_INCORRECT;

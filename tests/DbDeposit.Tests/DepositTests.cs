@@ -55,7 +55,7 @@ namespace DbDeposit.Tests
             using (Process p = Process.Start(psi))
             {
                 for (string line; (line = p.StandardOutput.ReadLine()) != null; )
-                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window=") || line.StartsWith("status=") || line.StartsWith("doctype="))
+                    if (line.StartsWith("exit=") || line.StartsWith("box=") || line.StartsWith("window=") || line.StartsWith("status=") || line.StartsWith("doctype=") || line.StartsWith("session="))
                         lines.Add(line);
                 p.WaitForExit();
             }
@@ -143,13 +143,53 @@ namespace DbDeposit.Tests
             DbLoginIf.DbCSAddApplicationToEnvironment("Test", "DbArchive");
             DbLoginIf.DbCSSetUserAppSettingsXML("admin", "Test", "DbArchive", "<DbArchive />");
             DbLoginIf.DbCSLogoff();
-            // The archive now lists LETTER first.
+            Assert.Contains("doctype=LETTER", Run("--reload=" + LetterFirst(), "-dINVOICE"));
+        }
+
+        [Fact]
+        public void WindowDeposit_AfterAServerChangeInSettings_ConnectsTheTypePickedFromTheNewList()
+        {
+            Assert.Contains("doctype=LETTER", Run("--server=" + LetterFirst(), "-dINVOICE"));
+        }
+
+        /// <summary>The shipped document types with LETTER listed first, saved in the test folder.</summary>
+        private string LetterFirst()
+        {
             System.Xml.XmlDocument types = new System.Xml.XmlDocument();
             types.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchiveTypes.xml"));
             types.DocumentElement.InsertBefore(types.DocumentElement.SelectSingleNode("DOCUMENTTYPE[@name='LETTER']"), types.DocumentElement.SelectSingleNode("DOCUMENTTYPE"));
             string reordered = Path.Combine(folder, "types.xml");
             types.Save(reordered);
-            Assert.Contains("doctype=LETTER", Run("--reload=" + reordered, "-dINVOICE"));
+            return reordered;
+        }
+
+        [Fact]
+        public void WindowDeposit_AfterPickingATypeWithFewerFields_MarksTheFailedValidation()
+        {
+            // The archive's LETTER has no RECIPIENT, so it has one row fewer than INVOICE, and needs a SENDER. INVOICE's
+            // last row is clicked, then LETTER picked and archived with no value typed.
+            System.Xml.XmlDocument types = new System.Xml.XmlDocument();
+            types.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DbArchiveTypes.xml"));
+            System.Xml.XmlElement letter = (System.Xml.XmlElement)types.SelectSingleNode("//DOCUMENTTYPE[@name='LETTER']");
+            letter.RemoveChild(letter.SelectSingleNode("FIELD[@name='RECIPIENT']"));
+            ((System.Xml.XmlElement)letter.SelectSingleNode("FIELD[@name='SENDER']")).SetAttribute("required", "1");
+            Directory.CreateDirectory(Path.Combine(folder, "archive"));
+            types.Save(Path.Combine(Path.Combine(folder, "archive"), "DbArchiveTypes.xml"));
+            Assert.Contains("status=The document failed. Validation reported: One or more fields have failed validation",
+                Run("--click=6:2", "--drop=" + Write("letter.txt", "letter"), "--fill=", "-dINVOICE"));
+        }
+
+        [Fact]
+        public void WindowDeposit_DroppedPlainText_IsRejected()
+        {
+            Assert.Equal(new[] { "window=DbArchive Deposit", "exit=0" },
+                Run("--text=plain text", "-dINVOICE").FindAll(line => !line.EndsWith("reconnect?")));
+        }
+
+        [Fact]
+        public void WindowDeposit_ExitAnsweredNo_KeepsTheSignInSession()
+        {
+            Assert.Contains("session=open", Run("--keep=" + Write("kept.txt", "kept"), "-dINVOICE"));
         }
 
         [Fact]
