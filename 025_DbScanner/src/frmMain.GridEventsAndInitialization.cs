@@ -424,7 +424,7 @@ namespace DbScanner
             }
 
             DbScannerHelper.LoadCurUserSourceProfileSettings(DbScannerHelper.m_username);
-            m_ProfileList = DbScannerHelper.LoadScanProfiles(false);  // load for the current user
+            m_ProfileList = DbScannerHelper.LoadScanProfiles(false) ?? new ScanProfiles();  // load for the current user
 
             // Saved toolbar and panel layouts are restored only when the running version equals
             // DbScannerHelper.ProductVersion, so a layout saved by another version is ignored. The

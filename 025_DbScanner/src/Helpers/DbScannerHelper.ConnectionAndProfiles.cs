@@ -725,6 +725,10 @@ namespace DbScanner.Helpers
             int index;
             // Imports always merge into the personal list; global profiles are not read.
             ScanProfiles profiles = LoadScanProfiles(false);
+            if (profiles == null)
+            {
+                return null;
+            }
 
             //Merge profile
             foreach (ScanProfile p in importList)
@@ -970,7 +974,8 @@ namespace DbScanner.Helpers
         /// <returns>A list of scan profiles</returns>
         private static ScanProfiles LoadLocalScanProfiles()
         {
-            // Starts as an empty list so every failure path returns something usable.
+            // Starts as an empty list, which a user without stored profiles gets. A user XML that
+            // cannot be read gives null, as a stored branch that cannot be read does.
             ScanProfiles profiles = new ScanProfiles();
 
             try
@@ -986,7 +991,7 @@ namespace DbScanner.Helpers
                 rootNode = doc.SelectSingleNode("USER");
 
                 // A document without a USER root makes rootNode null; the resulting exception is
-                // caught and an empty list is returned.
+                // caught and null is returned.
                 XmlNode branchNode = rootNode.SelectSingleNode(nodeName);
 
                 if (branchNode != null)
@@ -1005,7 +1010,7 @@ namespace DbScanner.Helpers
             }
             catch
             {
-                return profiles;
+                return null;
             }
 
             return profiles;
