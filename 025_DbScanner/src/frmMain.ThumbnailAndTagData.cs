@@ -578,11 +578,11 @@ namespace DbScanner
 
                 lvTagData.BeginUpdate();
                 
-                // The type of the first selected object picks the branch, and each following
-                // object is cast to that same type by the foreach.
+                // The type of the first selected object picks the branch, and only the selected
+                // objects of that same type are listed.
                 if (target[0] is Batch)
                 {
-                    foreach (Batch batch in target)
+                    foreach (Batch batch in target.OfType<Batch>())
                     {
                         // Header rows carry an empty sub-item value so that only field rows show a
                         // value column. Batch headers are white on black, and document headers are
@@ -622,7 +622,7 @@ namespace DbScanner
                 else if (target[0] is Document)
                 {
                     Batch parent = null;
-                    foreach (Document doc in target)
+                    foreach (Document doc in target.OfType<Document>())
                     {
                         SetDocProfileVars(doc, ref profileCapture, ref doctype);
                         dfl = GetDocProfileDestFields(doc);
@@ -661,7 +661,7 @@ namespace DbScanner
                 {
                     Batch parentBatch = null;
                     Document parentDocument = null;
-                    foreach (Page page in target)
+                    foreach (Page page in target.OfType<Page>())
                     {
                         if (parentBatch == null || !parentBatch.Equals(page.ParentDocument.ParentBatch))
                         {

@@ -638,5 +638,32 @@ namespace DbScanner.Tests
         {
             Assert.Equal(new[] { "box=Unable to connect to the DbArchive server." }, Run("FirstStart"));
         }
+
+        /// <summary>A scanned batch's row selected, then its document's row added to the selection, as a Ctrl+click does.</summary>
+        public static void TagsOfBatchAndDocument(Form main)
+        {
+            ScanFromKofax(main);
+            Infragistics.Win.UltraWinGrid.UltraGrid grid = Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain");
+            Batch batch = DbScannerHelper.Batches[0];
+            Select(main, batch.Documents[0]);
+            Infragistics.Win.UltraWinGrid.UltraGridRow document = grid.ActiveRow;
+            Select(main, batch);
+            try
+            {
+                grid.Selected.Rows.Add(document);
+            }
+            catch (InvalidCastException e)
+            {
+                Host.Print("error", e.GetType().Name);
+            }
+            Infragistics.Win.UltraWinListView.UltraListView tags = Host.Get<Infragistics.Win.UltraWinListView.UltraListView>(main, "lvTagData");
+            Host.Print("tags", tags.Items.Count > 0 ? tags.Items[0].Text.Replace(batch.Name, "B") + ", " + tags.Items[1].Text.Trim() : "none");
+        }
+
+        [Fact]
+        public void TagData_OfABatchAndItsDocumentSelectedTogether_ListsTheBatch()
+        {
+            Assert.Equal(new[] { "dialog=frmViewBatch", "tags=Batch: B, Document: Doc1" }, Run("TagsOfBatchAndDocument"));
+        }
     }
 }
