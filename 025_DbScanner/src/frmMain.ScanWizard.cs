@@ -460,7 +460,7 @@ namespace DbScanner
         /// </summary>
         public void ReloadScanScanWizard(BusinessEntities.ScanProfiles profiles)
         {
-            m_ProfileList = profiles;
+            m_ProfileList = profiles ?? new BusinessEntities.ScanProfiles();
 
             if (m_ProfileList == null || m_ProfileList.Count == 0)
             {
@@ -502,8 +502,8 @@ namespace DbScanner
             ResetNextItem();
             // Undo starts disabled after every reload.
             tbmMainToolbar.Toolbars["tbmScanWizardToolbar"].Tools["tbiUndo"].SharedProps.Enabled = false;
-            PopulateScanSource1ComboBoxTool(profiles);
-            PopulateScanSource2ComboBoxTool(profiles);
+            PopulateScanSource1ComboBoxTool(m_ProfileList);
+            PopulateScanSource2ComboBoxTool(m_ProfileList);
             UpdateTreeViewLayoutDisplay();
         }
 

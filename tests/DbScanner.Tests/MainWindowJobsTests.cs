@@ -639,6 +639,32 @@ namespace DbScanner.Tests
             Assert.Equal(new[] { "box=Unable to connect to the DbArchive server." }, Run("FirstStart"));
         }
 
+        /// <summary>The scan wizard reloaded with no profile list, as a profile load that could not be read gives it; then a one-click profile saved.</summary>
+        public static void ReloadWithoutProfiles(Form main)
+        {
+            Started(main);
+            try
+            {
+                Call(main, "ReloadScanScanWizard", new object[] { null });
+            }
+            catch (TargetInvocationException e)
+            {
+                Host.Print("error", e.InnerException.GetType().Name);
+            }
+            Infragistics.Win.UltraWinToolbars.UltraToolbarsManager toolbars = Host.Get<Infragistics.Win.UltraWinToolbars.UltraToolbarsManager>(main, "tbmMainToolbar");
+            Host.Print("sources", ((Infragistics.Win.UltraWinToolbars.ComboBoxTool)toolbars.Tools["cboScanSources1"]).ValueList.ValueListItems.Count);
+            DbScannerHelper.AddScanProfile(new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = "Kofax", DefaultScanSource = "Scanner", ToolbarOneClick = true, Destination = DestinationType.Indeterminate,
+                SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "INVOICE", Fields = new List<DestinationField>() } } });
+            Call(main, "ReloadScanScanWizard", DbScannerHelper.LoadScanProfiles(false));
+            Host.Print("oneClick", toolbars.Toolbars["tbmOneClickToolbar"].Tools.Count);
+        }
+
+        [Fact]
+        public void ScanWizard_ReloadedWithNoProfileList_OffersNoProfileAndBuildsTheOneClickButtonOfTheNextSave()
+        {
+            Assert.Equal(new[] { "sources=1", "oneClick=1" }, Run("ReloadWithoutProfiles"));
+        }
+
         /// <summary>A scanned batch's row selected, then its document's row added to the selection, as a Ctrl+click does.</summary>
         public static void TagsOfBatchAndDocument(Form main)
         {
