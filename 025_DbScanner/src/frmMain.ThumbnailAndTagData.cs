@@ -60,7 +60,7 @@ namespace DbScanner
                 bool displayThumbnailImages = ShowThumbnailSizesButton.Checked;
                 // The selection handler is detached while the list is cleared and refilled, so
                 // clearing and adding items does not raise lvwDetail_ItemSelectionChanged. It is
-                // attached again only at the end of the method.
+                // attached again, with EndUpdate, wherever the method returns.
                 lvwDetail.ItemSelectionChanged -= lvwDetail_ItemSelectionChanged;
                 lvwDetail.Items.Clear();
                 lvwDetail.BeginUpdate();
@@ -69,6 +69,8 @@ namespace DbScanner
                 DataRowView drv = gridMain.Selected.Rows[0].ListObject as DataRowView;
                 if (drv == null)
                 {
+                    lvwDetail.EndUpdate();
+                    lvwDetail.ItemSelectionChanged += lvwDetail_ItemSelectionChanged;
                     return;
                 }
                 StateButtonTool chkOnlyDisplayFrontPages = tbmMainToolbar.Tools["tbiOnlyDisplayFrontPage"] as StateButtonTool;
