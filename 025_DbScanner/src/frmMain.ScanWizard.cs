@@ -528,9 +528,9 @@ namespace DbScanner
         {
             string lstActBatch = "";
             string lstExpBatch = "";
-            profileLog = new BusinessEntities.ProfileLog();
             if (lstInvalidBatch.Count == 0)
             {
+                profileLog = new BusinessEntities.ProfileLog();
 
                 // This fills the lists only when lstInvalidBatch is empty, so later calls reuse
                 // the first result. The log returns comma-separated names. For example, "B1, B2"
