@@ -460,7 +460,7 @@ namespace DbScanner
         /// </summary>
         public void ReloadScanScanWizard(BusinessEntities.ScanProfiles profiles)
         {
-            m_ProfileList = profiles;
+            m_ProfileList = profiles ?? new BusinessEntities.ScanProfiles();
 
             if (m_ProfileList == null || m_ProfileList.Count == 0)
             {
@@ -502,8 +502,8 @@ namespace DbScanner
             ResetNextItem();
             // Undo starts disabled after every reload.
             tbmMainToolbar.Toolbars["tbmScanWizardToolbar"].Tools["tbiUndo"].SharedProps.Enabled = false;
-            PopulateScanSource1ComboBoxTool(profiles);
-            PopulateScanSource2ComboBoxTool(profiles);
+            PopulateScanSource1ComboBoxTool(m_ProfileList);
+            PopulateScanSource2ComboBoxTool(m_ProfileList);
             UpdateTreeViewLayoutDisplay();
         }
 
@@ -528,9 +528,9 @@ namespace DbScanner
         {
             string lstActBatch = "";
             string lstExpBatch = "";
-            profileLog = new BusinessEntities.ProfileLog();
             if (lstInvalidBatch.Count == 0)
             {
+                profileLog = new BusinessEntities.ProfileLog();
 
                 // This fills the lists only when lstInvalidBatch is empty, so later calls reuse
                 // the first result. The log returns comma-separated names. For example, "B1, B2"

@@ -60,7 +60,7 @@ namespace DbScanner
                 bool displayThumbnailImages = ShowThumbnailSizesButton.Checked;
                 // The selection handler is detached while the list is cleared and refilled, so
                 // clearing and adding items does not raise lvwDetail_ItemSelectionChanged. It is
-                // attached again only at the end of the method.
+                // attached again, with EndUpdate, wherever the method returns.
                 lvwDetail.ItemSelectionChanged -= lvwDetail_ItemSelectionChanged;
                 lvwDetail.Items.Clear();
                 lvwDetail.BeginUpdate();
@@ -69,6 +69,8 @@ namespace DbScanner
                 DataRowView drv = gridMain.Selected.Rows[0].ListObject as DataRowView;
                 if (drv == null)
                 {
+                    lvwDetail.EndUpdate();
+                    lvwDetail.ItemSelectionChanged += lvwDetail_ItemSelectionChanged;
                     return;
                 }
                 StateButtonTool chkOnlyDisplayFrontPages = tbmMainToolbar.Tools["tbiOnlyDisplayFrontPage"] as StateButtonTool;
@@ -578,11 +580,11 @@ namespace DbScanner
 
                 lvTagData.BeginUpdate();
                 
-                // The type of the first selected object picks the branch, and each following
-                // object is cast to that same type by the foreach.
+                // The type of the first selected object picks the branch, and only the selected
+                // objects of that same type are listed.
                 if (target[0] is Batch)
                 {
-                    foreach (Batch batch in target)
+                    foreach (Batch batch in target.OfType<Batch>())
                     {
                         // Header rows carry an empty sub-item value so that only field rows show a
                         // value column. Batch headers are white on black, and document headers are
@@ -622,7 +624,7 @@ namespace DbScanner
                 else if (target[0] is Document)
                 {
                     Batch parent = null;
-                    foreach (Document doc in target)
+                    foreach (Document doc in target.OfType<Document>())
                     {
                         SetDocProfileVars(doc, ref profileCapture, ref doctype);
                         dfl = GetDocProfileDestFields(doc);
@@ -661,7 +663,7 @@ namespace DbScanner
                 {
                     Batch parentBatch = null;
                     Document parentDocument = null;
-                    foreach (Page page in target)
+                    foreach (Page page in target.OfType<Page>())
                     {
                         if (parentBatch == null || !parentBatch.Equals(page.ParentDocument.ParentBatch))
                         {

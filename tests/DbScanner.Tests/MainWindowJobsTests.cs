@@ -638,5 +638,58 @@ namespace DbScanner.Tests
         {
             Assert.Equal(new[] { "box=Unable to connect to the DbArchive server." }, Run("FirstStart"));
         }
+
+        /// <summary>The scan wizard reloaded with no profile list, as a profile load that could not be read gives it; then a one-click profile saved.</summary>
+        public static void ReloadWithoutProfiles(Form main)
+        {
+            Started(main);
+            try
+            {
+                Call(main, "ReloadScanScanWizard", new object[] { null });
+            }
+            catch (TargetInvocationException e)
+            {
+                Host.Print("error", e.InnerException.GetType().Name);
+            }
+            Infragistics.Win.UltraWinToolbars.UltraToolbarsManager toolbars = Host.Get<Infragistics.Win.UltraWinToolbars.UltraToolbarsManager>(main, "tbmMainToolbar");
+            Host.Print("sources", ((Infragistics.Win.UltraWinToolbars.ComboBoxTool)toolbars.Tools["cboScanSources1"]).ValueList.ValueListItems.Count);
+            DbScannerHelper.AddScanProfile(new ScanProfile { ProfileId = Guid.NewGuid().ToString(), ProfileName = "Kofax", DefaultScanSource = "Scanner", ToolbarOneClick = true, Destination = DestinationType.Indeterminate,
+                SelectedTable = "INVOICE", Tables = new List<DestinationTable> { new DestinationTable { TableName = "INVOICE", DisplayName = "INVOICE", Fields = new List<DestinationField>() } } });
+            Call(main, "ReloadScanScanWizard", DbScannerHelper.LoadScanProfiles(false));
+            Host.Print("oneClick", toolbars.Toolbars["tbmOneClickToolbar"].Tools.Count);
+        }
+
+        [Fact]
+        public void ScanWizard_ReloadedWithNoProfileList_OffersNoProfileAndBuildsTheOneClickButtonOfTheNextSave()
+        {
+            Assert.Equal(new[] { "sources=1", "oneClick=1" }, Run("ReloadWithoutProfiles"));
+        }
+
+        /// <summary>A scanned batch's row selected, then its document's row added to the selection, as a Ctrl+click does.</summary>
+        public static void TagsOfBatchAndDocument(Form main)
+        {
+            ScanFromKofax(main);
+            Infragistics.Win.UltraWinGrid.UltraGrid grid = Host.Get<Infragistics.Win.UltraWinGrid.UltraGrid>(main, "gridMain");
+            Batch batch = DbScannerHelper.Batches[0];
+            Select(main, batch.Documents[0]);
+            Infragistics.Win.UltraWinGrid.UltraGridRow document = grid.ActiveRow;
+            Select(main, batch);
+            try
+            {
+                grid.Selected.Rows.Add(document);
+            }
+            catch (InvalidCastException e)
+            {
+                Host.Print("error", e.GetType().Name);
+            }
+            Infragistics.Win.UltraWinListView.UltraListView tags = Host.Get<Infragistics.Win.UltraWinListView.UltraListView>(main, "lvTagData");
+            Host.Print("tags", tags.Items.Count > 0 ? tags.Items[0].Text.Replace(batch.Name, "B") + ", " + tags.Items[1].Text.Trim() : "none");
+        }
+
+        [Fact]
+        public void TagData_OfABatchAndItsDocumentSelectedTogether_ListsTheBatch()
+        {
+            Assert.Equal(new[] { "dialog=frmViewBatch", "tags=Batch: B, Document: Doc1" }, Run("TagsOfBatchAndDocument"));
+        }
     }
 }
