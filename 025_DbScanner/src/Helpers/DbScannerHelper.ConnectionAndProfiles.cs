@@ -893,7 +893,7 @@ namespace DbScanner.Helpers
         {
             List<DestinationField> fields = new List<DestinationField>();
 
-            // The result is an empty list, never null.
+            // The result is null when the user XML cannot be read.
             ScanProfiles profiles = LoadLocalScanProfiles();
 
             if (profiles != null)
