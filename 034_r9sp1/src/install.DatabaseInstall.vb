@@ -75,8 +75,10 @@ Partial Public Class install
                     Catch ex As Exception
 
                     End Try
+                Catch ex As SqlClient.SqlException When ex.Number = 1801
+                    ' The database already exists, as after a rollback, and is used as it is.
                 Catch ex As Exception
-
+                    errormessage = ex.Message
                 End Try
             End If
             If sql_auth_type.SelectedIndex = 1 Then
@@ -111,9 +113,28 @@ Partial Public Class install
                     Catch ex As Exception
 
                     End Try
+                Catch ex As SqlClient.SqlException When ex.Number = 1801
                 Catch ex As Exception
-
+                    errormessage = ex.Message
                 End Try
+            End If
+            ' The database could not be created: nothing is installed for it, the error is shown
+            ' and the inputs come back as after a rollback.
+            If errormessage <> "" Then
+                ToolStripStatusLabel1.Text = errormessage
+                ToolStripToolStripProgressBar1.Value = 0
+                Me.Update()
+                MsgBox(errormessage)
+                sql_sql_user.Enabled = True
+                sql_sql_pass.Enabled = True
+                sql_auth_type.Enabled = True
+                databasename.Enabled = True
+                database_closebutton.Enabled = True
+                sql_instance_name.Enabled = True
+                database_testconnection.Enabled = True
+                dbcheckbutton.Enabled = True
+                Me.Update()
+                Exit Sub
             End If
             System.Threading.Thread.Sleep(1500)
             Dim driver As String = "SQL Server"

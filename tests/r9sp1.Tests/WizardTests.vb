@@ -440,6 +440,21 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub DatabaseInstallThatCannotCreateTheDatabaseSaysSoAndInstallsNothing()
+        UseServer()
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.dbtype.SelectedIndex = 0 : install.sql_auth_type.SelectedIndex = 0
+        install.sql_instance_name.Text = "localhost,1" : install.databasename.Text = "X3EDM_DB"
+        Using screens As New Screens
+            Screens.Handle(install, "database_installbutton_Click")
+            Assert.Single(screens.Messages)
+        End Using
+        Assert.False(File.Exists(Path.Combine(server, "tools.log")), "no archive service was asked for")
+        Assert.True(install.database_testconnection.Enabled And install.database_closebutton.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub SplashCopiesTheStylesAndSavesThemForTheQuickPath()
         Registry.CurrentUser.DeleteSubKeyTree("Software\ElviRa\Style", False)
         FileIO.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Styles"), Path.Combine(server, "Styles"))
