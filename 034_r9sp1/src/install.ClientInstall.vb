@@ -24,10 +24,12 @@ Partial Public Class install
         Dim clientfolder As Boolean
         ' Installs every client ticked in TreeView1 one after another on the UI thread and points
         ' each one at the server typed in appsserver. Each package sits in its own Try, so a
-        ' failure in one (missing node, registry access, msiexec) is swallowed and the next
-        ' package still runs. The progress bar steps through 5, 10, 15, 20, 25, 30 or 35, 50, 70,
+        ' failure in one (missing node, registry access, msiexec) does not stop the next package.
+        ' A failed registry write, msiexec call, folder or file copy keeps its error in
+        ' clienterror, which is shown at the end instead of the success text; a missing node, a
+        ' desktop shortcut or a log line that cannot be written is passed over. The progress bar steps through 5, 10, 15, 20, 25, 30 or 35, 50, 70,
         ' 80, 95 and 100; with only the mail node ticked it reads 5, 70, then 100.
-        Dim clientsfound, stopmsg, installstopped As String
+        Dim clientsfound, stopmsg, installstopped, clienterror As String
 
 
         ' Only the admin console folder under the client location is checked. Its presence is
@@ -177,6 +179,7 @@ Partial Public Class install
                 x3key.SetValue("ServerPort", "32000")
 
             Catch ex As Exception
+                clienterror = ex.Message
             End Try
 
             'Create Registry Key for DbConsole connection to Server
@@ -194,6 +197,7 @@ Partial Public Class install
 
 
             Catch ex As Exception
+                clienterror = ex.Message
             End Try
 
             'install DbDocumentation
@@ -237,6 +241,7 @@ Partial Public Class install
                                     , AppWinStyle.MinimizedFocus, True)
 
                             Catch ex As Exception
+                                clienterror = ex.Message
                             End Try
 
                             Try
@@ -257,6 +262,7 @@ Partial Public Class install
                                 Update()
 
                             Catch ex As Exception
+                                clienterror = ex.Message
                             End Try
 
                         End If
@@ -297,6 +303,7 @@ Partial Public Class install
                 End Try
 
             Catch ex As Exception
+                clienterror = ex.Message
             End Try
 
             'install DbLoginAdminConsole
@@ -328,6 +335,7 @@ Partial Public Class install
                             x3key.SetValue("ServerPort", "32000")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         Shell("msiexec /i " & Quote(dirx3install & "\Clients\DbLoginAdminConsole.msi") & " TARGETDIR=" & Quote(main.clientlocation.Text + "\DbLogin Admin Console") & " /qn", AppWinStyle.MinimizedFocus, True)
@@ -341,6 +349,7 @@ Partial Public Class install
                             My.Computer.FileSystem.CopyDirectory(dirx3install & "\Clients\plugins", main.clientlocation.Text + "\DbLogin Admin Console\plugins", True)
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         'Remove DbLoginAdminConsole from desktop if desktop icons not selected
@@ -395,6 +404,7 @@ Partial Public Class install
                         End Try
 
                     Catch ex As Exception
+                        clienterror = ex.Message
                     End Try
 
                 End If
@@ -423,6 +433,7 @@ Partial Public Class install
                             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\VB and VBA Program Settings\DbConsole\Server", "Port", "31417")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
 
                         End Try
 
@@ -467,6 +478,7 @@ Partial Public Class install
                         End Try
 
                     Catch ex As Exception
+                        clienterror = ex.Message
                     End Try
                 End If
 
@@ -520,6 +532,7 @@ Partial Public Class install
                         End If
 
                     Catch ex As Exception
+                        clienterror = ex.Message
                     End Try
                 End If
 
@@ -598,6 +611,7 @@ Partial Public Class install
                                     My.Computer.FileSystem.CreateDirectory("C:\ProgramData\DbScanner\Exported")
 
                                 Catch ex As Exception
+                                    clienterror = ex.Message
 
                                 End Try
                                 'Modify the permissions of the dbscanner folders within programdata
@@ -618,6 +632,7 @@ Partial Public Class install
                                     My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", "C:\ProgramData\DbScanner\Exported")
 
                                 Catch ex As Exception
+                                    clienterror = ex.Message
 
                                 End Try
 
@@ -631,6 +646,7 @@ Partial Public Class install
                                     My.Computer.FileSystem.CreateDirectory(main.clientlocation.Text + "\DbScanner\Exported")
 
                                 Catch ex As Exception
+                                    clienterror = ex.Message
 
                                 End Try
                                 'Modify the permissions of the dbscanner folders within the client location
@@ -650,6 +666,7 @@ Partial Public Class install
                                     My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                                 Catch ex As Exception
+                                    clienterror = ex.Message
 
                                 End Try
                             End If
@@ -714,6 +731,7 @@ Partial Public Class install
                                     x3key.SetValue("BlackIce1D", "1")
 
                                 Catch ex As Exception
+                                    clienterror = ex.Message
                                 End Try
                                 'Remove DbScanner from desktop if Desktop icons not selected
 
@@ -733,6 +751,7 @@ Partial Public Class install
                                 End If
 
                             Catch ex As Exception
+                                clienterror = ex.Message
                             End Try
                             'Create DbScanner folders and settings
 
@@ -754,6 +773,7 @@ Partial Public Class install
                                         My.Computer.FileSystem.CreateDirectory("C:\ProgramData\DbScanner\Exported")
 
                                     Catch ex As Exception
+                                        clienterror = ex.Message
 
                                     End Try
                                     'Modify the permissions of the dbscanner folders within programdata
@@ -771,6 +791,7 @@ Partial Public Class install
                                         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", "C:\ProgramData\DbScanner\Exported")
 
                                     Catch ex As Exception
+                                        clienterror = ex.Message
 
                                     End Try
 
@@ -784,6 +805,7 @@ Partial Public Class install
                                         My.Computer.FileSystem.CreateDirectory(main.clientlocation.Text + "\DbScanner\Exported")
 
                                     Catch ex As Exception
+                                        clienterror = ex.Message
 
                                     End Try
                                     'Modify the permissions of the dbscanner folders within the client location
@@ -801,6 +823,7 @@ Partial Public Class install
                                         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbArchiveFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                                     Catch ex As Exception
+                                        clienterror = ex.Message
 
                                     End Try
                                 End If
@@ -888,6 +911,7 @@ Partial Public Class install
                             My.Computer.FileSystem.CreateDirectory(main.clientlocation.Text + "\SolviFen Client\dbwork")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         'Do dbclient ini for Dbworkpath
@@ -922,6 +946,7 @@ Partial Public Class install
                             objwriter.Close()
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         'Add To Log
@@ -943,6 +968,7 @@ Partial Public Class install
                         End Try
 
                     Catch ex As Exception
+                        clienterror = ex.Message
                     End Try
                 End If
 
@@ -1036,6 +1062,7 @@ Partial Public Class install
                         End Try
 
                     Catch ex As Exception
+                        clienterror = ex.Message
                     End Try
                 Else
                     ' mailsystemcb was already disabled at the start of the run and is not
@@ -1067,6 +1094,7 @@ Partial Public Class install
                             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
 
@@ -1096,6 +1124,7 @@ Partial Public Class install
 
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
                         Try
 
@@ -1109,6 +1138,7 @@ Partial Public Class install
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         Try
@@ -1121,6 +1151,7 @@ Partial Public Class install
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
 
@@ -1167,6 +1198,7 @@ Partial Public Class install
                         End Try
 
                     Catch ex As Exception
+                        clienterror = ex.Message
                     End Try
 
                 End If
@@ -1194,6 +1226,7 @@ Partial Public Class install
                             My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ElviRa\DbScanner", "BatchExportedToDbCaptureFolder", main.clientlocation.Text + "\DbScanner\Exported")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
 
@@ -1229,6 +1262,7 @@ Partial Public Class install
 
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         Try
@@ -1241,6 +1275,7 @@ Partial Public Class install
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         Try
@@ -1252,6 +1287,7 @@ Partial Public Class install
                             x3key.SetValue("serverport", "31450")
 
                         Catch ex As Exception
+                            clienterror = ex.Message
                         End Try
 
                         ToolStripStatusLabel1.Text = installingmessage.Text
@@ -1295,6 +1331,7 @@ Partial Public Class install
                         End Try
 
                     Catch ex As Exception
+                        clienterror = ex.Message
                     End Try
 
                 End If
@@ -1314,8 +1351,6 @@ Partial Public Class install
 
             Dim instdone As String
             If language.languagecb.Text = "English" Then
-                ' This text does not depend on the outcome of any step. It is shown after every
-                ' run that passed the msiexec check.
                 instdone = "All Clients Installed Successfully."
             ElseIf language.languagecb.Text = "Français" Then
                 instdone = "Tous les clients installés avec succès."
@@ -1325,6 +1360,11 @@ Partial Public Class install
                 instdone = "Todos los clientes instalados con éxito."
             ElseIf language.languagecb.Text = "Português" Then
                 instdone = "Todos os Clientes instalado com sucesso."
+            End If
+            ' A step above failed: its error is shown instead of the success text.
+            If clienterror <> "" Then
+                MsgBox(clienterror)
+                instdone = clienterror
             End If
 
             ToolStripStatusLabel1.Text = instdone

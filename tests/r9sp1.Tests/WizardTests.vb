@@ -165,6 +165,24 @@ Public Class WizardTests
         Assert.Contains("DbMailAdmin.msi", asked)
     End Sub
 
+    ''' <summary>The media here holds no Clients\plugins folder, so the admin console's plug-ins cannot be copied.</summary>
+    <Fact>
+    Public Sub ClientInstallThatFailsAStepSaysSoInsteadOfSuccess()
+        UseServer()
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.appsserver.Text = "appserver1"
+        For Each other As String In New String() {"DbArchive", "SolviFen", "DbMail", "DbCapture Interactive Client", "DbCapture Admin Client"}
+            install.TreeView1.Nodes.RemoveByKey(other)
+        Next
+        Using screens As New Screens
+            Screens.Handle(install, "Button18_Click")
+            Assert.Contains("plugins", screens.Messages.Single())
+        End Using
+        Assert.Contains("plugins", install.ToolStripStatusLabel1.Text)
+        Assert.True(install.clientconfiginstallbutton.Enabled)
+    End Sub
+
     <Fact>
     Public Sub UpdateBacksUpAndReplacesUnderServerPath()
         UseServer()
