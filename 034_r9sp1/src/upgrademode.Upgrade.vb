@@ -8,11 +8,11 @@ Partial Public Class upgrademode
 
     ''' <summary>
     ''' Upgrade handler for the Next button. It runs the whole server and client upgrade on the UI
-    ''' thread. Afterwards it always shows the mail settings dialog and the install dialog, whether
-    ''' the upgrade ran, was skipped or stopped part way. Most steps sit in their own Try with an
-    ''' empty Catch, so a failing step is passed over and the next one still runs. A step outside an
-    ''' inner Try that throws lands in the outer Catch, which shows the error and skips every
-    ''' remaining upgrade step, including writing the UPDATED marker.
+    ''' thread. Afterwards it shows the mail settings dialog and the install dialog, whether the
+    ''' upgrade ran or was skipped. Most steps sit in their own Try with an empty Catch, so a
+    ''' failing step is passed over and the next one still runs. A step outside an inner Try that
+    ''' throws lands in the outer Catch, which shows the error, enables Next, Back and Close again
+    ''' and ends the run without the remaining upgrade steps, the UPDATED marker or the dialogs.
     ''' </summary>
     Private Sub upgradenextbutton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upgradenextbutton.Click
 
@@ -44,8 +44,8 @@ Partial Public Class upgrademode
 
             Else
                 ' Navigation is disabled so the form cannot be left or closed during the long
-                ' synchronous run. The buttons are re-enabled only after the final status text is
-                ' set.
+                ' synchronous run. The buttons are re-enabled after the final status text is set,
+                ' or by the outer Catch.
                 backbutton.Enabled = False
                 closebutton.Enabled = False
                 upgradenextbutton.Enabled = False
@@ -1581,9 +1581,14 @@ Partial Public Class upgrademode
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            upgradenextbutton.Enabled = True
+            backbutton.Enabled = True
+            closebutton.Enabled = True
+            Me.Update()
+            Exit Sub
         End Try
 
-        ' Reached after a full, skipped or aborted upgrade alike. The form is hidden while the
+        ' Reached after a full or skipped upgrade alike. The form is hidden while the
         ' modal mail dialog runs, and it ends hidden.
         Me.Visible = False
         Dim m As New mail_advanced

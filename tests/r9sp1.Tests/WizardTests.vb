@@ -271,6 +271,20 @@ Public Class WizardTests
         Assert.Empty(offered)
     End Sub
 
+    ''' <summary>Without the server's V1_SETTINGS.def the update stops: it says why, frees its buttons and opens no further screen.</summary>
+    <Fact>
+    Public Sub UpgradeThatFailsShowsWhyAndFreesItsButtons()
+        UseServer()
+        Using upgrade As New r9sp1.upgrademode, screens As New Screens
+            upgrade.Show()
+            Screens.Handle(upgrade, "upgradenextbutton_Click")
+            Assert.NotEmpty(screens.Messages)
+            Assert.Empty(screens.Shown)
+            Assert.True(upgrade.upgradenextbutton.Enabled And upgrade.backbutton.Enabled And upgrade.closebutton.Enabled)
+        End Using
+        Assert.Null(Registry.GetValue(SETTINGS, "UPDATED", Nothing))
+    End Sub
+
     <Fact>
     Public Sub MailAdvancedWritesLogoRepliesAndAuthentication()
         UseServer()
