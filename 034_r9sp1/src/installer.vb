@@ -880,7 +880,12 @@ Partial Public Class install
                     End If
                 End If
             Catch ex As Exception
-
+                MsgBox(ex.Message)
+                ocrinstallbutton.Enabled = True
+                procexp.Enabled = True
+                ToolStripStatusLabel1.Text = ex.Message
+                Me.ToolStripToolStripProgressBar1.Value = 0
+                Me.Update()
             End Try
 
         Else

@@ -387,6 +387,24 @@ Public Class WizardTests
         Assert.Equal("1", Registry.GetValue(SETTINGS, "OCRServerConfig", Nothing))
     End Sub
 
+    ''' <summary>The PDF watcher's ini cannot be written to the Windows folder: the OCR install says why and can be run again.</summary>
+    <Fact>
+    Public Sub OcrInstallThatFailsShowsWhyAndFreesItsButtons()
+        UseServer()
+        Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\NET Framework Setup\NDP\v3.5", "SP", 1)
+        Environment.SetEnvironmentVariable("SystemRoot", Path.Combine(server, "missing"))
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.ocrappsservertb.Text = "localhost" : install.importfolder.Text = Path.Combine(server, "import") : install.pdfpollingtb.Text = "30"
+        Using screens As New Screens
+            screens.Actions("ocr_sql") = Sub(f) f.Close()
+            Screens.Handle(install, "Button15_Click")
+            Assert.Contains(screens.Messages, Function(m) m.Contains("dbcapturepdffilewatcher.ini"))
+        End Using
+        Assert.True(install.ocrinstallbutton.Enabled And install.ocrclosebutton.Enabled)
+        Assert.Null(Registry.GetValue(SETTINGS, "OCRServerConfig", Nothing))
+    End Sub
+
     <Fact>
     Public Sub MainExitPromptKeepsTemplicOnNoAndDeletesItOnYes()
         Directory.CreateDirectory(Path.Combine(server, "templic"))
