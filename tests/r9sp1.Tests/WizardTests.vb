@@ -165,6 +165,24 @@ Public Class WizardTests
         Assert.Contains("DbMailAdmin.msi", asked)
     End Sub
 
+    ''' <summary>The media here holds no Clients\plugins folder, so the admin console's plug-ins cannot be copied.</summary>
+    <Fact>
+    Public Sub ClientInstallThatFailsAStepSaysSoInsteadOfSuccess()
+        UseServer()
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.appsserver.Text = "appserver1"
+        For Each other As String In New String() {"DbArchive", "SolviFen", "DbMail", "DbCapture Interactive Client", "DbCapture Admin Client"}
+            install.TreeView1.Nodes.RemoveByKey(other)
+        Next
+        Using screens As New Screens
+            Screens.Handle(install, "Button18_Click")
+            Assert.Contains("plugins", screens.Messages.Single())
+        End Using
+        Assert.Contains("plugins", install.ToolStripStatusLabel1.Text)
+        Assert.True(install.clientconfiginstallbutton.Enabled)
+    End Sub
+
     <Fact>
     Public Sub UpdateBacksUpAndReplacesUnderServerPath()
         UseServer()
@@ -251,6 +269,20 @@ Public Class WizardTests
         Assert.True(File.Exists(Path.Combine(server, "Process", "request.soap")))
         Assert.Equal("R9", File.ReadAllText(Path.Combine(server, "dbpdf", "DBPDF.def.PRER10UPDATE")))
         Assert.Empty(offered)
+    End Sub
+
+    ''' <summary>Without the server's V1_SETTINGS.def the update stops: it says why, frees its buttons and opens no further screen.</summary>
+    <Fact>
+    Public Sub UpgradeThatFailsShowsWhyAndFreesItsButtons()
+        UseServer()
+        Using upgrade As New r9sp1.upgrademode, screens As New Screens
+            upgrade.Show()
+            Screens.Handle(upgrade, "upgradenextbutton_Click")
+            Assert.NotEmpty(screens.Messages)
+            Assert.Empty(screens.Shown)
+            Assert.True(upgrade.upgradenextbutton.Enabled And upgrade.backbutton.Enabled And upgrade.closebutton.Enabled)
+        End Using
+        Assert.Null(Registry.GetValue(SETTINGS, "UPDATED", Nothing))
     End Sub
 
     <Fact>
@@ -355,6 +387,24 @@ Public Class WizardTests
         Assert.Equal("1", Registry.GetValue(SETTINGS, "OCRServerConfig", Nothing))
     End Sub
 
+    ''' <summary>The PDF watcher's ini cannot be written to the Windows folder: the OCR install says why and can be run again.</summary>
+    <Fact>
+    Public Sub OcrInstallThatFailsShowsWhyAndFreesItsButtons()
+        UseServer()
+        Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\NET Framework Setup\NDP\v3.5", "SP", 1)
+        Environment.SetEnvironmentVariable("SystemRoot", Path.Combine(server, "missing"))
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.ocrappsservertb.Text = "localhost" : install.importfolder.Text = Path.Combine(server, "import") : install.pdfpollingtb.Text = "30"
+        Using screens As New Screens
+            screens.Actions("ocr_sql") = Sub(f) f.Close()
+            Screens.Handle(install, "Button15_Click")
+            Assert.Contains(screens.Messages, Function(m) m.Contains("dbcapturepdffilewatcher.ini"))
+        End Using
+        Assert.True(install.ocrinstallbutton.Enabled And install.ocrclosebutton.Enabled)
+        Assert.Null(Registry.GetValue(SETTINGS, "OCRServerConfig", Nothing))
+    End Sub
+
     <Fact>
     Public Sub MainExitPromptKeepsTemplicOnNoAndDeletesItOnYes()
         Directory.CreateDirectory(Path.Combine(server, "templic"))
@@ -437,6 +487,21 @@ Public Class WizardTests
         Assert.Equal("localhost\SQLEXPRESS", CStr(install.sql_instance_name.Items(0)))
         Assert.Equal(Environment.MachineName, CStr(install.sql_instance_name.Items(1)))
         Assert.Equal("localhost\SQLEXPRESS", install.sql_instance_name.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseInstallThatCannotCreateTheDatabaseSaysSoAndInstallsNothing()
+        UseServer()
+        Dim install = Wizard.Forms.install
+        install.Show()
+        install.dbtype.SelectedIndex = 0 : install.sql_auth_type.SelectedIndex = 0
+        install.sql_instance_name.Text = "localhost,1" : install.databasename.Text = "X3EDM_DB"
+        Using screens As New Screens
+            Screens.Handle(install, "database_installbutton_Click")
+            Assert.Single(screens.Messages)
+        End Using
+        Assert.False(File.Exists(Path.Combine(server, "tools.log")), "no archive service was asked for")
+        Assert.True(install.database_testconnection.Enabled And install.database_closebutton.Enabled)
     End Sub
 
     <Fact>
