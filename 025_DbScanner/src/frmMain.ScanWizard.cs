@@ -462,7 +462,7 @@ namespace DbScanner
         {
             m_ProfileList = profiles ?? new BusinessEntities.ScanProfiles();
 
-            if (m_ProfileList == null || m_ProfileList.Count == 0)
+            if (m_ProfileList.Count == 0)
             {
                 EnableScanWizardToolbar(false);
                 m_scanProfile = null;

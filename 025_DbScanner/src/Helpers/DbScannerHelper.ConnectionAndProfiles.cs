@@ -694,10 +694,7 @@ namespace DbScanner.Helpers
                     {
                         // Add Branch.
                         XmlNode appEnvNode = appXmlDoc.SelectSingleNode("DbScanner//CONFIGURATION") ?? appXmlDoc.DocumentElement.AppendChild(appXmlDoc.CreateElement("CONFIGURATION"));
-                        if (appEnvNode != null)
-                        {
-                            appEnvNode.InnerXml += xmlToSave;
-                        }
+                        appEnvNode.InnerXml += xmlToSave;
                     }
 
                     xmlData = appXmlDoc.InnerXml;

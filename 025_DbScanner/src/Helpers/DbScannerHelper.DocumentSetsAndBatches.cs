@@ -145,10 +145,7 @@ namespace DbScanner.Helpers
                         // is made first when the environment XML has none.
                         XmlNode parentNode = xmlDoc.SelectSingleNode("DbScanner//CONFIGURATION") ?? xmlDoc.DocumentElement.AppendChild(xmlDoc.CreateElement("CONFIGURATION"));
 
-                        if (parentNode != null)
-                        {
-                            parentNode.InnerXml += strXML;
-                        }
+                        parentNode.InnerXml += strXML;
                     }
 
                     xmlString	= xmlDoc.InnerXml;
